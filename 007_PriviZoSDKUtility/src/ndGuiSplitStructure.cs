@@ -1,6 +1,6 @@
 using System;
 using System.ComponentModel;
-namespace MobileSyncGuide
+namespace PriviZo.SDK.Utility
 {
 	/// <summary>
 	/// ndGuiSplitStructure 分割窗体，显示窗体的大小坐标值
