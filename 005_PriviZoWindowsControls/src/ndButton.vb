@@ -58,6 +58,7 @@ Public Class ndButton
     ''' 是否显示“更多”图标
     ''' </summary>
     Private m_ShowMoreIcon As Boolean
+    Private m_imgMore As Image = Nothing
 
     ''' <summary>
     ''' 文本信息
@@ -96,7 +97,7 @@ Public Class ndButton
     ''' <summary>
     ''' 悬浮提示控件
     ''' </summary>
-    Private m_ToolTipControl As ToolTip
+    Private m_ToolTipControl As New ToolTip
 #End Region
 
 
@@ -117,10 +118,14 @@ Public Class ndButton
     End Property
 
     <System.ComponentModel.Description("背景图片的切割位置（Width1,Height1,Width2,Height2）"), System.ComponentModel.Category("PriviZo 属性")> _
-Public ReadOnly Property ndSplit() As String
+Public Property ndSplit() As String
         Get
             Return m_Split.GetString
         End Get
+        Set(ByVal value As String)
+            m_Split = New ndGuiSplitStructure(value)
+            Invalidate()
+        End Set
     End Property
 
     ''' <summary>
@@ -323,6 +328,19 @@ Property ndIconImageAlign() As ContentAlignment
     End Property
 
     ''' <summary>
+    ''' “更多”图标的图片，Nothing 时用默认图标
+    ''' </summary>
+    Public Property ndImageMore() As Image
+        Get
+            Return m_imgMore
+        End Get
+        Set(ByVal Value As Image)
+            m_imgMore = Value
+            InvalidateEx()
+        End Set
+    End Property
+
+    ''' <summary>
     ''' 鼠标移到控件上时的悬浮信息
     ''' </summary>
     Public Property ndToolTip() As String
@@ -465,7 +483,7 @@ Public Property ndToolTipFont() As Font
 
         If Me.ndIconMore Then
 
-            Dim iconimg As Image = My.Resources.icon_more
+            Dim iconimg As Image = IIf(m_imgMore Is Nothing, My.Resources.icon_more, m_imgMore)
             ' The marker sits 7 pixels from the right edge and is centred vertically;
             ' rightIconSpacce is not changed for it.
             g.DrawImage(iconimg, Me.ClientRectangle.Width - iconimg.Width - 7, (Me.ClientRectangle.Height - iconimg.Height) \ 2)

@@ -23,10 +23,14 @@ Public Class ndCheckBox
     Private m_Split As New ndGuiSplitStructure '背景图片的切割位置
 
     <System.ComponentModel.Description("背景图片的切割位置（Width1,Height1,Width2,Height2）"), System.ComponentModel.Category("PriviZo 属性")> _
-    Public ReadOnly Property ndSplit() As String
+    Public Property ndSplit() As String
         Get
             Return m_Split.GetString
         End Get
+        Set(ByVal value As String)
+            m_Split = New ndGuiSplitStructure(value)
+            Invalidate()
+        End Set
     End Property
     Public Property ndCheckedImage() As Image
         Get

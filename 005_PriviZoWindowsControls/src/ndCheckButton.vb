@@ -38,10 +38,14 @@ Public Class ndCheckButton
     Private m_Split As New ndGuiSplitStructure '背景图片的切割位置
 
     <System.ComponentModel.Description("背景图片的切割位置（Width1,Height1,Width2,Height2）"), System.ComponentModel.Category("PriviZo 属性")> _
-    Public ReadOnly Property ndSplit() As String
+    Public Property ndSplit() As String
         Get
             Return m_Split.GetString
         End Get
+        Set(ByVal value As String)
+            m_Split = New ndGuiSplitStructure(value)
+            Invalidate()
+        End Set
     End Property
     <System.ComponentModel.Description("Checked 时的图片"), System.ComponentModel.Category("PriviZo 属性")> _
     Public Property ndImageChecked() As Image
@@ -260,28 +264,28 @@ Public Class ndCheckButton
         Invalidate()
         If ndAutoSize AndAlso m_imgBackImage IsNot Nothing Then Size = m_imgBackImage.Size
     End Sub
-    Private Sub ndRadioButton_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs)
+    Private Sub ndRadioButton_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles Me.MouseDown
         '鼠标第一按下的时候触发
         If Not m_MouseDown Then
             m_MouseDown = True
             Invalidate()
         End If
     End Sub
-    Private Sub ndRadioButton_MouseEnter(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub ndRadioButton_MouseEnter(ByVal sender As Object, ByVal e As EventArgs) Handles Me.MouseEnter
         '鼠标第一次进入的时候触发
         If Not m_MouseHover Then
             m_MouseHover = True
             Invalidate()
         End If
     End Sub
-    Private Sub ndRadioButton_MouseLeave(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub ndRadioButton_MouseLeave(ByVal sender As Object, ByVal e As EventArgs) Handles Me.MouseLeave
         '鼠标第一次离开的时候触发
         If m_MouseHover Then
             m_MouseHover = False
             Invalidate()
         End If
     End Sub
-    Private Sub ndRadioButton_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs)
+    Private Sub ndRadioButton_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles Me.MouseUp
         '鼠标第一移开的时候触发
         If m_MouseDown Then
             m_MouseDown = False

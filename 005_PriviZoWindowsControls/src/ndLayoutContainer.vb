@@ -24,6 +24,11 @@ Public Class ndLayoutContainer
     Public Delegate Sub InfoPanelVisibleChangedEventHandler(ByVal sender As Object, ByVal e As InfoPanel_VisibleChanged_EventArgs)
     Public Event InfoPanelVisibleChanged As InfoPanelVisibleChangedEventHandler
 
+    Public Sub New()
+        InitializeComponent()
+        InitControls()
+    End Sub
+
     '----------------------------------------------
     '初始化状态
     '----------------------------------------------
@@ -297,6 +302,14 @@ Public Class ndLayoutContainer
                 End If
                 TableLayoutPanel1.ColumnStyles(0).Width = newwidth
             End If
+        End If
+    End Sub
+
+    Private Sub Spliter_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Spliter.MouseDown
+        ' The grab point inside the splitter is kept for the whole drag.
+        If e.Button = MouseButtons.Left Then
+            m_MousePoint = e.Location
+            m_MouseDown = True
         End If
     End Sub
 

@@ -23,7 +23,7 @@ Imports PriviZo.SDK.Utility
     Private m_MouseDown As Boolean
     Private m_MouseHover As Boolean
     Private m_ToolTip As String
-    Private m_ToolTipControl As ToolTip
+    Private m_ToolTipControl As New ToolTip
     Private m_ForeColorChecked As Drawing.Color
     Private m_PadLeft As Integer
 #End Region
@@ -40,10 +40,14 @@ Imports PriviZo.SDK.Utility
 
 #Region "和背景有关的属性"
     <Category("PriviZo 属性"), Description("背景图片的切割位置（Width1,Height1,Width2,Height2）")> _
-    Public ReadOnly Property ndSplit() As String
+    Public Property ndSplit() As String
         Get
             Return m_Split.GetString
         End Get
+        Set(ByVal value As String)
+            m_Split = New ndGuiSplitStructure(value)
+            Invalidate()
+        End Set
     End Property
 
 

@@ -523,7 +523,7 @@ Partial Public Class ndTextBase
     ''' <summary>
     ''' The invalidate repaints the border so the focus ring is removed.
     ''' </summary>
-    Private Sub ndTextBase_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles m_ButtonMore.GotFocus, m_Button3.LostFocus, m_Button2.LostFocus, m_Button1.LostFocus, m_TextBox.LostFocus
+    Private Sub ndTextBase_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles m_ButtonMore.LostFocus, m_Button3.LostFocus, m_Button2.LostFocus, m_Button1.LostFocus, m_TextBox.LostFocus
         If Not Focused AndAlso Not Me.DesignMode Then
             Me.Invalidate()
             RaiseEvent LostFocus(Me, e)

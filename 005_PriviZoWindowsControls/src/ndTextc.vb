@@ -21,6 +21,9 @@ Public Class ndTextc : Inherits ndTextBase
         Normal = 0
         [ReadOnly] = 1
         Disabled = 2
+        NotReadOnly = Normal
+        NoReadOnly = Normal
+        FullReadOnly = Disabled
     End Enum
 
     Public Property ndReadOnly() As ndTextc.ReadOnlyType
@@ -90,6 +93,9 @@ Public Class ndTextc : Inherits ndTextBase
         EnterDown = Enter Or Down
         UpDown = Up Or Down
         EnterUpDown = Enter Or Up Or Down
+        ndAutoTab_None = 0
+        All = EnterUpDown
+        ndAutoMixed = EnterUpDown
     End Enum
 
     Public Property ndTextBind() As String

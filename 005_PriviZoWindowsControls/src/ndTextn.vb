@@ -256,10 +256,10 @@ Public Class ndTextn
     Private Sub nText_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.LostFocus
         Dim test As New LyNumeric
         Dim value As Double = LyNumeric.StrtoNum(Me.Text, Me.m_DecCount, True)
-        ' Leading zeros are kept in front of the formatted value. For example, "0012" gets 2
-        ' zeros prepended.
-        Me.Text = "".PadRight(Me.Text.Length - Me.Text.TrimStart("0"c).Length, "0"c) + _
-                    LyNumeric.NumtoStr(LyNumeric.LyRound(value, m_DecCount, m_RoundMode), m_DecCount, m_CommaFg, True)
+        Dim formatted As String = LyNumeric.NumtoStr(LyNumeric.LyRound(value, m_DecCount, m_RoundMode), m_DecCount, m_CommaFg, True)
+        ' Leading zeros typed before the number are kept, so "0012" gives "0012.00"; a zero that
+        ' the formatted value has itself, as in "0.50", is not added again.
+        Me.Text = "".PadRight(Math.Max(0, (Me.Text.Length - Me.Text.TrimStart("0"c).Length) - (formatted.Length - formatted.TrimStart("0"c).Length)), "0"c) + formatted
     End Sub
 
     Private Sub nText_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown

@@ -205,9 +205,9 @@ Public Class ndTreeView
     End Sub
 
     Private Sub TreeNode_CheckedChanged(sender As Object, e As EventArgs)
-        ' When a node loses its check it is still the current selection, so its CheckedChanged
-        ' ends here. The same holds when a cancel re-checks the previous node.
-        If sender Is Me.m_LastSelectedNode Then
+        ' Only a node that gains its check is a new selection: the current node losing its check,
+        ' and the sender losing it again when a cancel re-checks the previous node, end here.
+        If sender Is Me.m_LastSelectedNode OrElse Not CType(sender, ndTreeNode).Checked Then
             Exit Sub
         End If
 

@@ -87,14 +87,16 @@ Namespace Utility
                 dblVal = Val(objVal)
             End If
             intSign = Math.Sign(dblVal)
+            ' A count of 100 or more only asks NumtoStr to show zero; the decimals are the rest.
+            Dim intPow As Integer = intDec_cnt Mod 100
 
             Select Case intTrimType
                 Case 2
                     ' Int floors, so negating before and after turns it into a ceiling of the
                     ' magnitude.
-                    dblVal = Int(Math.Abs(dblVal) * 10 ^ intDec_cnt * -1) * -1 / 10 ^ intDec_cnt * intSign
+                    dblVal = Int(Math.Abs(dblVal) * 10 ^ intPow * -1) * -1 / 10 ^ intPow * intSign
                 Case 3
-                    dblVal = Int(Math.Abs(dblVal) * 10 ^ intDec_cnt) / 10 ^ intDec_cnt * intSign
+                    dblVal = Int(Math.Abs(dblVal) * 10 ^ intPow) / 10 ^ intPow * intSign
             End Select
 
 
