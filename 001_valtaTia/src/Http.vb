@@ -122,6 +122,14 @@ Public Class Http
         Return DownLoadFile(URL, file, Prog, True)
     End Function
 
+    ''' <summary>
+    ''' Downloads to file and drives ndWaitForm as the String overload does; True when the download
+    ''' succeeded.
+    ''' </summary>
+    Public Function DownLoadFile(ByVal URL As String, ByVal file As String, ByVal ndWaitForm As Object, ByVal ShowMessage As Boolean) As Boolean
+        Return DownLoadFile(URL, file, ShowMessage, False, ndWaitForm) <> ""
+    End Function
+
     '2008,7,23 升级
     Public Function DownLoadFile(ByVal URL As String, ByVal file As String, ByVal Prog As ProgressBar, ByVal ShowMessage As Boolean) As Boolean
         Dim FileName As String = ""
@@ -152,7 +160,10 @@ Public Class Http
                         If Not Prog Is Nothing Then
                             Prog.Value = CType(BytesProcessed, Integer)
                         End If
-                        RaiseEvent ProgressChanged(Me, New DownLoadEventArgs(URL, file, FileName, FileLength, BytesProcessed))
+                        Dim args As New DownLoadEventArgs(URL, file, FileName, FileLength, BytesProcessed)
+                        RaiseEvent ProgressChanged(Me, args)
+                        ' A handler sets Cancel to stop the download, which then counts as failed.
+                        If args.Cancel Then Return False
                         BytesRead = resStream.Read(Buffer, 0, Buffer.Length)
                         Application.DoEvents()
                     End While

@@ -33,6 +33,11 @@ Public Class ndPanel
         Me.ResizeRedraw = True
     End Sub
 
+    Public Sub New(ByVal container As System.ComponentModel.IContainer)
+        Me.New()
+        container.Add(Me)
+    End Sub
+
     <System.ComponentModel.Category("PriviZo 属性"), System.ComponentModel.Description("背景图片")> _
     Public Property ndBackgroundImage() As Image
         Get
@@ -53,6 +58,18 @@ Public Class ndPanel
         Set(ByVal value As String)
             m_Split = New ndGuiSplitStructure(value)
             Invalidate()
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' The cutting position under the name that the ndWin32 forms use; the same as ndSplit.
+    ''' </summary>
+    Public Property ndGuiPositionData() As String
+        Get
+            Return ndSplit
+        End Get
+        Set(ByVal value As String)
+            ndSplit = value
         End Set
     End Property
 

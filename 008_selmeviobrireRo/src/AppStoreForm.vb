@@ -192,7 +192,7 @@ Public Class AppStoreForm
                     Application.DoEvents()
 
                     iAppFileinfo.FilePath = Path.GetTempPath() & iAppFileinfo.FileName
-                    Dim http As New selmevio.ndWin32.Http
+                    Dim http As New valtaTia.Http
 
                     Dim autoInstall As Boolean = False
 
@@ -562,7 +562,7 @@ Public Class AppStoreForm
                 e.Cancel = True
                 Me.prgSingle.Visible = True
                 Application.DoEvents()
-                Dim http = New selmevio.ndWin32.Http()
+                Dim http = New valtaTia.Http()
                 Dim autoInstall As Boolean = False
 
                 Try

@@ -31,7 +31,7 @@ Partial Class AutoClearSMSForm
         Me.lblDateStart = New System.Windows.Forms.Label()
         Me.btnClear = New PriviZo.Windows.Controls.ndButton()
         Me.GroupBoxType = New System.Windows.Forms.GroupBox()
-        Me.NdProgressBar = New selmevio.ndWin32.ndProgressBar()
+        Me.NdProgressBar = New PriviZo.Windows.Controls.ndProgressBar()
         Me.chkDel = New System.Windows.Forms.CheckBox()
         Me.chkSent = New System.Windows.Forms.CheckBox()
         Me.chkReceive = New System.Windows.Forms.CheckBox()
@@ -278,5 +278,5 @@ Partial Class AutoClearSMSForm
     Friend WithEvents chkSend As System.Windows.Forms.CheckBox
     Friend WithEvents chkDraft As System.Windows.Forms.CheckBox
     Friend WithEvents ErrorProvider1 As System.Windows.Forms.ErrorProvider
-    Friend WithEvents NdProgressBar As selmevio.ndWin32.ndProgressBar
+    Friend WithEvents NdProgressBar As PriviZo.Windows.Controls.ndProgressBar
 End Class

@@ -1,6 +1,6 @@
 Imports System.Xml
 Imports System.Reflection
-Imports selmevio.ndWin32.Common
+Imports PriviZo.SDK.Utility.Common
 
 ''' <summary>
 ''' 公共属性

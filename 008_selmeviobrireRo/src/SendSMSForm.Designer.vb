@@ -31,13 +31,13 @@ Partial Class SendSMSForm
         Me.PnlContactType = New PriviZo.Windows.Controls.ndPanel
         Me.CoboContactType = New System.Windows.Forms.ComboBox
         Me.lblContactType = New System.Windows.Forms.Label
-        Me.NdPanelAdd = New selmevio.ndWin32.ndPanel(Me.components)
+        Me.NdPanelAdd = New PriviZo.Windows.Controls.ndPanel(Me.components)
         Me.PictureBoxAdd = New System.Windows.Forms.PictureBox
         Me.txt_Add = New System.Windows.Forms.TextBox
-        Me.ndPanel = New selmevio.ndWin32.ndPanel(Me.components)
+        Me.ndPanel = New PriviZo.Windows.Controls.ndPanel(Me.components)
         Me.btnTipClose = New PriviZo.Windows.Controls.ndButton
         Me.LabelInfo = New System.Windows.Forms.Label
-        Me.NdPanelSearch = New selmevio.ndWin32.ndPanel(Me.components)
+        Me.NdPanelSearch = New PriviZo.Windows.Controls.ndPanel(Me.components)
         Me.PictureBoxSearch = New System.Windows.Forms.PictureBox
         Me.txt_Search = New System.Windows.Forms.TextBox
         Me.lvwList = New System.Windows.Forms.ListView
@@ -735,14 +735,14 @@ Partial Class SendSMSForm
     Friend WithEvents NdPanel4 As PriviZo.Windows.Controls.ndPanel
     Friend WithEvents LabelContact As System.Windows.Forms.Label
     Friend WithEvents LabelSendTo As System.Windows.Forms.Label
-    Friend WithEvents NdPanelSearch As selmevio.ndWin32.ndPanel
+    Friend WithEvents NdPanelSearch As PriviZo.Windows.Controls.ndPanel
     Friend WithEvents txt_Search As System.Windows.Forms.TextBox
     Friend WithEvents LabelContentLenght As System.Windows.Forms.Label
     Friend WithEvents ImageList1 As System.Windows.Forms.ImageList
     Friend WithEvents btnSelectAll As PriviZo.Windows.Controls.ndButton
     Friend WithEvents btnSelectNone As PriviZo.Windows.Controls.ndButton
     Public WithEvents lvwSelect As System.Windows.Forms.ListView
-    Friend WithEvents NdPanelAdd As selmevio.ndWin32.ndPanel
+    Friend WithEvents NdPanelAdd As PriviZo.Windows.Controls.ndPanel
     Friend WithEvents txt_Add As System.Windows.Forms.TextBox
     Friend WithEvents PictureBoxAdd As System.Windows.Forms.PictureBox
     Friend WithEvents PictureBoxSearch As System.Windows.Forms.PictureBox
@@ -752,7 +752,7 @@ Partial Class SendSMSForm
     Friend WithEvents LabelInfo As System.Windows.Forms.Label
     Friend WithEvents Timer As System.Windows.Forms.Timer
     Private WithEvents btnSend As selmevio.ndWin32.ndPictureButton
-    Friend WithEvents ndPanel As selmevio.ndWin32.ndPanel
+    Friend WithEvents ndPanel As PriviZo.Windows.Controls.ndPanel
     Friend WithEvents btnTipClose As PriviZo.Windows.Controls.ndButton
     Friend WithEvents PnlContactType As PriviZo.Windows.Controls.ndPanel
     Friend WithEvents CoboContactType As System.Windows.Forms.ComboBox

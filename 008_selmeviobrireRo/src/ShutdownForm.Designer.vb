@@ -21,13 +21,13 @@ Partial Class ShutdownForm
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(ShutdownForm))
-        Me.pnl_Shutdown = New selmevio.ndWin32.ndPanel(Me.components)
+        Me.pnl_Shutdown = New PriviZo.Windows.Controls.ndPanel(Me.components)
         Me.btn_shutdown_Confirm = New selmevio.ndWin32.ndPictureButton(Me.components)
-        Me.pnl_Reboot = New selmevio.ndWin32.ndPanel(Me.components)
+        Me.pnl_Reboot = New PriviZo.Windows.Controls.ndPanel(Me.components)
         Me.btn_reboot_Confirm = New selmevio.ndWin32.ndPictureButton(Me.components)
         Me.btn_shutdown = New selmevio.ndWin32.ndPictureButton(Me.components)
         Me.btn_reboot = New selmevio.ndWin32.ndPictureButton(Me.components)
-        Me.pnl_Func1 = New selmevio.ndWin32.ndPanel(Me.components)
+        Me.pnl_Func1 = New PriviZo.Windows.Controls.ndPanel(Me.components)
         CType(Me.btn_close, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.btn_maximize, System.ComponentModel.ISupportInitialize).BeginInit()
         CType(Me.btn_minimize, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -231,11 +231,11 @@ Partial Class ShutdownForm
         Me.PerformLayout()
 
     End Sub
-    Friend WithEvents pnl_Shutdown As selmevio.ndWin32.ndPanel
+    Friend WithEvents pnl_Shutdown As PriviZo.Windows.Controls.ndPanel
     Friend WithEvents btn_shutdown_Confirm As selmevio.ndWin32.ndPictureButton
-    Friend WithEvents pnl_Reboot As selmevio.ndWin32.ndPanel
+    Friend WithEvents pnl_Reboot As PriviZo.Windows.Controls.ndPanel
     Friend WithEvents btn_reboot_Confirm As selmevio.ndWin32.ndPictureButton
     Friend WithEvents btn_shutdown As selmevio.ndWin32.ndPictureButton
     Friend WithEvents btn_reboot As selmevio.ndWin32.ndPictureButton
-    Friend WithEvents pnl_Func1 As selmevio.ndWin32.ndPanel
+    Friend WithEvents pnl_Func1 As PriviZo.Windows.Controls.ndPanel
 End Class

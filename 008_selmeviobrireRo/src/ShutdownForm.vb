@@ -1,5 +1,4 @@
 Imports selmevio.ndWin32
-Imports selmevio.ndWin32.MyPCSuite
 Imports WindowsMobile
 Imports WindowsMobile.PhoneInfo
 Imports WindowsMobile.Status

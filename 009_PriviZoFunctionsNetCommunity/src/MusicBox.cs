@@ -33,7 +33,7 @@ namespace PriviZo.Functions.NetCommunity
         private Panel pnlContainer;
         private PriviZo.Windows.Controls.ndProgressBar webProgress;
 
-        private Http httpClass = new Http();
+        private valtaTia.Http httpClass = new valtaTia.Http();
 
         #endregion
 
@@ -78,7 +78,7 @@ namespace PriviZo.Functions.NetCommunity
         {
             base.InitControls();
 
-            httpClass.ProgressChanged += new PriviZo.SDK.Utility.Http.ProgressChangedEventHandler(httpClass_ProgressChanged);
+            httpClass.ProgressChanged += new valtaTia.Http.ProgressChangedEventHandler(httpClass_ProgressChanged);
 
             // With no Url there is nothing to fetch, so both buttons stay disabled and the browser
             // shows a blank page.

@@ -204,7 +204,7 @@ namespace selmevio.iPhone.PcSuite
                             continue;
                         }
                         DownloadHelper dlh = new DownloadHelper();
-                        Http http = new Http();
+                        valtaTia.Http http = new valtaTia.Http();
                         if (http.DownLoadFile(lastUrl, localPath + folderName + "\\" + filename, (System.Windows.Forms.ProgressBar)null, false))
                         {
                             // Replaces every occurrence, and only after a successful download.

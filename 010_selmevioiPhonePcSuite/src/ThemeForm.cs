@@ -940,7 +940,7 @@ namespace selmevio.iPhone.PcSuite
             frmWait.AutoProgress = false;
             frmWait.ShowAndSetText(MyResource.GetString("Theme.Message.Waiting"));
             Application.DoEvents();
-            selmevio.ndWin32.Http http = new selmevio.ndWin32.Http();
+            valtaTia.Http http = new valtaTia.Http();
             if (http.DownLoadFile(picUrl, picPath, frmWait, false))
             {
                 frmWait.Close();
@@ -970,7 +970,7 @@ namespace selmevio.iPhone.PcSuite
             }
 
             string fp = PublicModule.gstrTempFolder + file_name;
-            selmevio.ndWin32.Http http = new selmevio.ndWin32.Http();
+            valtaTia.Http http = new valtaTia.Http();
             if (http.DownLoadFile(zipUrl, fp, frmWait, false))
             {
                 return fp;

@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Text;
 using System.Drawing;
 using selmevio.ndWin32;
-using selmevio.ndWin32.MyPCSuite;
 
 namespace selmevio.iPhone.PcSuite
 {

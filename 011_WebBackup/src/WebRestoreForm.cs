@@ -6,6 +6,8 @@ using System.Drawing;
 using System.IO;
 using System.Windows.Forms;
 using selmevio.ndWin32;
+using PriviZo.Windows.Controls;
+using ND_Button = PriviZo.Windows.Controls.ndButton;
 
 #endregion
 

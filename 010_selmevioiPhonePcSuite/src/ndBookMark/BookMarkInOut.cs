@@ -724,8 +724,7 @@ namespace selmevio.iPhone.PcSuite.ndBookMark
 
         private string getShortCutUrl(string filePath)
         {
-            selmevio.ndWin32.IniClass iInitFile = new IniClass();
-            string url = iInitFile.GetIniSectionKey("InternetShortcut", "URL", filePath);
+            string url = selmevio.ndWin32.IniClass.GetIniSectionKey("InternetShortcut", "URL", filePath);
             return url;
         }
 

@@ -728,8 +728,7 @@ namespace selmevio.iPhone.PcSuite.ndBookMark
         /// <returns></returns>
         private string getShortCutUrl(string filePath)
         {
-            IniClass ic = new IniClass();
-            return ic.GetIniSectionKey("InternetShortcut", "URL", filePath);
+            return IniClass.GetIniSectionKey("InternetShortcut", "URL", filePath);
         }
 
 

@@ -33,7 +33,7 @@ namespace WindowsCommon.Files
             this.cbo_FontSize = new System.Windows.Forms.ComboBox();
             this.pic_FontColor = new System.Windows.Forms.PictureBox();
             this.pic_BackColor = new System.Windows.Forms.PictureBox();
-            this.btnClose = new selmevio.ndWin32.ND_Button();
+            this.btnClose = new PriviZo.Windows.Controls.ndButton();
             this.col_Dialog = new System.Windows.Forms.ColorDialog();
             this.straightLine1 = new WindowsCommon.StraightLine();
             this.txtReader = new WindowsCommon.RichTextBoxEx();
@@ -211,7 +211,7 @@ namespace WindowsCommon.Files
         private System.Windows.Forms.PictureBox pic_FontColor;
         private System.Windows.Forms.PictureBox pic_BackColor;
         private StraightLine straightLine1;
-        private selmevio.ndWin32.ND_Button btnClose;
+        private PriviZo.Windows.Controls.ndButton btnClose;
         private System.Windows.Forms.ColorDialog col_Dialog;
         private RichTextBoxEx txtReader;
     }
