@@ -1,5 +1,5 @@
 Imports selmevio.ndWin32
-Imports selmevio.WindowsMobile
+Imports WindowsMobile
 Imports selmevio.WindowsComputer
 Imports System.Web
 Imports System.Text
@@ -15,7 +15,7 @@ Public Class AppStoreForm
     ''' 现在使用的Url
     ''' </summary>
     ''' <remarks></remarks>
-    Dim postUrl As String = "http://pc.store.example/soft/all/checkupdate_result.aspx?net=mini&app=soft&controller=wm&action=checkupdate&method=post&imei=" & selmevio.WindowsMobile.DeviceInformation.Serial
+    Dim postUrl As String = "http://pc.store.example/soft/all/checkupdate_result.aspx?net=mini&app=soft&controller=wm&action=checkupdate&method=post&imei=" & WindowsMobile.DeviceInformation.Serial
     Dim m_SearchUrl As String = "http://pc.store.example/soft/all/Search_Result.aspx?net=mini&app=soft&controller=wm&action=search"
     Dim m_MoveplatUrl As String = "http://pc.store.example/soft/all/MovePlat.aspx?app=api&controller=moveplat"
     Dim m_ResessionUrl = "http://pc.store.example/soft/all/regsession.aspx?net=mini&app=soft&controller=wm&action=RegSession"
@@ -28,7 +28,7 @@ Public Class AppStoreForm
         InitializeComponent()
         ' 在 InitializeComponent() 调用之后添加任何初始化。
         AddHandler Me.wbWebSite.DocumentCompleted, AddressOf wbWebSite_DocumentCompleted
-        AddHandler selmevio.WindowsMobile.SocketMessage.Instance.RegistereEvent, AddressOf RegisterEvent
+        AddHandler WindowsMobile.SocketMessage.Instance.RegistereEvent, AddressOf RegisterEvent
     End Sub
     Protected Overrides Sub InitControls()
         MyBase.InitControls()
@@ -51,7 +51,7 @@ Public Class AppStoreForm
         Dim szFormat As String
         Dim key2 As String = String.Empty
         szFormat = "src={0}&srcver={1}&phone={2}&psys={3}&psysver={4}&uniqueid={5}&resolution={6}&timestamp={7}"
-        Dim info = String.Format(szFormat, "pandapcsuite", System.Diagnostics.FileVersionInfo.GetVersionInfo(Application.ExecutablePath).FileVersion, "wm", IIf(WindowsMobile.DeviceInformation.Param = 0, "sp", "ppc"), selmevio.WindowsMobile.DeviceInformation.MajorVersion.ToString + "." + selmevio.WindowsMobile.DeviceInformation.MinorVersion.ToString, selmevio.WindowsMobile.DeviceInformation.Serial, selmevio.WindowsMobile.DeviceInformation.CXScreen.ToString + "x" + selmevio.WindowsMobile.DeviceInformation.CYScreen.ToString, HttpUtility.HtmlEncode(Date.Now.ToString))
+        Dim info = String.Format(szFormat, "pandapcsuite", System.Diagnostics.FileVersionInfo.GetVersionInfo(Application.ExecutablePath).FileVersion, "wm", IIf(WindowsMobile.DeviceInformation.Param = 0, "sp", "ppc"), WindowsMobile.DeviceInformation.MajorVersion.ToString + "." + WindowsMobile.DeviceInformation.MinorVersion.ToString, WindowsMobile.DeviceInformation.Serial, WindowsMobile.DeviceInformation.CXScreen.ToString + "x" + WindowsMobile.DeviceInformation.CYScreen.ToString, HttpUtility.HtmlEncode(Date.Now.ToString))
         Dim postData As String = UrlDecoder.EncodeInfo(info, -1) & "&lang=" & Resource.GetInstance.CurrentLang.ToLower().Trim() & "&keyword=" & key
         Dim httpHeader As String = "Content-Type: application/x-www-form-urlencoded" & vbLf & vbCr
         Dim postDataBytes() As Byte = Encoding.UTF8.GetBytes(postData)
@@ -67,7 +67,7 @@ Public Class AppStoreForm
         __dllFileName = Application.StartupPath & "\\WindowsMobile.dll"
         Dim blnIsExit As Boolean = False
         blnIsExit = IO.File.Exists(__dllFileName)
-        Dim info = String.Format(szFormat, "pandapcsuite", System.Diagnostics.FileVersionInfo.GetVersionInfo(Application.ExecutablePath).FileVersion, "wm", IIf(WindowsMobile.DeviceInformation.Param = 0, "sp", "ppc"), selmevio.WindowsMobile.DeviceInformation.MajorVersion.ToString + "." + selmevio.WindowsMobile.DeviceInformation.MinorVersion.ToString, selmevio.WindowsMobile.DeviceInformation.Serial, selmevio.WindowsMobile.DeviceInformation.CXScreen.ToString + "x" + selmevio.WindowsMobile.DeviceInformation.CYScreen.ToString, HttpUtility.HtmlEncode(Date.Now.ToString))
+        Dim info = String.Format(szFormat, "pandapcsuite", System.Diagnostics.FileVersionInfo.GetVersionInfo(Application.ExecutablePath).FileVersion, "wm", IIf(WindowsMobile.DeviceInformation.Param = 0, "sp", "ppc"), WindowsMobile.DeviceInformation.MajorVersion.ToString + "." + WindowsMobile.DeviceInformation.MinorVersion.ToString, WindowsMobile.DeviceInformation.Serial, WindowsMobile.DeviceInformation.CXScreen.ToString + "x" + WindowsMobile.DeviceInformation.CYScreen.ToString, HttpUtility.HtmlEncode(Date.Now.ToString))
         addInfo = UrlDecoder.EncodeInfo(info, -1) & "&lang=" & Resource.GetInstance.CurrentLang.ToLower().Trim()
 
         If (repost) Then
@@ -75,7 +75,7 @@ Public Class AppStoreForm
         End If
 
         Dim i As Integer = 0
-        For Each app As selmevio.WindowsMobile.AppItem In m_AppForm.appInfoList
+        For Each app As WindowsMobile.AppItem In m_AppForm.appInfoList
             If app.Version.Length > 0 And app.Identifier.Length > 0 Then
                 addInfo += String.Format("&softinfo[{0}][name]={1}", i, app.Name)
                 addInfo += String.Format("&softinfo[{0}][identifier]={1}", i, app.Identifier)
@@ -94,18 +94,18 @@ Public Class AppStoreForm
         End If
     End Sub
 
-    Friend Sub PostRestore(ByVal xmlAppList As List(Of selmevio.WindowsMobile.AppItem))
+    Friend Sub PostRestore(ByVal xmlAppList As List(Of WindowsMobile.AppItem))
         Dim szFormat As String
         szFormat = "src={0}&srcver={1}&phone={2}&psys={3}&psysver={4}&uniqueid={5}&resolution={6}&timestamp={7}"
 
-        Dim oldphone = String.Format(szFormat, "pandapcsuite", System.Diagnostics.FileVersionInfo.GetVersionInfo(Application.ExecutablePath).FileVersion, "wm", IIf(WindowsMobile.DeviceInformation.Param = 0, "sp", "ppc"), selmevio.WindowsMobile.DeviceInformation.MajorVersion.ToString + "." + selmevio.WindowsMobile.DeviceInformation.MinorVersion.ToString, selmevio.WindowsMobile.DeviceInformation.Serial, selmevio.WindowsMobile.DeviceInformation.CXScreen.ToString + "x" + selmevio.WindowsMobile.DeviceInformation.CYScreen.ToString, HttpUtility.HtmlEncode(Date.Now.ToString))
+        Dim oldphone = String.Format(szFormat, "pandapcsuite", System.Diagnostics.FileVersionInfo.GetVersionInfo(Application.ExecutablePath).FileVersion, "wm", IIf(WindowsMobile.DeviceInformation.Param = 0, "sp", "ppc"), WindowsMobile.DeviceInformation.MajorVersion.ToString + "." + WindowsMobile.DeviceInformation.MinorVersion.ToString, WindowsMobile.DeviceInformation.Serial, WindowsMobile.DeviceInformation.CXScreen.ToString + "x" + WindowsMobile.DeviceInformation.CYScreen.ToString, HttpUtility.HtmlEncode(Date.Now.ToString))
         PostSync(xmlAppList, oldphone)
     End Sub
 
-    Friend Sub PostSync(ByVal xmlAppList As List(Of selmevio.WindowsMobile.AppItem), ByVal oldphone As String)
+    Friend Sub PostSync(ByVal xmlAppList As List(Of WindowsMobile.AppItem), ByVal oldphone As String)
         Dim devApps As Object = AppDevice.GetApps()
 
-        Dim apps As New List(Of selmevio.WindowsMobile.AppItem)
+        Dim apps As New List(Of WindowsMobile.AppItem)
         For Each pcapp In xmlAppList
             apps.Add(pcapp)
             For Each devapp As AppItem In devApps
@@ -133,7 +133,7 @@ Public Class AppStoreForm
         Dim szFormat2 = ("&softinfo[{0}][name]={1}&softinfo[{0}][identifier]={2}&softinfo[{0}][version]={3}")
         Dim i As Integer = 0
 
-        For Each app As selmevio.WindowsMobile.AppItem In apps
+        For Each app As WindowsMobile.AppItem In apps
             addInfo += String.Format(szFormat2, i, app.Name, app.Identifier, app.Version)
             i = i + 1
         Next
@@ -160,7 +160,7 @@ Public Class AppStoreForm
                 nodeList = doc.SelectSingleNode("content").ChildNodes
                 Dim downUrl As String = String.Empty
                 For Each node As XmlNode In nodeList
-                    Dim iAppFileinfo As selmevio.WindowsMobile.AppFileItem = New selmevio.WindowsMobile.AppFileItem()
+                    Dim iAppFileinfo As WindowsMobile.AppFileItem = New WindowsMobile.AppFileItem()
                     For Each element As XmlNode In node
                         Dim xe As XmlElement = CType(element, XmlElement)
                         Select Case xe.Name.ToLower()
@@ -599,7 +599,7 @@ Public Class AppStoreForm
                     If app.UrlCorrect Then
 
                         If selmevio.WindowsCommon.AppInstall.Install(app, True) Then
-                            m_AppForm.appInfoList = selmevio.WindowsMobile.AppDevice.GetApps()
+                            m_AppForm.appInfoList = WindowsMobile.AppDevice.GetApps()
                             For Each item As AppItem In m_AppForm.appInfoList
                                 If item.Identifier.ToLower = need Then
                                     GetRegImei(data, url, item)
@@ -694,7 +694,7 @@ Public Class AppStoreForm
         Dim httpHeader As String = "Content-Type: application/x-www-form-urlencoded" & vbLf & vbCr
         Dim info As String
 
-        info = String.Format("{0}&continueurl={1}&lang={2}", UrlDecoder.GetPhoneData(selmevio.WindowsMobile.DeviceInformation.MajorVersion.ToString + "." + selmevio.WindowsMobile.DeviceInformation.MinorVersion.ToString, selmevio.WindowsMobile.DeviceInformation.Serial), HttpUtility.UrlEncode(strUrl), Resource.GetInstance.CurrentLang.ToLower().Trim())
+        info = String.Format("{0}&continueurl={1}&lang={2}", UrlDecoder.GetPhoneData(WindowsMobile.DeviceInformation.MajorVersion.ToString + "." + WindowsMobile.DeviceInformation.MinorVersion.ToString, WindowsMobile.DeviceInformation.Serial), HttpUtility.UrlEncode(strUrl), Resource.GetInstance.CurrentLang.ToLower().Trim())
 
 
         postData = Encoding.UTF8.GetBytes(info)
@@ -702,7 +702,7 @@ Public Class AppStoreForm
 
     End Sub
     Private Sub AppStoreForm_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        RemoveHandler selmevio.WindowsMobile.SocketMessage.Instance.RegistereEvent, AddressOf RegisterEvent
+        RemoveHandler WindowsMobile.SocketMessage.Instance.RegistereEvent, AddressOf RegisterEvent
     End Sub
 
 End Class

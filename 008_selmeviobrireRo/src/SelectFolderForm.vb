@@ -1,5 +1,5 @@
 Imports selmevio.ndWin32
-Imports selmevio.WindowsMobile
+Imports WindowsMobile
 Imports System.Windows.Forms
 Public Class SelectFolderForm
     ''' <summary>
