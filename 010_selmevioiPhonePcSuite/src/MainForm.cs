@@ -592,7 +592,7 @@ namespace selmevio.iPhone.PcSuite
 			ResourceDll.ResourceCookie.InternetSetCookie("http://portal.example", ResourceDll.Account.CurrentImei, "");
 			ResourceDll.ResourceCookie.InternetSetCookie("http://portal.example", "6E9FCAD2-B544-4293-94A7-2988387C7D89", "");
 
-			List<ContactItem> all = ContactCache.Instance.Contacts;
+			SortedList<int, ContactItem> all = ContactCache.Instance.Contacts;
 
 			string param = "ppc";
 			if (DeviceInformation.Param == 0)

@@ -20,14 +20,14 @@ namespace WindowsComputer
         /// Created on first access to Instance and kept for the life of the process.
         /// </summary>
         private static CallerLocation instance = null;
-        private System.Data.SQLite.SQLiteConnection m_cnnDatabase;
-        private string strDBFile = ComputerFolder.Temp + @"\CallerLoc";
+        private Mono.Data.Sqlite.SqliteConnection m_cnnDatabase;
+        private string strDBFile = ComputerFolder.Temp + @"CallerLoc";
 
         private CallerLocation()
         {
             try
             {
-                string strTempFile1 = ComputerFolder.Temp + @"\CallerLoc.tmp"; //数据库文件
+                string strTempFile1 = ComputerFolder.Temp + @"CallerLoc.tmp"; //数据库文件
                 // The archive is unpacked only when the database file is absent, so an existing
                 // file in the temp folder is reused as is.
                 if (!File.Exists(strDBFile))
@@ -279,8 +279,9 @@ namespace WindowsComputer
                 // temp folder.
                 System.GC.SuppressFinalize(this);
             }
-            // 释放数据库。
-            if (m_cnnDatabase != null)
+            // 释放数据库。From the finalizer the connection is left to its own finalizer, which may
+            // have run already.
+            if (disposing && m_cnnDatabase != null)
             {
                 m_cnnDatabase.Close();
                 m_cnnDatabase.Dispose();
