@@ -79,9 +79,9 @@ Public Class Http
                     Dim BytesRead As Integer = resStream.Read(Buffer, 0, Buffer.Length)
                     Dim ProgressCurrentValue As Long
 
-                    ' When ContentLength is -1, the second clause is always false, so end of
-                    ' stream alone stops the loop.
-                    While BytesRead > 0 OrElse BytesProcessed < FileLength
+                    ' End of stream stops the loop, also when the server closes before
+                    ' ContentLength bytes.
+                    While BytesRead > 0
                         BytesProcessed = BytesRead + BytesProcessed
                         Application.DoEvents()
 
@@ -141,9 +141,9 @@ Public Class Http
             req.AllowAutoRedirect = True ' 自动跳转
             Dim res As HttpWebResponse = req.GetResponse()
             Dim FileLength As Int64 = res.ContentLength
-            If Not Prog Is Nothing Then
-                ' Lengths above Integer.MaxValue overflow here, and ProgressBar rejects a negative
-                ' Maximum. Either way the call returns False.
+            If Not Prog Is Nothing AndAlso FileLength >= 0 Then
+                ' Lengths above Integer.MaxValue overflow here, and the call returns False. With no
+                ' length (-1) the bar keeps its Maximum, where Value stops.
                 Prog.Maximum = CType(FileLength, Integer)
             End If
             FileName = Path.GetFileName(file)
@@ -152,13 +152,13 @@ Public Class Http
                     Dim BytesProcessed As Long = 0
                     Dim Buffer As Byte() = New Byte(1024) {}
                     Dim BytesRead As Integer = resStream.Read(Buffer, 0, Buffer.Length)
-                    ' Unlike the overload above, the first zero-byte read ends the loop.
+                    ' The first zero-byte read ends the loop.
                     While BytesRead > 0
                         BytesProcessed = BytesRead + BytesProcessed
                         Application.DoEvents()
                         fs.Write(Buffer, 0, BytesRead)
                         If Not Prog Is Nothing Then
-                            Prog.Value = CType(BytesProcessed, Integer)
+                            Prog.Value = CType(Math.Min(BytesProcessed, Prog.Maximum), Integer)
                         End If
                         Dim args As New DownLoadEventArgs(URL, file, FileName, FileLength, BytesProcessed)
                         RaiseEvent ProgressChanged(Me, args)

@@ -510,9 +510,9 @@ Public Class MainForm
 
                     Dim strLastUpgradeDate As String = IniClass.GetIniSectionKey("Upgrade", "LastUpgrade", m_IniFile)
 
-                    If strVersion >= GetVersion(GetMainApp, 3) AndAlso CLng("0" & LatestDate) > CLng("0" & strLastUpgradeDate) Then
+                    If CompareVersion(strVersion, GetVersion(GetMainApp, 3)) >= 0 AndAlso CLng("0" & LatestDate) > CLng("0" & strLastUpgradeDate) Then
                         blnForceUpgrade = True
-                    ElseIf strVersion < GetVersion(GetMainApp, 3) Then
+                    ElseIf CompareVersion(strVersion, GetVersion(GetMainApp, 3)) < 0 Then
                         blnForceUpgrade = False
                     End If
 
@@ -564,10 +564,10 @@ Public Class MainForm
                                             End If
                                         Next
                                     End If
-                                    If Not blnAllowUpgrade Then Continue For
+                                    If Not blnAllowUpgrade OrElse mblnClosing Then Continue For
 
                                     Dim Counts As Integer = 0
-                                    Do While Not Me.DownLoadPkg(section, blnNeedRegister) AndAlso Counts <= 10
+                                    Do While Not Me.DownLoadPkg(section, blnNeedRegister) AndAlso Counts <= 10 AndAlso Not mblnClosing
                                         Counts += 1
                                         Application.DoEvents()
                                     Loop
@@ -693,10 +693,25 @@ Public Class MainForm
         Dim str As String = ""
 
         If My.Computer.FileSystem.FileExists(file) Then
-            str = FileVersionInfo.GetVersionInfo(file).FileVersion
+            Dim fields() As String = FileVersionInfo.GetVersionInfo(file).FileVersion.Split(".")
+            str = String.Join(".", fields, 0, Math.Min(fieldcount, fields.Length))
         End If
 
         Return str
+    End Function
+
+    ''' <summary>
+    ''' Compares two versions field by field as numbers, over the fields both have.
+    ''' </summary>
+    Private Function CompareVersion(ByVal version1 As String, ByVal version2 As String) As Integer
+        Dim fields1() As String = version1.Split(".")
+        Dim fields2() As String = version2.Split(".")
+
+        For i As Integer = 0 To Math.Min(fields1.Length, fields2.Length) - 1
+            If Val(fields1(i)) <> Val(fields2(i)) Then Return Math.Sign(Val(fields1(i)) - Val(fields2(i)))
+        Next
+
+        Return 0
     End Function
 
     Private Function PingUrl(ByVal url As String) As Integer
@@ -752,7 +767,7 @@ Public Class MainForm
         Dim s As New ZipInputStream(File.OpenRead(zipfile))
         Dim entry As ZipEntry
         Dim baseFolder As String = Path.GetFullPath(If(String.IsNullOrEmpty(unzipTo), ".", unzipTo))
-        If Not baseFolder.EndsWith("\") Then baseFolder &= "\"
+        If Not baseFolder.EndsWith(Path.DirectorySeparatorChar) Then baseFolder &= Path.DirectorySeparatorChar
         While True
             entry = s.GetNextEntry()
             If Not entry Is Nothing Then
