@@ -4,6 +4,7 @@ using System.IO;
 using System.Windows.Forms;
 using selmevio.ndWin32;
 using WindowsMobile;
+using MobileSyncGuide;
 using System.Xml.Serialization;
 using System.Text;
 

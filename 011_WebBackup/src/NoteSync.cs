@@ -5,6 +5,7 @@ using System.IO;
 using System.Data;
 using System.Windows.Forms;
 using WindowsMobile;
+using MobileSyncGuide;
 
 namespace WebBackup
 {
@@ -79,7 +80,7 @@ namespace WebBackup
                         dtNoteInfo.Rows.Add(row);
 
                         SyncStatus.Step += 1;
-                        SyncStatus.Text = string.Format(selmevio.brataNo.Resource.GetInstance().GetString("MobileSyncGuide.Text.ExportNote"), SyncStatus.Step, SyncStatus.Total);
+                        SyncStatus.Text = string.Format(selmevio.ndWin32.Resource.GetInstance().GetString("MobileSyncGuide.Text.ExportNote"), SyncStatus.Step, SyncStatus.Total);
                         if (this.SyncProgress != null)
                         {
                             this.SyncProgress.Invoke(this, SyncStatus);
@@ -189,7 +190,7 @@ namespace WebBackup
                         task.Save();
 
                         SyncStatus.Step += 1;
-                        SyncStatus.Text = string.Format(selmevio.brataNo.Resource.GetInstance().GetString("MobileSyncGuide.Text.ImportNote"),SyncStatus.Step, SyncStatus.Total);
+                        SyncStatus.Text = string.Format(selmevio.ndWin32.Resource.GetInstance().GetString("MobileSyncGuide.Text.ImportNote"),SyncStatus.Step, SyncStatus.Total);
                         if (this.SyncProgress != null)
                         {
                             this.SyncProgress.Invoke(this, SyncStatus);

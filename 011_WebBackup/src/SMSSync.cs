@@ -5,6 +5,7 @@ using System.IO;
 using System.Data;
 using System.Windows.Forms;
 using WindowsMobile;
+using MobileSyncGuide;
 
 namespace WebBackup
 {
@@ -82,7 +83,7 @@ namespace WebBackup
                         }
 
                         SyncStatus.Step++;
-                        SyncStatus.Text = string.Format(selmevio.brataNo.Resource.GetInstance().GetString("MobileSyncGuide.Text.ExportSMS"), SyncStatus.Step, SyncStatus.Total);
+                        SyncStatus.Text = string.Format(selmevio.ndWin32.Resource.GetInstance().GetString("MobileSyncGuide.Text.ExportSMS"), SyncStatus.Step, SyncStatus.Total);
                         if (this.SyncProgress != null)
                         {
                             this.SyncProgress.Invoke(this, SyncStatus);
@@ -207,7 +208,7 @@ namespace WebBackup
                                 // Step grows by a whole batch; e.g. 60 messages reach 25 and 50
                                 // here, then 60 after the final send.
                                 SyncStatus.Step = SyncStatus.Step + iTotalStep;
-                                SyncStatus.Text = String.Format(selmevio.brataNo.Resource.GetInstance().GetString("MobileSyncGuide.Text.ImportSMS"), SyncStatus.Step, SyncStatus.Total);
+                                SyncStatus.Text = String.Format(selmevio.ndWin32.Resource.GetInstance().GetString("MobileSyncGuide.Text.ImportSMS"), SyncStatus.Step, SyncStatus.Total);
 
                                 if (this.SyncProgress != null)
                                 {
@@ -235,7 +236,7 @@ namespace WebBackup
                             SMS.Create_Send(ref smsFolderwriter);
 
                             SyncStatus.Step = SyncStatus.Step + iCount;
-                            SyncStatus.Text = String.Format(selmevio.brataNo.Resource.GetInstance().GetString("MobileSyncGuide.Text.ImportSMS"), SyncStatus.Step, SyncStatus.Total);
+                            SyncStatus.Text = String.Format(selmevio.ndWin32.Resource.GetInstance().GetString("MobileSyncGuide.Text.ImportSMS"), SyncStatus.Step, SyncStatus.Total);
 
                             if (this.SyncProgress != null)
                             {

@@ -8,6 +8,7 @@ using System.Windows.Forms;
 using selmevio.ndWin32;
 using PriviZo.Windows.Controls;
 using ND_Button = PriviZo.Windows.Controls.ndButton;
+using MobileSyncGuide;
 
 #endregion
 
@@ -309,6 +310,9 @@ namespace WebBackup {
 
         public WebRestoreForm(string folderPath) {
             InitializeComponent();
+            btn_minimize.Click += btnMinimize_Click;
+            btn_close.Click += btnClose_Click;
+            FormClosing += MobileImportForm_FormClosing;
             ndFolder = folderPath;
             // The size set here overrides the 1100x600 client size given in InitializeComponent.
             Size = new Size(800, 600);

@@ -1,0 +1,296 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using ICSharpCode.SharpZipLib.Zip;
+using Stubs.Web;
+using WebBackup;
+using WindowsMobile;
+using Xunit;
+
+namespace UnitTests
+{
+    /// <summary>
+    /// 011 (WebBackup): its sync classes against a fresh copy of the sample phone, and the web backup
+    /// and restore through the backup service on the web stand-in.
+    /// </summary>
+    public class WebBackupTests : IDisposable
+    {
+        private readonly string phone;
+        private readonly string tmp;
+
+        public WebBackupTests()
+        {
+            phone = SyncTests.NewPhone();
+            tmp = Path.Combine(Path.GetTempPath(), "webbackuptest-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(tmp);
+        }
+
+        public void Dispose()
+        {
+            Directory.Delete(phone, true);
+            Directory.Delete(tmp, true);
+        }
+
+        /// <summary>The lines of a phone store file but its record ids, sorted.</summary>
+        private static string[] Fields(string file)
+        {
+            return File.ReadAllLines(file).Where(l => l.Length > 0 && !l.StartsWith("id=")).OrderBy(l => l).ToArray();
+        }
+
+        [Fact]
+        public void MessagesGoBackToTheirFolders()
+        {
+            SMSSync sync = new SMSSync(Device.Instance, tmp);
+            Assert.True(sync.Export());
+            File.WriteAllText(Path.Combine(phone, "messages.txt"), string.Empty);
+            Assert.True(sync.Import());
+
+            List<SMSItem> items = new List<SMSItem>();
+            foreach (SMSFolderItem folder in new SMS().SMSFolderList)
+            {
+                items.AddRange(folder.SMSList);
+                folder.SubFolderList.ForEach(f => items.AddRange(f.SMSList));
+            }
+            SMSItem balance = items.Find(m => m.MessageBody == "Your balance is 23.50.");
+            Assert.Equal("10086", balance.SenderMailAddress);
+            Assert.Equal(SMSFolderMask.SMS_FOLDER_INBOX, balance.FolderInfos.Mask);
+            SMSItem sent = items.Find(m => m.MessageBody == "Yes, see you there.");
+            Assert.Equal(SMSFolderMask.SMS_FOLDER_SENT, sent.FolderInfos.Mask);
+            Assert.Contains(items, m => m.MessageBody.Contains("Please bring the drawings."));
+        }
+
+        [Fact]
+        public void TasksGoBackWithTheirDatesAndFlags()
+        {
+            List<Task> before = TaskCollection.GetInstantiated().GetAllTask();
+            NoteSync sync = new NoteSync(Device.Instance, tmp);
+            Assert.True(sync.Export());
+            File.WriteAllText(Path.Combine(phone, "tasks.txt"), string.Empty);
+            Assert.True(sync.Import());
+
+            List<Task> after = TaskCollection.GetInstantiated().GetAllTask();
+            Assert.Equal(before.Count, after.Count);
+            Task passport = after.Find(t => t.Subject == "Renew passport");
+            Assert.Equal("Photos and the old passport.", passport.Body);
+            Assert.Equal(new DateTime(2010, 3, 20), passport.DueDate);
+            Assert.Equal(new DateTime(2010, 3, 15, 9, 0, 0), passport.ReminderTime);
+            Assert.True(passport.ReminderSet);
+            Task plants = after.Find(t => t.Subject == "Water the plants");
+            Assert.True(plants.Complete);
+            Assert.True(plants.IsRecurring);
+        }
+
+        [Fact]
+        public void CallHistoryGoesBackToThePhone()
+        {
+            string log = Path.Combine(phone, "calllog.txt");
+            string[] before = Fields(log);
+            CallHistorySync sync = new CallHistorySync(Device.Instance, tmp);
+            Assert.True(sync.Export());
+            File.WriteAllText(log, string.Empty);
+            Assert.True(sync.Import());
+            Assert.Equal(before, Fields(log));
+        }
+
+        [Fact]
+        public void ACustomFolderIsRestoredFromItsPageFile()
+        {
+            string pictures = Path.Combine(phone, "files", "My Documents", "My Pictures");
+            byte[] beach = File.ReadAllBytes(Path.Combine(pictures, "Beach.png"));
+            string item = Path.Combine(tmp, "ItemCustom1");
+            Assert.True(new CustomSync(Device.Instance, item, @"\My Documents\My Pictures", true).Export());
+            Assert.True(File.Exists(Path.Combine(item, "PageFile.xml")));
+            Directory.Delete(pictures, true);
+
+            Assert.True(new CustomSync(Device.Instance, item).Import());
+            Assert.Equal(beach, File.ReadAllBytes(Path.Combine(pictures, "Beach.png")));
+        }
+
+        [Fact]
+        public void WebBackupUploadsThePhoneAndWebRestoreWritesItBack()
+        {
+            using (Service service = new Service(tmp))
+            using (DialogAnswerer answerer = new DialogAnswerer("secret"))
+            {
+                Directory.CreateDirectory(service.Account);
+                WebBackupForm backup = new WebBackupForm(false);
+                backup.Show();
+                Click(backup, "btnStart_Click");
+                Assert.Equal(new[] { "WebBackup.BackupSuccess" }, answerer.Messages(1));
+                string zip = Path.Combine(service.Account, "backup.zip");
+                using (ZipFile file = new ZipFile(zip))
+                {
+                    Assert.NotNull(file.GetEntry("ItemContact/Contact/Wang, Li.vcf"));
+                    Assert.NotNull(file.GetEntry("ItemCallHistory/callhistory.dat"));
+                    Assert.True(file.GetEntry("ItemSMS/sms.dat").IsCrypted);
+                }
+                Assert.True(backup.IsDisposed || !backup.Visible);
+
+                File.WriteAllText(Path.Combine(phone, "contacts.txt"), string.Empty);
+                File.WriteAllText(Path.Combine(phone, "calllog.txt"), string.Empty);
+                WebBackupForm restore = new WebBackupForm(true);
+                restore.Show();
+                Click(restore, "btnStart_Click");
+                Assert.Equal(new[] { "WebBackup.BackupSuccess", "InterOp.Success" }, answerer.Messages(2));
+                Assert.Contains(Contact.GetContact(), c => c.FileAs == "Wang, Li");
+                Assert.Contains("number=96106", File.ReadAllText(Path.Combine(phone, "calllog.txt")));
+                Assert.False(Directory.Exists(Path.Combine(Path.GetTempPath(), "WebRestore", DeviceInformation.Serial)));
+            }
+        }
+
+        [Fact]
+        public void APhoneWithoutAnAccountIsNotBackedUp()
+        {
+            using (Service service = new Service(tmp))
+            using (DialogAnswerer answerer = new DialogAnswerer("secret"))
+            {
+                WebBackupForm backup = new WebBackupForm(false);
+                backup.Show();
+                Click(backup, "btnStart_Click");
+                Assert.Equal(new[] { "WebBackup.CannotBackup" }, answerer.Messages(1));
+                Assert.False(Directory.Exists(service.Account));
+                backup.Close();
+
+                WebBackupForm restore = new WebBackupForm(true);
+                restore.Show();
+                Click(restore, "btnStart_Click");
+                Assert.Equal(new[] { "WebBackup.CannotBackup", "WebBackup.NoBackup" }, answerer.Messages(2));
+                restore.Close();
+            }
+        }
+
+        [Fact]
+        public void CheckBackupDataShowsTheFormWhenThePhoneHasNoBackupYet()
+        {
+            using (Service service = new Service(tmp))
+            {
+                WebBackupForm form = new WebBackupForm(false);
+                form.CheckBackupData();
+                Assert.False(Pump(() => form.Visible, 3));
+
+                Directory.CreateDirectory(service.Account);
+                form.CheckBackupData();
+                Assert.True(Pump(() => form.Visible, 20));
+                form.Close();
+            }
+        }
+
+        private static void Click(Form form, string handler)
+        {
+            form.GetType().GetMethod(handler, BindingFlags.Instance | BindingFlags.NonPublic).Invoke(form, new object[] { form, EventArgs.Empty });
+        }
+
+        private static bool Pump(Func<bool> done, int seconds)
+        {
+            DateTime end = DateTime.Now.AddSeconds(seconds);
+            while (!done() && DateTime.Now < end)
+            {
+                Application.DoEvents();
+                System.Threading.Thread.Sleep(20);
+            }
+            return done();
+        }
+
+        /// <summary>
+        /// The web stand-in with the backup service, the service URL pointed at it, and this phone's account folder.
+        /// </summary>
+        private sealed class Service : IDisposable
+        {
+            private readonly WebServer server;
+            private readonly string url;
+
+            public Service(string tmp)
+            {
+                server = new WebServer(Path.Combine(tmp, "web"));
+                BackupService.Register(server);
+                server.Start(0);
+                url = WebBackup.Properties.Settings.Default.WebBackup_WebReference_ResBackupService;
+                WebBackup.Properties.Settings.Default.WebBackup_WebReference_ResBackupService = "http://localhost:" + server.Port + BackupService.ServicePath;
+                Account = Path.Combine(BackupService.Store(server, "localhost"), DeviceInformation.Serial);
+            }
+
+            public string Account { get; private set; }
+
+            public void Dispose()
+            {
+                WebBackup.Properties.Settings.Default.WebBackup_WebReference_ResBackupService = url;
+                server.Stop();
+            }
+        }
+
+        /// <summary>
+        /// Answers the modal dialogs while a test runs the forms: types the password into PwdInputForm,
+        /// presses Next on WebRestoreForm, and closes message boxes, keeping the language keys of their texts.
+        /// </summary>
+        private sealed class DialogAnswerer : IDisposable
+        {
+            private readonly Timer timer = new Timer();
+            private readonly List<string> messages = new List<string>();
+            private readonly string password;
+
+            public DialogAnswerer(string password)
+            {
+                this.password = password;
+                timer.Interval = 100;
+                timer.Tick += Tick;
+                timer.Start();
+            }
+
+            public string[] Messages(int count)
+            {
+                Pump(() => messages.Count >= count, 5);
+                return messages.ToArray();
+            }
+
+            private void Tick(object sender, EventArgs e)
+            {
+                foreach (Form form in new List<Form>(Application.OpenForms.Cast<Form>()))
+                {
+                    if (!form.Visible)
+                        continue;
+                    if (form is PwdInputForm)
+                    {
+                        Field(form, "txtPassword").Text = password;
+                        Click(form, "btnOK_Click");
+                    }
+                    else if (form is WebRestoreForm && form.Tag == null)
+                    {
+                        form.Tag = "started";
+                        Form restore = form;
+                        form.BeginInvoke((MethodInvoker)(() => Click(restore, "btnNext_Click")));
+                    }
+                    else if (form.GetType().Name == "MessageBoxForm")
+                    {
+                        string text = (string)form.GetType().GetField("msgbox_text", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(form);
+                        messages.Add(Key(text));
+                        form.Close();
+                    }
+                }
+            }
+
+            private static Control Field(Form form, string name)
+            {
+                return (Control)form.GetType().GetField(name, BindingFlags.Instance | BindingFlags.NonPublic).GetValue(form);
+            }
+
+            private static string Key(string text)
+            {
+                foreach (string key in new[] { "WebBackup.CannotBackup", "WebBackup.NoBackup", "WebBackup.BackupFailed", "WebBackup.WrongPassword", "InterOp.Success", "InterOp.NoConnected", "WebBackup.NoService" })
+                {
+                    if (text == selmevio.ndWin32.Resource.GetInstance().GetString(key))
+                        return key;
+                }
+                string success = selmevio.ndWin32.Resource.GetInstance().GetString("WebBackup.BackupSuccess");
+                return text.StartsWith(success.Substring(0, success.IndexOf('{'))) ? "WebBackup.BackupSuccess" : text;
+            }
+
+            public void Dispose()
+            {
+                timer.Dispose();
+            }
+        }
+    }
+}
