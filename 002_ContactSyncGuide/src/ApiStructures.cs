@@ -41,4 +41,24 @@ namespace ContactSyncGuide
 		[MarshalAs(UnmanagedType.ByValArray, SizeConst = 0)]
 		private byte[] unknown;
 	}
+
+	/// <summary>
+	/// What MobileDevice passes to DeviceNotificationCallback: the device and whether it came or went.
+	/// </summary>
+	[StructLayout(LayoutKind.Sequential)]
+	internal struct AMDeviceNotificationCallbackInfo
+	{
+		public IntPtr dev_ptr;
+		public NotificationMessage msg;
+	}
+
+	/// <summary>
+	/// A device in recovery mode, as DeviceRestoreNotificationCallback receives it; treated only
+	/// as an opaque handle.
+	/// </summary>
+	[StructLayout(LayoutKind.Sequential)]
+	internal struct AMRecoveryDevice
+	{
+		private IntPtr handle;
+	}
 }

@@ -1,6 +1,8 @@
 namespace ContactSyncGuide
 {
     using ContactSyncGuide.Properties;
+    using MobileSyncGuide;
+    using PriviZo.Windows.Controls;
     using System;
     using System.ComponentModel;
     using System.Drawing;

@@ -1,6 +1,8 @@
 namespace ContactSyncGuide
 {
     using ContactSyncGuide.Properties;
+    using MobileSyncGuide;
+    using selmevio.ndWin32;
     using System;
     using System.Collections.Generic;
     using System.Data;
@@ -455,19 +457,19 @@ namespace ContactSyncGuide
                             switch (property.LabelKey)
                             {
                                 case "_$!<Home>!$_":
-                                    vCard.Addresses.Add(DeliveryAddressType_enum.Home, address.Zip, string.Empty, address.Street, address.City, address.State, address.CountryCode, address.Country);
+                                    vCard.Addresses.Add(DeliveryAddressType_enum.Home, string.Empty, string.Empty, address.Street, address.City, address.State, address.Zip, address.Country);
                                     break;
 
                                 case "_$!<Work>!$_":
-                                    vCard.Addresses.Add(DeliveryAddressType_enum.Work, address.Zip, string.Empty, address.Street, address.City, address.State, address.CountryCode, address.Country);
+                                    vCard.Addresses.Add(DeliveryAddressType_enum.Work, string.Empty, string.Empty, address.Street, address.City, address.State, address.Zip, address.Country);
                                     break;
 
                                 case "_$!<Main>!$_":
-                                    vCard.Addresses.Add(DeliveryAddressType_enum.Preferred, address.Zip, string.Empty, address.Street, address.City, address.State, address.CountryCode, address.Country);
+                                    vCard.Addresses.Add(DeliveryAddressType_enum.Preferred, string.Empty, string.Empty, address.Street, address.City, address.State, address.Zip, address.Country);
                                     break;
 
                                 default:
-                                    vCard.Addresses.Add(DeliveryAddressType_enum.NotSpecified, address.Zip, string.Empty, address.Street, address.City, address.State, address.CountryCode, address.Country);
+                                    vCard.Addresses.Add(DeliveryAddressType_enum.NotSpecified, string.Empty, string.Empty, address.Street, address.City, address.State, address.Zip, address.Country);
                                     break;
                             }
                         }
@@ -577,6 +579,12 @@ namespace ContactSyncGuide
 
         private void lvContactList_Resize(object sender, EventArgs e)
         {
+            // Font scaling in InitializeComponent resizes the list before InitControls adds the
+            // columns.
+            if (this.lvContactList.Columns["name"] == null)
+            {
+                return;
+            }
             int width = this.lvContactList.Width;
             // Each column gets a fifth of the width, with the name column 20 px narrower. For
             // example, a width of 400 gives 60 for the name and 80 for each number column.

@@ -1,16 +1,5 @@
 namespace ContactSyncGuide
 {
-    /// <summary>
-    /// Values are powers of two, so kinds can be combined as flags; zero means no kind was given.
-    /// </summary>
-    public enum EmailAddressType_enum:int
-    {
-        NotSpecified = 0,
-        Preferred = 1,
-        Internet = 2,
-        X400 = 4
-    }
-
     public enum ConnectNotificationMessage
     {
         /// <summary>
@@ -26,6 +15,16 @@ namespace ContactSyncGuide
         /// <summary>
         /// An undefined message. This value should be ignored.
         /// </summary>
+        Unknown
+    }
+
+    /// <summary>
+    /// The message of a MobileDevice notification (AMDeviceNotificationCallbackInfo.msg).
+    /// </summary>
+    public enum NotificationMessage
+    {
+        Connected = 1,
+        Disconnected,
         Unknown
     }
 
