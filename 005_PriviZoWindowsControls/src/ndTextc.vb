@@ -23,7 +23,8 @@ Public Class ndTextc : Inherits ndTextBase
         Disabled = 2
         NotReadOnly = Normal
         NoReadOnly = Normal
-        FullReadOnly = Disabled
+        ' 008's composer sets it on the box the message is typed in, which stays white, blue and enabled.
+        FullReadOnly = Normal
     End Enum
 
     Public Property ndReadOnly() As ndTextc.ReadOnlyType

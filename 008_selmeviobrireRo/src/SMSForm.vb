@@ -1230,7 +1230,7 @@ Public Class SMSForm
         obj = LoadClass(System.AppDomain.CurrentDomain.SetupInformation.ApplicationBase & "\UILibrary.dll", "DialForm", New Object() {})
 
         For Each frm As Windows.Forms.Form In Application.OpenForms
-            If frm.Name = obj.Name Then
+            If obj IsNot Nothing AndAlso frm.Name = obj.Name Then
                 obj = frm
                 obj.Activate()
                 obj.TelNumber = toStr
@@ -1281,7 +1281,7 @@ Public Class SMSForm
                 Dim arrNo As List(Of String) = frmSendSMS.GetNumberArray
                 For Each strNumber As String In arrNo
                     Dim strNewNum As String = WindowsMobile.SMS.GeneralNumber(strNumber)
-                    Dim strOldNum As String = WindowsMobile.SMS.GeneralNumber(Me.lvwList.SelectedItems(0).Text)
+                    Dim strOldNum As String = WindowsMobile.SMS.GeneralNumber(SmsData.MailAddress)
                     If strOldNum = strNewNum Then
                         frmSendSMS.Activate()
                         frmSendSMS.FlashWindow()
@@ -1545,7 +1545,7 @@ Public Class SMSForm
                         If item.RecipientList.Count > 1 Then
                             Dim recipient As WindowsMobile.SMSContact = New WindowsMobile.SMSContact
                             For Each recipient In item.RecipientList
-                                If phoneNumList.Contains(PriviZo.SDK.Utility.Common2.PhoneNumberFormat(item.MailAddress, True)) Then
+                                If phoneNumList.Contains(PriviZo.SDK.Utility.Common2.PhoneNumberFormat(recipient.Number, True)) Then
                                     AddListItem("", item)
                                     Exit For
                                 End If

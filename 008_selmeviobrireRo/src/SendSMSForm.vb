@@ -63,7 +63,7 @@ Public Class SendSMSForm
     End Sub
 
 
-    Public Sub Show(ByVal strTel As String, ByVal stContent As String)
+    Public Overloads Sub Show(ByVal strTel As String, ByVal stContent As String)
         AddNumber(strTel)
         ' Black keeps the passed content from being taken for the placeholder.
         txt_SMS.ForeColor = Color.Black

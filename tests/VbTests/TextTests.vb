@@ -22,7 +22,7 @@ Public Class TextTests
             Leave(box)
             Assert.Equal("ab", box.Text)
             Assert.Equal("ab", box.ndTextBind)
-            box.ndReadOnly = ndTextc.ReadOnlyType.FullReadOnly
+            box.ndReadOnly = ndTextc.ReadOnlyType.Disabled
             Assert.False(box.Enabled)
             box.ndReadOnly = ndTextc.ReadOnlyType.NotReadOnly
             Assert.True(box.Enabled)
