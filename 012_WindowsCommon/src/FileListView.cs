@@ -18,6 +18,7 @@ namespace WindowsCommon
     using WindowsCommon.Files;
     using WindowsComputer;
     using WindowsMobile;
+    using Process = System.Diagnostics.Process;
 
     /// <summary>
     /// 设备选择端视图
@@ -1148,7 +1149,7 @@ namespace WindowsCommon
 
                 value.Tag = item.FileFullPath.ToLower();
                 value.SubItems[typeindex].Text = TypeValue;
-                value.SubItems[timeindex].Text = item.LastWriteTime.ToString("yyyy-MM-dd HH:mm;ss");
+                value.SubItems[timeindex].Text = item.LastWriteTime.ToString("yyyy-MM-dd HH:mm:ss");
                 return value;
             }
 
@@ -1212,7 +1213,7 @@ namespace WindowsCommon
                 typevalue = System.IO.Path.GetExtension(item.FileName).TrimStart('.').ToUpper() + "文件";
 
             value2.SubItems[typeindex].Text = typevalue;
-            value2.SubItems[timeindex].Text = item.LastWriteTime.ToString("yyyy-MM-dd HH:mm;ss");
+            value2.SubItems[timeindex].Text = item.LastWriteTime.ToString("yyyy-MM-dd HH:mm:ss");
             return value2;
         }
 
@@ -1335,8 +1336,11 @@ namespace WindowsCommon
                 {
                     currentNode = nodeArray[0];
                     // The node's children are rebuilt below from the cache, which also drops the
-                    // "loading..." placeholder.
+                    // "loading..." placeholder. Removing a selected child moves the selection,
+                    // which must not load another folder.
+                    this.treeView.AfterSelect -= new System.Windows.Forms.TreeViewEventHandler(this.treeView_AfterSelect);
                     currentNode.Nodes.Clear();
+                    this.treeView.AfterSelect += new System.Windows.Forms.TreeViewEventHandler(this.treeView_AfterSelect);
                 }
             }
 
@@ -1928,8 +1932,8 @@ namespace WindowsCommon
                     }
                     catch
                     {
-                        // Files with no associated program open in Notepad.
-                        process = System.Diagnostics.Process.Start("notepad.exe", strFilePath);
+                        // Files with no associated program open in Notepad; the path is quoted, as it can hold spaces.
+                        process = System.Diagnostics.Process.Start("notepad.exe", "\"" + strFilePath + "\"");
                     }
 
                     //挂起等待退出

@@ -829,6 +829,8 @@ namespace WindowsCommon
 
             filehelper.CopyEvent -= new CopyHandler(file_CopyEvent);
             filehelper.CopyFinishEvent -= new CopyFinishHandler(file_CopyFinishEvent);
+            // Device is a shared instance too; a closed form must not be closed again.
+            Device.Instance.Disconnect -= new InactiveHandler(Instance_Disconnect);
 
             filehelper.CopyCancel = true;
 

@@ -1,7 +1,4 @@
-using ndTools;
 using Microsoft.Win32;
-using WMDevice;
-using ndWin32;
 
 namespace WindowsCommon
 {

@@ -47,6 +47,15 @@ namespace WindowsMobile
             w.Write(dword);
             Device.Instance.Command.Invoke(Function.CHECKINSTALL, w.Buffer);
         }
+
+        /// <summary>Uninstalls the program listed under appName; false when there is none.</summary>
+        public static bool UnInstall(string appName)
+        {
+            ByteWriter w = new ByteWriter();
+            w.Write(appName);
+            byte[] answer = Device.Instance.Command.Invoke(Function.UNINSTALLAPP, w.Buffer);
+            return answer != null && answer.Length >= 4 && new ByteReader(ref answer).ReadInt32() != 0;
+        }
     }
 
     /// <summary>A program installed on the phone, with what the store knows of it.</summary>

@@ -208,6 +208,8 @@ namespace WindowsMobile
         INSTALLAPP = 2,
         /// <summary>Answers a window of the phone's installer.</summary>
         CHECKINSTALL = 3,
+        /// <summary>Uninstalls a program by the name it is listed under.</summary>
+        UNINSTALLAPP = 7,
         /// <summary>The records of a store (contacts, tasks, apps ...), optionally where a field has a value.</summary>
         LIST = 4,
         /// <summary>Adds records to a store; answers their new ids.</summary>

@@ -21,6 +21,7 @@ namespace Stubs.Phone
             SmsSetFlags = 10, SmsDelete = 11, SmsMove = 12, SmsSend = 13, SmsCreate = 14,
             WindowShow = 20, WindowClose = 21, ProcessKill = 22, PowerOff = 30, PowerReboot = 31,
             FileNotify = 40;
+        const int UninstallApp = 7;
         // Packets: the numbers SocketMessage reads.
         const int MsgAgentConnect = 1, MsgSmsCreated = 2, MsgTapi = 3, MsgFileChange = 4,
             MsgInstallProgress = 5, MsgInstallSelect = 6, MsgInstallDelete = 7, MsgInstallClose = 8,
@@ -86,6 +87,7 @@ namespace Stubs.Phone
                     case ProcessKill: ChangeProcesses(function, r.Int32(), w); break;
                     case InstallApp: StartInstall(r, w); break;
                     case CheckInstall: AnswerInstall(r); break;
+                    case UninstallApp: RemoveApp(r.String(), w); break;
                     case PowerOff: poweredOff = true; break;
                     case PowerReboot: rebooting = true; break;
                     case FileNotify:
@@ -551,6 +553,28 @@ namespace Stubs.Phone
                     PostLater(MsgInstallClose, c);
                     break;
             }
+        }
+
+        /// <summary>
+        /// UNINSTALLAPP, as unload.exe does: the program listed under the name leaves apps.txt and
+        /// its install folder goes. Answers 1, or 0 when no program has that name.
+        /// </summary>
+        static void RemoveApp(string name, Wire w)
+        {
+            List<Dictionary<string, string>> apps = Load("apps");
+            Dictionary<string, string> app = apps.Find(a => string.Equals(Get(a, "Uninstall"), name, StringComparison.OrdinalIgnoreCase)
+                || string.Equals(Get(a, "AppName"), name, StringComparison.OrdinalIgnoreCase));
+            if (string.IsNullOrEmpty(name) || app == null)
+            {
+                w.Write(0);
+                return;
+            }
+            apps.Remove(app);
+            Save("apps", apps);
+            string dir = Local(Get(app, "InstallDir"));
+            if (Get(app, "InstallDir").Trim('\\').Length > 0 && Directory.Exists(dir))
+                Directory.Delete(dir, true);
+            w.Write(1);
         }
 
         /// <summary>The installer's windows reach the PC after the command's answer.</summary>

@@ -3,7 +3,6 @@ namespace WindowsCommon.Files
     using ICSharpCode.SharpZipLib.Zip;
     using Microsoft.VisualBasic;
     using selmevio.ndWin32;
-    using ResourceDll;
     using System;
     using System.Data;
     using System.Drawing;
@@ -130,14 +129,14 @@ namespace WindowsCommon.Files
             string str = string.Empty;
             try
             {
-                // Lower-casing the path lets the extension checks below match upper-case names.
-                // Windows paths ignore case, so the file still opens.
-                file = file.Trim().ToLower();
+                // The extension checks below match upper-case names too; the path keeps its case,
+                // which a case-sensitive file system needs to open the file.
+                file = file.Trim();
                 using (StreamReader reader = new StreamReader(file, ZipHelper.CheckEncoding(file)))
                 {
                     str = reader.ReadToEnd();
                 }
-                if (file.EndsWith(".htm") || file.EndsWith(".html"))
+                if (file.ToLower().EndsWith(".htm") || file.ToLower().EndsWith(".html"))
                 {
                     // The hidden browser is used only to turn markup into plain text, and it is
                     // never shown.
