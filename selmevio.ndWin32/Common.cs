@@ -2,6 +2,7 @@ using System;
 using System.Drawing;
 using System.IO;
 using System.Text;
+using System.Windows.Forms;
 
 namespace PriviZo.SDK.Utility
 {
@@ -77,6 +78,58 @@ namespace PriviZo.SDK.Utility
             catch
             {
                 return null;
+            }
+        }
+
+        /// <summary>
+        /// 文件大小：1023 为 "1023 bytes"，1536 为 "1.50 KB"，再往上为 MB、GB
+        /// </summary>
+        public static string FormatFileSize(long fileSize)
+        {
+            if (fileSize < 1024)
+            {
+                return string.Format("{0} bytes", fileSize);
+            }
+            string[] units = { "KB", "MB", "GB" };
+            double size = fileSize / 1024.0;
+            int i = 0;
+            while (size >= 1024 && i < units.Length - 1)
+            {
+                size /= 1024;
+                i++;
+            }
+            return string.Format("{0:F2} {1}", size, units[i]);
+        }
+
+        /// <summary>
+        /// 按一列排序列表；同一列再排一次就反过来，所以连排两次保持原来的顺序。isNumber 时按该列
+        /// 单元格 Tag 中的数（没有时为 -1）比较，否则按文字比较。
+        /// </summary>
+        public static void ListViewSort(int column, ListView lv, bool isNumber)
+        {
+            ListViewColumnSorter sorter = lv.ListViewItemSorter as ListViewColumnSorter;
+            SortOrder order = sorter != null && sorter.Column == column && sorter.Order == SortOrder.Ascending ? SortOrder.Descending : SortOrder.Ascending;
+            lv.ListViewItemSorter = new ListViewColumnSorter { Column = column, Order = order, IsNumber = isNumber };
+            lv.Sort();
+        }
+
+        private class ListViewColumnSorter : System.Collections.IComparer
+        {
+            public int Column;
+            public SortOrder Order;
+            public bool IsNumber;
+
+            public int Compare(object x, object y)
+            {
+                ListViewItem.ListViewSubItem a = Cell(x), b = Cell(y);
+                int result = IsNumber ? Convert.ToInt64(a.Tag ?? -1L).CompareTo(Convert.ToInt64(b.Tag ?? -1L)) : string.Compare(a.Text, b.Text, StringComparison.CurrentCulture);
+                return Order == SortOrder.Descending ? -result : result;
+            }
+
+            private ListViewItem.ListViewSubItem Cell(object item)
+            {
+                ListViewItem lvi = (ListViewItem)item;
+                return Column < lvi.SubItems.Count ? lvi.SubItems[Column] : new ListViewItem.ListViewSubItem();
             }
         }
     }

@@ -1,6 +1,6 @@
 Imports selmevio.ndWin32
 Imports WindowsMobile
-Imports selmevio.WindowsComputer
+Imports WindowsComputer
 Imports System.Web
 Imports System.Text
 Imports System.Xml
@@ -598,7 +598,7 @@ Public Class AppStoreForm
                     Dim app As New AppFileItem(downUrl)
                     If app.UrlCorrect Then
 
-                        If selmevio.WindowsCommon.AppInstall.Install(app, True) Then
+                        If WindowsCommon.AppInstall.Install(app, True) Then
                             m_AppForm.appInfoList = WindowsMobile.AppDevice.GetApps()
                             For Each item As AppItem In m_AppForm.appInfoList
                                 If item.Identifier.ToLower = need Then

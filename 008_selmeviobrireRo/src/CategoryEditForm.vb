@@ -4,7 +4,7 @@ Imports System.Runtime.InteropServices
 Imports selmevio.ndWin32
 Imports selmevio.ndTools
 Imports selmevio.ndUtility
-Imports selmevio.WindowsComputer
+Imports WindowsComputer
 
 Public Class CategoryEditForm
     Inherits GuiBaseForm

@@ -188,6 +188,36 @@ Partial Public Class CategoryManageForm
         End Try
     End Sub
 
+    ''' <summary>
+    ''' 新建分类：最多 20 个，不能重名；新分类加到两棵树和“软件分类”菜单中
+    ''' </summary>
+    Private Sub AddTreeNode()
+        If m_AppForm Is Nothing OrElse m_AppForm.m_httpDownloader Is Nothing OrElse m_AppForm.m_DownloadHistoryForm Is Nothing Then
+            Exit Sub
+        End If
+        If m_AppForm.m_DownloadHistoryForm.m_CategoryNum >= 20 Then
+            MessageBox.Show(MyResource.GetString("CategoryManage.Message.Over20"), MyResource.GetString("Common.Message.Info"), MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
+        End If
+        Dim categoryAddForm As New CategoryAddForm
+        If categoryAddForm.ShowDialog() <> DialogResult.OK Then
+            Exit Sub
+        End If
+        Dim strName As String = categoryAddForm.txtName.Text.Trim
+        If m_AppForm.m_httpDownloader.IsContainCategory(strName) Then
+            MessageBox.Show(String.Format(MyResource.GetString("CategoryManage.Message.CategoryExit"), strName), MyResource.GetString("Common.Message.Info"), MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Exit Sub
+        End If
+        Dim id As Integer = m_AppForm.m_httpDownloader.AddCategory(strName)
+        If id < 0 Then
+            Exit Sub
+        End If
+        m_AppForm.m_DownloadHistoryForm.tsmItem_Category.DropDownItems.Add(strName, Nothing, New EventHandler(AddressOf m_AppForm.m_DownloadHistoryForm.AddCategoryToDb))
+        m_AppForm.tvwList.Nodes("label_download").ChildNodes.Add(id.ToString, strName, 9)
+        tvwList.Nodes("label_category").ChildNodes.Add(id.ToString, strName, 9)
+        m_AppForm.m_DownloadHistoryForm.m_CategoryNum += 1
+    End Sub
+
     Private Sub EditTreeNode(Optional ByVal strName As String = "")
         Try
             Dim editNode As ndTreeNode = tvwList.SelectedNode

@@ -449,7 +449,7 @@ Public Class DownloadHistoryForm
                                 m_AppForm.tvwList.Nodes("label_download").ChildNodes.Add(categoryID.ToString, strName, 9)
                                 m_CategoryNum = m_CategoryNum + 1
                             End If
-                            Dim node As brireRo.ndNode = m_AppForm.tvwList.Nodes("label_download").ChildNodes(categoryID.ToString)
+                            Dim node As PriviZo.Windows.Controls.ndTreeNode = m_AppForm.tvwList.Nodes("label_download").ChildNodes(categoryID.ToString)
                             Dim tempDownloadCount As Integer = 0
                             Dim tempStr As String = node.Text
                             Dim strIndex As Integer = tempStr.IndexOf("(")
@@ -750,19 +750,19 @@ Public Class DownloadHistoryForm
                     LoadList(m_AppForm.m_DownloadHistoryForm.m_Filter)
                     ' The fixed node keys are left alone. Any other node is a user category, whose
                     ' Name is its ID and whose Text is "Name(n)".
-                    Select Case CType(m_AppForm.tvwList.SelectedNode, brireRo.ndNode).Name.ToLower
+                    Select Case CType(m_AppForm.tvwList.SelectedNode, PriviZo.Windows.Controls.ndTreeNode).Name.ToLower
                         Case "applist"
                         Case "store"
                         Case "installer"
                         Case "downloading"
                         Case "downloaded"
                         Case Else
-                            LoadList(m_AppForm.m_DownloadHistoryForm.m_Filter, CType(m_AppForm.tvwList.SelectedNode, brireRo.ndNode).Text.Trim, CType(m_AppForm.tvwList.SelectedNode, brireRo.ndNode).Name.Trim)
+                            LoadList(m_AppForm.m_DownloadHistoryForm.m_Filter, CType(m_AppForm.tvwList.SelectedNode, PriviZo.Windows.Controls.ndTreeNode).Text.Trim, CType(m_AppForm.tvwList.SelectedNode, PriviZo.Windows.Controls.ndTreeNode).Name.Trim)
                     End Select
                 End If
 
                 If blnNeedRestart Then
-                    If Not CType(m_AppForm.tvwList.SelectedNode, brireRo.ndNode).Name.ToLower.Equals("store") OrElse m_AppForm.m_AppStoreForm.wbWebSite.Url.ToString.Contains("softupdate") Then
+                    If Not CType(m_AppForm.tvwList.SelectedNode, PriviZo.Windows.Controls.ndTreeNode).Name.ToLower.Equals("store") OrElse m_AppForm.m_AppStoreForm.wbWebSite.Url.ToString.Contains("softupdate") Then
                         m_AppForm.m_AppStoreForm.PostInfomation(False)
                     End If
                 End If
@@ -809,14 +809,14 @@ Public Class DownloadHistoryForm
                     If Not (m_AppForm.tvwList Is Nothing) AndAlso Not (m_AppForm.tvwList.SelectedNode Is Nothing) Then
                         ' This follows the same two-step reload as after an install.
                         LoadList(m_AppForm.m_DownloadHistoryForm.m_Filter)
-                        Select Case CType(m_AppForm.tvwList.SelectedNode, brireRo.ndNode).Name.ToLower
+                        Select Case CType(m_AppForm.tvwList.SelectedNode, PriviZo.Windows.Controls.ndTreeNode).Name.ToLower
                             Case "applist"
                             Case "store"
                             Case "installer"
                             Case "downloading"
                             Case "downloaded"
                             Case Else
-                                LoadList(m_AppForm.m_DownloadHistoryForm.m_Filter, CType(m_AppForm.tvwList.SelectedNode, brireRo.ndNode).Text.Trim, CType(m_AppForm.tvwList.SelectedNode, brireRo.ndNode).Name.Trim)
+                                LoadList(m_AppForm.m_DownloadHistoryForm.m_Filter, CType(m_AppForm.tvwList.SelectedNode, PriviZo.Windows.Controls.ndTreeNode).Text.Trim, CType(m_AppForm.tvwList.SelectedNode, PriviZo.Windows.Controls.ndTreeNode).Name.Trim)
                         End Select
                     End If
                 End If
@@ -888,7 +888,7 @@ Public Class DownloadHistoryForm
         If Not (m_AppForm Is Nothing) AndAlso Not (m_AppForm.tvwList Is Nothing) AndAlso Not (m_AppForm.tvwList.SelectedNode Is Nothing) Then
             ' A reload happens only for the Downloaded node or a category node. The fixed app,
             ' store, installer and downloading nodes do nothing.
-            Select Case CType(m_AppForm.tvwList.SelectedNode, brireRo.ndNode).Name.ToLower.Trim
+            Select Case CType(m_AppForm.tvwList.SelectedNode, PriviZo.Windows.Controls.ndTreeNode).Name.ToLower.Trim
                 Case "applist"
                 Case "store"
                 Case "installer"
@@ -896,7 +896,7 @@ Public Class DownloadHistoryForm
                 Case "downloaded"
                     LoadList(m_Filter)
                 Case Else
-                    LoadList(m_Filter, CType(m_AppForm.tvwList.SelectedNode, brireRo.ndNode).Text.Trim, CType(m_AppForm.tvwList.SelectedNode, brireRo.ndNode).Name.Trim)
+                    LoadList(m_Filter, CType(m_AppForm.tvwList.SelectedNode, PriviZo.Windows.Controls.ndTreeNode).Text.Trim, CType(m_AppForm.tvwList.SelectedNode, PriviZo.Windows.Controls.ndTreeNode).Name.Trim)
             End Select
         End If
     End Sub
@@ -988,7 +988,7 @@ Public Class DownloadHistoryForm
         If Not m_AppForm Is Nothing Then
             ' The Downloaded node is recognised by its displayed text. There, removing from or
             ' deleting a category is disabled.
-            If CType(m_AppForm.tvwList.SelectedNode, brireRo.ndNode).Text.Trim = CType(m_AppForm.tvwList.Nodes("label_download").ChildNodes("downloaded"), brireRo.ndNode).Text.Trim Then
+            If CType(m_AppForm.tvwList.SelectedNode, PriviZo.Windows.Controls.ndTreeNode).Text.Trim = CType(m_AppForm.tvwList.Nodes("label_download").ChildNodes("downloaded"), PriviZo.Windows.Controls.ndTreeNode).Text.Trim Then
                 Me.tsmItem_DeleteSoftware.Enabled = False
                 Me.tsmItem_DeleteCategory.Enabled = False
             Else
@@ -1068,9 +1068,9 @@ Public Class DownloadHistoryForm
                     Exit For
                 End If
             Next
-            m_AppForm.tvwList.Nodes("label_download").ChildNodes.RemoveByKey(CType(m_AppForm.tvwList.SelectedNode, brireRo.ndNode).Name.Trim)
+            m_AppForm.tvwList.Nodes("label_download").ChildNodes.RemoveByKey(CType(m_AppForm.tvwList.SelectedNode, PriviZo.Windows.Controls.ndTreeNode).Name.Trim)
             ' After its node is removed, selection moves to the Downloaded node.
-            CType(m_AppForm.tvwList.Nodes("label_download").ChildNodes("downloaded"), brireRo.ndNode).Select()
+            CType(m_AppForm.tvwList.Nodes("label_download").ChildNodes("downloaded"), PriviZo.Windows.Controls.ndTreeNode).Select()
             ' The count never goes below zero.
             If m_CategoryNum > 0 Then
                 m_CategoryNum = m_CategoryNum - 1
