@@ -154,7 +154,7 @@ namespace selmevio.ndWin32
         /// The ImageAttributes overload is used because libgdiplus ignores the scaling of the plain
         /// source-rectangle overload.
         /// </summary>
-        internal static void DrawSplitImage(Graphics g, Image image, Rectangle bounds, int[] split)
+        public static void DrawSplitImage(Graphics g, Image image, Rectangle bounds, int[] split)
         {
             using (ImageAttributes attributes = new ImageAttributes())
             {

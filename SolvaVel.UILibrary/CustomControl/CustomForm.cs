@@ -68,36 +68,14 @@ namespace SolvaVel.UILibrary.CustomControl
         {
             if (m_SkinBackgroundImage != null)
             {
-                DrawSliced(e.Graphics, m_SkinBackgroundImage, this.ClientRectangle, m_SkinImageReserveRect);
+                Padding r = m_SkinImageReserveRect;
+                selmevio.ndWin32.ndGuiForm.DrawSplitImage(e.Graphics, m_SkinBackgroundImage, this.ClientRectangle, new[] { r.Left, r.Top, r.Right, r.Bottom });
             }
             if (m_IsDrawIcon && this.Icon != null)
             {
                 e.Graphics.DrawIcon(this.Icon, new Rectangle(m_TitleAreaRect.Left + 4, m_TitleAreaRect.Top + 4, 16, 16));
             }
             base.OnPaint(e);
-        }
-
-        /// <summary>
-        /// 九宫格绘制：四角原样，四边单向拉伸，中间双向拉伸。
-        /// </summary>
-        public static void DrawSliced(Graphics g, Image image, Rectangle dest, Padding reserve)
-        {
-            int[] xs = { dest.Left, dest.Left + reserve.Left, dest.Right - reserve.Right, dest.Right };
-            int[] ys = { dest.Top, dest.Top + reserve.Top, dest.Bottom - reserve.Bottom, dest.Bottom };
-            int[] sx = { 0, reserve.Left, image.Width - reserve.Right, image.Width };
-            int[] sy = { 0, reserve.Top, image.Height - reserve.Bottom, image.Height };
-            for (int i = 0; i < 3; i++)
-            {
-                for (int j = 0; j < 3; j++)
-                {
-                    Rectangle to = Rectangle.FromLTRB(xs[i], ys[j], xs[i + 1], ys[j + 1]);
-                    Rectangle from = Rectangle.FromLTRB(sx[i], sy[j], sx[i + 1], sy[j + 1]);
-                    if (to.Width > 0 && to.Height > 0 && from.Width > 0 && from.Height > 0)
-                    {
-                        g.DrawImage(image, to, from, GraphicsUnit.Pixel);
-                    }
-                }
-            }
         }
 
         protected override void OnMouseDown(MouseEventArgs e)
