@@ -7,9 +7,7 @@ using System.IO;
 using System.Text;
 using System.Windows.Forms;
 
-using selmevio.ndTools;
 using selmevio.ndWin32;
-using selmevio.ndWin32.Utility;
 
 using PriviZo.SDK;
 using PriviZo.SDK.NetServices;

@@ -10,13 +10,13 @@ using selmevio.ndWin32;
 using PriviZo.SDK.Utility;
 using PriviZo.SDK.NetServices;
 using WindowsMobile;
-using Conectivity;
 using WindowsCommon;
 
 using System.Net;
 using System.IO;
 
 using System.Windows.Forms;
+using Common = PriviZo.SDK.Utility.Common;
 
 namespace PriviZo.Functions.NetCommunity
 {

@@ -210,6 +210,7 @@ namespace Stubs.Web
         {
             WebServer server = new WebServer(args.Length > 0 ? args[0] : ".");
             BackupService.Register(server);
+            NetServicesHandler.Register(server);
             server.Start(args.Length > 1 ? int.Parse(args[1]) : 0);
             Console.WriteLine("Web stand-in on port " + server.Port);
             Thread.Sleep(Timeout.Infinite);
