@@ -106,6 +106,9 @@ namespace UnitTests
 
             static Ui()
             {
+                // Mono posts every WindowsFormsSynchronizationContext callback to one control made
+                // on the thread that first loads the class; keep that a test thread, which pumps.
+                System.Runtime.CompilerServices.RuntimeHelpers.RunClassConstructor(typeof(WindowsFormsSynchronizationContext).TypeHandle);
                 Thread thread = new Thread(() =>
                 {
                     foreach (Action body in Work.GetConsumingEnumerable())
