@@ -157,6 +157,13 @@ Public Class AppForm
 #End Region
 
 #Region "重写退出时的事件"
+    ' The phone's events stop reaching the window once it is closed.
+    Protected Overrides Sub OnFormClosed(ByVal e As FormClosedEventArgs)
+        RemoveHandler Device.Instance.Connected, AddressOf myPhone_Connect
+        RemoveHandler Device.Instance.Disconnect, AddressOf myPhone_Disconnect
+        MyBase.OnFormClosed(e)
+    End Sub
+
     Protected Overrides Sub BeforeFormClose(ByRef pblnCancelClose As Boolean)
         MyBase.BeforeFormClose(pblnCancelClose)
         '检查是否有下载任务未完成

@@ -195,6 +195,9 @@ namespace selmevio.iPhone.PcSuite
 
         protected override void OnFormClosed(FormClosedEventArgs e)
         {
+            // A closed window no longer takes the phone's events; Invoke on it would fail.
+            Device.Instance.Connected -= new WindowsMobile.ActiveHandler(myPhone_Connect);
+            Device.Instance.Disconnect -= new WindowsMobile.InactiveHandler(myPhone_Disconnect);
             base.OnFormClosed(e);
         }
         protected override void BeforeFormClose(ref bool pblnCancelClose)

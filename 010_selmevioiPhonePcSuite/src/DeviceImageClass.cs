@@ -1,6 +1,7 @@
 namespace selmevio.iPhone.PcSuite
 {
     using PriviZo.SDK.Utility;
+    using selmevio.ndWin32;
     using System;
     using System.Drawing;
     using System.IO;

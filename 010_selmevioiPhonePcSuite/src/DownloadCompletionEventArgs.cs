@@ -1,4 +1,3 @@
-using selmevio.iPhone.Ebook.Classes;
 using System;
 
 namespace selmevio.iPhone.PcSuite

@@ -84,7 +84,7 @@ namespace selmevio.iPhone.PcSuite
                 DownloadTask item = m_lst_tasks[i];
                 // Only Waiting tasks run, so a later worker that rescans the list skips tasks
                 // already handled.
-                if (item.DownloadState == DownloadState.Waiting)
+                if (item.DownloadState == DownloadStates.Waitting)
                 {
                     // Removing before adding keeps the forwarder attached exactly once per task.
                     item.m_downloadingEvent -= m_dlt_current_m_downloadingEvent;

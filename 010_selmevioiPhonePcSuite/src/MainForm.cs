@@ -25,6 +25,11 @@ using WebBackup;
 using WindowsComputer;
 using WindowsMobile;
 using System.Text;
+using Common = WindowsMobile.Common;
+using ndButton = PriviZo.Windows.Controls.ndButton;
+using Process = System.Diagnostics.Process;
+using Registry = Microsoft.Win32.Registry;
+using RegistryKey = Microsoft.Win32.RegistryKey;
 
 namespace selmevio.iPhone.PcSuite
 {
@@ -189,7 +194,7 @@ namespace selmevio.iPhone.PcSuite
 			
 			RunStateReport.BinReader.GetInstance().SetPath(temp_dir + "\\iConvert.plist");
 			RunStateReport.BinReader.GetInstance().Update();
-			selmevio.ResourceDll.ResourceCookie.InternetSetCookie("http://portal.example", "IMEI_WM", "");
+			ResourceDll.ResourceCookie.InternetSetCookie("http://portal.example", "IMEI_WM", "");
 			#endregion
 
 			#region 退出动画
@@ -817,7 +822,8 @@ namespace selmevio.iPhone.PcSuite
 		#region 图片处理
 		private Image GetParentImage(Rectangle rect, Image imgParent)
 		{
-			Bitmap bmp = new Bitmap(rect.Width, rect.Height, PixelFormat.Format24bppRgb);
+			// 32 位：libgdiplus 会把 24 位的背景图画在子控件的文字之上
+			Bitmap bmp = new Bitmap(rect.Width, rect.Height, PixelFormat.Format32bppArgb);
 			Graphics g = Graphics.FromImage(bmp);
 			g.Clear(Color.White);
 			g.InterpolationMode = InterpolationMode.HighQualityBicubic;
@@ -1996,8 +2002,8 @@ namespace selmevio.iPhone.PcSuite
 
 		private void Logout()
 		{
-			bool value = selmevio.ResourceDll.ResourceCookie.InternetSetCookie("http://portal.example", WindowsMobile.DeviceInformation.Serial, "");
-			selmevio.ResourceDll.ResourceCookie.InternetSetCookie("http://portal.example", "6E9FCAD2-B544-4293-94A7-2988387C7D89", "");
+			bool value = ResourceDll.ResourceCookie.InternetSetCookie("http://portal.example", WindowsMobile.DeviceInformation.Serial, "");
+			ResourceDll.ResourceCookie.InternetSetCookie("http://portal.example", "6E9FCAD2-B544-4293-94A7-2988387C7D89", "");
 			if (value)
 			{
 				this.isLogin = false;

@@ -30,7 +30,7 @@ namespace selmevio.iPhone.PcSuite
             this.btnCancelTheme = new PriviZo.Windows.Controls.ndButton();
             this.btnSetTheme = new PriviZo.Windows.Controls.ndButton();
             this.lblBrowse = new System.Windows.Forms.Label();
-            this.mobileShow = new NDPcSuite.UILibrary.Controls.ndMobileShow();
+            this.mobileShow = new SolvaVel.UILibrary.Controls.ndMobileShow();
             this.btn_exit = new PriviZo.Windows.Controls.ndButton();
             this.pnlRight = new PriviZo.Windows.Controls.ndPanel();
             this.pnlBrowser = new PriviZo.Windows.Controls.ndPanel();
@@ -38,8 +38,8 @@ namespace selmevio.iPhone.PcSuite
             this.prgSingle = new PriviZo.Windows.Controls.ndProgressBar();
             this.lbl_info = new System.Windows.Forms.Label();
             this.btnDownload = new PriviZo.Windows.Controls.ndButton();
-            this.tabMobilePaper = new NDPcSuite.UILibrary.CustomControl.NDTabImageButton();
-            this.tabNetWork = new NDPcSuite.UILibrary.CustomControl.NDTabImageButton();
+            this.tabMobilePaper = new SolvaVel.UILibrary.CustomControl.NDTabImageButton();
+            this.tabNetWork = new SolvaVel.UILibrary.CustomControl.NDTabImageButton();
             this.pnlToolbar = new PriviZo.Windows.Controls.ndPanel();
             ((System.ComponentModel.ISupportInitialize)(this.btn_close)).BeginInit();
             ((System.ComponentModel.ISupportInitialize)(this.btn_maximize)).BeginInit();
@@ -654,7 +654,7 @@ namespace selmevio.iPhone.PcSuite
         internal PriviZo.Windows.Controls.ndButton btnDelete;
         internal PriviZo.Windows.Controls.ndButton btnAdd;
         private PriviZo.Windows.Controls.ndButton btnDownload;
-        private NDPcSuite.UILibrary.Controls.ndMobileShow mobileShow;
+        private SolvaVel.UILibrary.Controls.ndMobileShow mobileShow;
         internal PriviZo.Windows.Controls.ndButton btnSetThemeS60;
         internal PriviZo.Windows.Controls.ndButton btnCancelTheme;
         private PriviZo.Windows.Controls.ndPanel pnlBrowser;
@@ -663,8 +663,8 @@ namespace selmevio.iPhone.PcSuite
         internal System.Windows.Forms.Label lbl_info;
         private System.Windows.Forms.Label lblBrowse;
         private PriviZo.Windows.Controls.ndPanel pnlRight;
-        private NDPcSuite.UILibrary.CustomControl.NDTabImageButton tabMobilePaper;
-        private NDPcSuite.UILibrary.CustomControl.NDTabImageButton tabNetWork;
+        private SolvaVel.UILibrary.CustomControl.NDTabImageButton tabMobilePaper;
+        private SolvaVel.UILibrary.CustomControl.NDTabImageButton tabNetWork;
         internal PriviZo.Windows.Controls.ndPanel pnlToolbar;
     }
 }

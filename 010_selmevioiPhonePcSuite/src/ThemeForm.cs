@@ -17,6 +17,7 @@ using selmevio.brireRo;
 using ResourceDll;
 using DeviceInformation = WindowsMobile.DeviceInformation;
 using Application = System.Windows.Forms.Application;
+using Process = System.Diagnostics.Process;
 
 namespace selmevio.iPhone.PcSuite
 {
@@ -29,7 +30,7 @@ namespace selmevio.iPhone.PcSuite
         private string currentSelectTheme = string.Empty;
         private string lastTheme = string.Empty;
         private FileHelper fileHelper = new FileHelper();
-        private NDPcSuite.UILibrary.Wallpaper.WallData wd = new NDPcSuite.UILibrary.Wallpaper.WallData();
+        private SolvaVel.UILibrary.Wallpaper.WallData wd = new SolvaVel.UILibrary.Wallpaper.WallData();
         private string currentThemeImagePath = string.Empty;
         /// <summary>
         /// 手机主题类型
@@ -329,6 +330,8 @@ namespace selmevio.iPhone.PcSuite
         }
         protected override void OnFormClosed(FormClosedEventArgs e)
         {
+            Device.Instance.Connected -= new WindowsMobile.ActiveHandler(Instance_Connected);
+            Device.Instance.Disconnect -= new WindowsMobile.InactiveHandler(Instance_Disconnect);
             base.OnFormClosed(e);
         }
         #region 加载手机端和平台端主题
@@ -799,7 +802,8 @@ namespace selmevio.iPhone.PcSuite
                 EnableControls();
 
                 System.Diagnostics.Process p = new System.Diagnostics.Process();
-                System.Diagnostics.ProcessStartInfo pInfo = new System.Diagnostics.ProcessStartInfo("explorer.exe", curPath);
+                //文件夹不带末尾的 \（Mono 把命令行末尾的 \ 当作未完成的转义，打不开）
+                System.Diagnostics.ProcessStartInfo pInfo = new System.Diagnostics.ProcessStartInfo("explorer.exe", curPath.TrimEnd('\\'));
                 p.StartInfo = pInfo;
                 p.Start();
             }
@@ -1080,7 +1084,8 @@ namespace selmevio.iPhone.PcSuite
                 string cmdline = string.Format("expand \"{0}\" -F:{1} \"{2}\"", swfName, dllName, thpath.TrimEnd('\\'));
                 string cmdline_xml = string.Format("expand \"{0}\" -F:{1} \"{2}\"", swfName, xmlName, thpath.TrimEnd('\\'));
                 string cmdOut = "";
-                Run(@"C:\Windows\System32\expand.exe", cmdline, out cmdOut);
+                //expand.exe 按名称启动：Windows 在 System32 中找到它，别处在 PATH 中找
+                Run("expand.exe", cmdline, out cmdOut);
                 if (string.IsNullOrEmpty(cmdOut))
                 {
                     if (File.Exists(imgPath))
@@ -1091,7 +1096,7 @@ namespace selmevio.iPhone.PcSuite
                     }
                     else
                     {
-                        Run(@"C:\Windows\System32\expand.exe", cmdline_xml, out cmdOut);
+                        Run("expand.exe", cmdline_xml, out cmdOut);
                         if (string.IsNullOrEmpty(cmdOut))
                         {
                             if (File.Exists(xmlPath))
@@ -1107,7 +1112,7 @@ namespace selmevio.iPhone.PcSuite
                                 {
                                     string cmdline_thumpath = string.Format("expand \"{0}\" -F:{1} \"{2}\"", swfName, srcPath, thpath.TrimEnd('\\'));
 
-                                    Run(@"C:\Windows\System32\expand.exe", cmdline_thumpath, out cmdOut);
+                                    Run("expand.exe", cmdline_thumpath, out cmdOut);
                                     if (string.IsNullOrEmpty(cmdOut))
                                     {
                                         if (File.Exists(thpath + srcPath))

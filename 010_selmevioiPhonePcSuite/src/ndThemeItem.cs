@@ -2,6 +2,7 @@ using System;
 using System.Drawing;
 using System.Windows.Forms;
 using selmevio.ndWin32;
+using PriviZo.SDK.Utility;
 
 namespace selmevio.iPhone.PcSuite
 {
@@ -317,9 +318,9 @@ namespace selmevio.iPhone.PcSuite
 
         private void txtLable_LostFocus(object sender, System.EventArgs e)
         {
-            // Text that is empty or only whitespace, or equal to the current caption, leaves the
-            // name as it is and raises no event.
-            if (txtLable.Text.Trim() != string.Empty && txtLable.Text.Trim() != lblLabel.Text.Trim())
+            // Text that is empty or only whitespace, or equal to the current caption once its
+            // file-name characters are replaced, leaves the name as it is and raises no event.
+            if (txtLable.Text.Trim() != string.Empty && CheckPath(txtLable.Text.Trim()) != lblLabel.Text.Trim())
             {
                 string oldName = this.themeName;
                 // The new name has file-name characters replaced before it is stored and reported.

@@ -584,9 +584,12 @@ namespace WebBackup {
         }
 
         /// <summary>
-        /// Also removes the whole backup folder on closing, ignoring any delete error.
+        /// Also removes the whole backup folder on closing, ignoring any delete error, and stops
+        /// taking the phone's events, which would otherwise reach the closed window.
         /// </summary>
         private void MobileImportForm_FormClosing(object sender, FormClosingEventArgs e) {
+            ndMobile.Connected -= Mobile_Connected;
+            ndMobile.Disconnect -= Mobile_DisConnected;
             try {
                 if (Directory.Exists(ndFolder)) {
                     Directory.Delete(ndFolder, true);

@@ -5,8 +5,8 @@ using System.Globalization;
 namespace WindowsMobile
 {
     /// <summary>
-    /// The agent's stores of records (name/value texts): contacts, tasks, apps, reader history,
-    /// processes, windows, SMS folders and messages, and the device's own information.
+    /// The agent's stores of records (name/value texts): contacts, tasks, appointments, apps,
+    /// reader history, processes, windows, SMS folders and messages, and the device's own information.
     /// </summary>
     internal static class AgentStore
     {

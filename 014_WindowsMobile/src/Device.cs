@@ -228,6 +228,10 @@ namespace WindowsMobile
         POWER_OFF = 30,
         POWER_REBOOT = 31,
         /// <summary>Turns the reports of file changes on the phone on or off.</summary>
-        FILE_NOTIFY = 40
+        FILE_NOTIFY = 40,
+        /// <summary>A picture of the phone's screen (as bytes of an image file).</summary>
+        SCREEN_CAPTURE = 50,
+        /// <summary>Dials the number (text); answers the call's TAPI handle (Int32).</summary>
+        DIAL = 60
     }
 }

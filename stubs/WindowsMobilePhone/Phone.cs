@@ -10,11 +10,12 @@
 //                   MajorVersion, MinorVersion, CXScreen, CYScreen, CYMenu, CYShell, Line (1 the
 //                   radio is on), Subscriber (own number), StoreSize and CardSize (KB), Card.
 //   registry.txt    the registry: [HKEY_...\key] sections of name=value lines (dword:N numbers).
-//   contacts.txt, smsfolders.txt, messages.txt, tasks.txt, calllog.txt, apps.txt, reader.txt,
-//   processes.txt, windows.txt
+//   contacts.txt, smsfolders.txt, messages.txt, tasks.txt, appointments.txt, calllog.txt,
+//   apps.txt, reader.txt, processes.txt, windows.txt
 //                   the stores the agent reads and writes: records of name=value lines with a
 //                   blank line between records; a line starting with a space continues the value
 //                   above on a new line.
+//   screen.png      what the phone's screen shows, which the agent captures.
 // What the program changes on the phone is written back to these files, so point PCSUITE_PHONE
 // at a copy of sample\ (the sample phone). The agent's commands and packets work once the PC has
 // started it (Phone.StartAgent, which Agent.Check calls).
@@ -26,6 +27,7 @@
 //   event=sms from=N body=T       a message arrives in the Inbox   Phone.ReceiveSms(N, T)
 //   event=call number=N           an incoming call (TAPI)          Phone.Call(N)
 //   event=hangup                  the call ends (kept in calllog)  Phone.HangUp()
+//                                 (an incoming call, or one the PC dialled with DIAL)
 //   event=register id=N text=T    AutoRegister.exe's result        Phone.RegisterResult(N, T)
 // Changes under files\ are reported (create, mkdir, update, delete, rmdir; a rename shows as
 // delete and create) while the PC has asked for file notifications. Install prompts follow an

@@ -20,7 +20,7 @@ namespace Stubs.Phone
         const int RunAgent = 1, InstallApp = 2, CheckInstall = 3, List = 4, Add = 5, Update = 6,
             SmsSetFlags = 10, SmsDelete = 11, SmsMove = 12, SmsSend = 13, SmsCreate = 14,
             WindowShow = 20, WindowClose = 21, ProcessKill = 22, PowerOff = 30, PowerReboot = 31,
-            FileNotify = 40;
+            FileNotify = 40, ScreenCapture = 50, Dial = 60;
         const int UninstallApp = 7;
         // Packets: the numbers SocketMessage reads.
         const int MsgAgentConnect = 1, MsgSmsCreated = 2, MsgTapi = 3, MsgFileChange = 4,
@@ -33,14 +33,15 @@ namespace Stubs.Phone
         // The control IDs of the phone installer's buttons.
         const int IdOk = 1, IdYes = 6, IdNo = 7, IdInstall = 15626, IdInstallCancel = 15627, IdRadio1 = 15650;
 
-        static readonly string[] stores = { "contacts", "smsfolders", "messages", "tasks", "calllog",
-            "apps", "reader", "processes", "windows", "device" };
+        static readonly string[] stores = { "contacts", "smsfolders", "messages", "tasks", "appointments",
+            "calllog", "apps", "reader", "processes", "windows", "device" };
         static bool agentRunning, notifyOn;
         static Dictionary<string, FileEntry> snapshot;
         static Dictionary<string, string> install;
         static int installChoice, callHandle;
         static string callNumber;
         static DateTime callStart;
+        static bool callOutgoing;
 
         /// <summary>Starts the agent; it connects back and says who the phone is.</summary>
         public static bool StartAgent()
@@ -94,6 +95,8 @@ namespace Stubs.Phone
                         notifyOn = r.Bool();
                         snapshot = notifyOn ? Snapshot() : null;
                         break;
+                    case ScreenCapture: w.Write(ScreenPicture()); break;
+                    case Dial: w.Write(DialNumber(r.String())); break;
                     default: return null;
                 }
             }
@@ -157,6 +160,13 @@ namespace Stubs.Phone
             return list.Count > 0 ? list[0] : NewRecord();
         }
         #endregion
+
+        /// <summary>The phone's screen: the picture in screen.png, or no bytes without one.</summary>
+        static byte[] ScreenPicture()
+        {
+            string file = Path.Combine(Root, "screen.png");
+            return File.Exists(file) ? File.ReadAllBytes(file) : new byte[0];
+        }
 
         #region Messages
         static void ChangeMessages(int function, WireReader r, Wire w)
@@ -343,8 +353,20 @@ namespace Stubs.Phone
             callHandle++;
             callNumber = number;
             callStart = DateTime.Now;
+            callOutgoing = false;
             PostTapi(2, 0x100, number);
             PostTapi(1, 0x8000, number);
+        }
+
+        /// <summary>DIAL: the phone calls the number; TAPI reports the call state. Answers the call's handle.</summary>
+        static int DialNumber(string number)
+        {
+            callHandle++;
+            callNumber = number;
+            callStart = DateTime.Now;
+            callOutgoing = true;
+            PostTapi(2, 0x100, number);
+            return callHandle;
         }
 
         /// <summary>The call ends; it is kept in the call log.</summary>
@@ -359,7 +381,7 @@ namespace Stubs.Phone
                 c["id"] = NextId(log, "id").ToString();
                 c["number"] = callNumber;
                 c["name"] = ContactName(callNumber);
-                c["type"] = "incoming";
+                c["type"] = callOutgoing ? "outgoing" : "incoming";
                 c["time"] = callStart.ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture);
                 c["seconds"] = ((int)(DateTime.Now - callStart).TotalSeconds).ToString();
                 log.Add(c);

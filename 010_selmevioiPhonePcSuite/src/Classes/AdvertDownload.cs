@@ -1,7 +1,5 @@
 using System.ComponentModel;
 using System.Net;
-using selmevio.iPhone.Ebook;
-using selmevio.iPhone.Ebook.Classes;
 using System.Windows.Forms;
 using System.Net.NetworkInformation;
 

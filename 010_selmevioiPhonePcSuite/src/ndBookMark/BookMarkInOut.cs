@@ -384,7 +384,22 @@ namespace selmevio.iPhone.PcSuite.ndBookMark
         private int leafNodeFileIndex = 3;
 
         private FileHelper fileHelper = new FileHelper();
-        private string favoritesFolder = Environment.GetFolderPath(Environment.SpecialFolder.Favorites);
+        private string favoritesFolder = FavoritesFolder();
+
+        /// <summary>
+        /// The PC's favourites folder. Mono has none: there it is the folder PCSUITE_FAVORITES names,
+        /// else Favorites in the home folder, where Windows keeps it.
+        /// </summary>
+        private static string FavoritesFolder()
+        {
+            string folder = Environment.GetFolderPath(Environment.SpecialFolder.Favorites);
+            if (folder == string.Empty)
+            {
+                folder = Environment.GetEnvironmentVariable("PCSUITE_FAVORITES") ?? Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "Favorites");
+                Directory.CreateDirectory(folder);
+            }
+            return folder;
+        }
 
         #endregion
 
@@ -407,7 +422,8 @@ namespace selmevio.iPhone.PcSuite.ndBookMark
         protected override void InitControls()
         {
             base.InitControls();
-            btnOK.Location = new Point(432, 464);
+            // Beside Exit as the designer puts it (432 = 511 - 79), also where the form was scaled.
+            btnOK.Location = new Point(btn_exit.Left - 79, btn_exit.Top);
             tvFolder.Nodes.Clear();
             tvFolder.CheckBoxes = true;
             // Batches node insertion so the tree repaints once.

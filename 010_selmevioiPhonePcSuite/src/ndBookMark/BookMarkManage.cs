@@ -307,6 +307,11 @@ namespace selmevio.iPhone.PcSuite.ndBookMark
                     // bookNode.FilePath must already hold the new path; only its last segment is
                     // used as the new name.
                     result = RenameFolder(oldFileOrDirPath, bookNode.FilePath);
+                    if (result)
+                    {
+                        // The folder's bookmarks and subfolders now lie under the new path.
+                        RebindFilePath(bookNode.WebBookmarkUUID, bookNode.FilePath);
+                    }
                 }
                 else
                 {

@@ -8,6 +8,7 @@ namespace selmevio.iPhone.PcSuite.ndBookMark {
 	public enum WebBookmarkType {
 		WebBookmarkTypeList,
 		WebBookmarkTypeLeaf,
+		WebBookmarkTypeFolder = WebBookmarkTypeList,
 	}
 }
 #pragma warning restore 1591

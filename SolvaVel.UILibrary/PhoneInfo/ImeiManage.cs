@@ -4,7 +4,7 @@ using System.Net;
 using System.Threading;
 using WindowsComputer;
 
-namespace SolvaVel.UILibrary.Classes
+namespace SolvaVel.UILibrary.PhoneInfo
 {
     /// <summary>
     /// 手机型号和照片

@@ -1,0 +1,31 @@
+#!/bin/sh
+# Starts the main program (010, "iPhone PC Suite.exe") against the phone, web and FTP stand-ins.
+# Not part of the product. Copies the sample phone (stubs/WindowsMobilePhone/sample) and the web
+# stand-in's files (stubs/web) to a scratch folder, serves them on port 8614 (hard-coded hosts
+# through http_proxy, the [NetServices] addresses in the program's Settings.ini directly), starts
+# the FTP stand-in on port 8621 and runs the program with the phone connected. MONO_PATH lets the
+# updater that the program starts by a path with a \ find its assemblies.
+# From the repo root, with a display: sh stubs/run-pcsuite.sh
+set -e
+cd "$(dirname "$0")/.."
+repo=$(pwd)
+dotnet build -nologo -v q 010_selmevioiPhonePcSuite/src/selmevioiPhonePcSuite.csproj
+dotnet build -nologo -v q stubs/WebServer/WebServer.csproj
+dotnet build -nologo -v q stubs/FtpServer/FtpServer.csproj
+run=${TMPDIR:-/tmp}/pcsuite
+rm -rf "$run"
+mkdir -p "$run/ftp"
+cp -r stubs/WindowsMobilePhone/sample "$run/phone"
+cp -r stubs/web "$run/web"
+app=$repo/010_selmevioiPhonePcSuite/src/bin/Debug/net48
+ini=$app/Settings.ini
+touch "$ini"
+grep -q '^\[NetServices\]' "$ini" || printf '[NetServices]\r\nBaseUrl=http://127.0.0.1:8614/\r\nFtpServer=127.0.0.1:8621\r\nFtpName=photo\r\nFtpPws=photo\r\n' >> "$ini"
+mono stubs/WebServer/bin/Debug/net48/WebServer.exe "$run/web" 8614 &
+web=$!
+mono stubs/FtpServer/bin/Debug/net48/FtpServer.exe "$run/ftp" 8621 photo photo &
+ftp=$!
+trap 'kill $web $ftp' EXIT
+sleep 1
+cd "$app"
+MONO_PATH="$app" PCSUITE_PHONE=$run/phone http_proxy=http://127.0.0.1:8614 PATH="$repo/stubs/notepad:$repo/stubs/expand:$repo/stubs/explorer:$PATH" MONO_IOMAP=all mono "iPhone PC Suite.exe" "$@"

@@ -1,0 +1,199 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using selmevio.iPhone.PcSuite;
+using selmevio.ndWin32;
+using SolvaVel.UILibrary.CustomControl;
+using SolvaVel.UILibrary.UIForm;
+using WebBackup;
+using WindowsComputer;
+using WindowsMobile;
+using Xunit;
+
+namespace UnitTests
+{
+    /// <summary>
+    /// 010's main window against a fresh copy of the sample phone: its tabs and cards, the dispatch
+    /// of each function to its form, the menus, and the phone's messages and calls.
+    /// </summary>
+    public class PcSuiteMainTests : IDisposable
+    {
+        private readonly string phone;
+        private readonly MainForm main;
+        private readonly List<string> messages = new List<string>();
+        private readonly Timer answerer = new Timer { Interval = 100 };
+
+        public PcSuiteMainTests()
+        {
+            phone = SyncTests.NewPhone();
+            main = new MainForm(new string[0]);
+            main.Show();
+            answerer.Tick += delegate
+            {
+                foreach (Form form in new ArrayList(Application.OpenForms))
+                {
+                    if (form.GetType().Name == "MessageBoxForm" && form.Visible)
+                    {
+                        messages.Add((string)Field(form, "msgbox_text"));
+                        form.DialogResult = DialogResult.No;
+                    }
+                    else if (form is BackupAndRestoreForm && form.Visible)
+                    {
+                        form.DialogResult = DialogResult.Cancel;
+                    }
+                }
+            };
+            answerer.Start();
+        }
+
+        public void Dispose()
+        {
+            answerer.Dispose();
+            // The window's handlers of the phone's events go with it.
+            SocketMessage.Instance.AgentConnect -= (SocketMessage.AgentConnectDelegate)Delegate.CreateDelegate(typeof(SocketMessage.AgentConnectDelegate), main, "Instance_AgentConnect");
+            SocketMessage.Instance.SmsCreated -= (EventHandler)Delegate.CreateDelegate(typeof(EventHandler), main, "Instance_SmsCreated");
+            SocketMessage.Instance.TapiEvent -= (SocketMessage.TapiDelegate)Delegate.CreateDelegate(typeof(SocketMessage.TapiDelegate), main, "Instance_TapiEvent");
+            Device.Instance.Connected -= (ActiveHandler)Delegate.CreateDelegate(typeof(ActiveHandler), main, "Instance_Connected");
+            Device.Instance.Disconnect -= (InactiveHandler)Delegate.CreateDelegate(typeof(InactiveHandler), main, "Instance_Disconnect");
+            foreach (Form form in new ArrayList(Application.OpenForms))
+            {
+                form.Close();
+                form.Dispose();
+            }
+            Application.DoEvents();
+            Stubs.Phone.Phone.Plug(true);
+            Directory.Delete(phone, true);
+        }
+
+        private static object Field(object target, string name)
+        {
+            return target.GetType().GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(target);
+        }
+
+        private static bool Pump(Func<bool> done, int seconds)
+        {
+            DateTime end = DateTime.Now.AddSeconds(seconds);
+            while (!done() && DateTime.Now < end)
+            {
+                Application.DoEvents();
+                System.Threading.Thread.Sleep(20);
+            }
+            return done();
+        }
+
+        private static void Click(Control control)
+        {
+            typeof(Control).GetMethod("OnClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(control, new object[] { EventArgs.Empty });
+            Application.DoEvents();
+        }
+
+        private void PhoneEvent(string name, string lines)
+        {
+            Directory.CreateDirectory(Path.Combine(phone, "events"));
+            File.WriteAllText(Path.Combine(phone, "events", name + ".txt"), lines);
+        }
+
+        /// <summary>Checks a category tab and answers its cards by their tags.</summary>
+        private Dictionary<string, DescribeButton> ShowTab(string tab)
+        {
+            NDTabImageButton button = (NDTabImageButton)Field(main, tab);
+            button.Checked = true;
+            Application.DoEvents();
+            return Enumerable.Range(1, 10).Select(i => (DescribeButton)Field(main, "tbtnButton" + i))
+                .Where(b => b.Visible).ToDictionary(b => b.Tag.ToString());
+        }
+
+        [Fact]
+        public void EachCardOpensItsFunctionsForm()
+        {
+            Dictionary<string, string[]> expected = new Dictionary<string, string[]>
+            {
+                { "btnMaterial", new[] { "contact:ContactForm", "sms:SMSForm", "calendar:WmAppointmentForm", "task:WmNote", "finder:FileForm", "createsms:SendSMSForm", "call:DialForm", "callhistory:CallLogForm" } },
+                { "btnAmuse", new[] { "photo:PhotoForm", "wall:Wallpaper", "theme:ThemeForm", "ringtone:RingsForm", "books:BookForm", "screen:Screensnap", "bookmark:BookMarkForm", "rss:RssForm" } },
+                { "btnSoftwareApp", new[] { "application:AppForm", "process:ProcessForm", "systeminfo:SystemInfoForm", "regedit:RegeditForm", "onekeytransfer:OneKeyForm", "location:SearchLocation", "poweroff:ShutdownForm" } },
+                { "btnSystemTool", new[] { "option:OptionForm", "checkpcsuite:UServerForm", "about:AboutForm" } },
+            };
+            Assert.True(Device.Instance.IsConnected && Agent.IsCorrect);
+            foreach (KeyValuePair<string, string[]> tab in expected)
+            {
+                Dictionary<string, DescribeButton> cards = ShowTab(tab.Key);
+                Assert.Equal(((NDTabImageButton)Field(main, tab.Key)).TitleText, ((Label)Field(main, "labelTitle")).Text);
+                foreach (string pair in tab.Value)
+                {
+                    string tag = pair.Split(':')[0], form = pair.Split(':')[1];
+                    DescribeButton card = cards.First(c => c.Key.ToLower() == tag).Value;
+                    Click(card);
+                    Form opened = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.GetType().Name == form);
+                    Assert.True(opened != null, tag + " opened no " + form);
+                    opened.Close();
+                    opened.Dispose();
+                }
+            }
+            // The chooser of backup and restore opens modally; cancelled, nothing follows.
+            Click(ShowTab("btnSoftwareApp").First(c => c.Key.ToLower() == "backuprestore").Value);
+            Assert.DoesNotContain(Application.OpenForms.Cast<Form>(), f => f is OneClickBackup);
+            Assert.Empty(messages);
+        }
+
+        [Fact]
+        public void WithoutThePhoneAFunctionSaysSoAndAnUnknownOneHasNoPage()
+        {
+            DescribeButton contact = ShowTab("btnMaterial")["contact"];
+            DescribeButton hidden = (DescribeButton)Field(main, "tbtnButton10");
+            hidden.Tag = "webBackup";
+            Click(hidden);
+            Assert.Equal(MyPCSuite.MyResource.GetString("Main.NoPage"), messages.Single());
+
+            Stubs.Phone.Phone.Plug(false);
+            Assert.True(Pump(() => !Device.Instance.IsConnected, 5));
+            Click(contact);
+            Assert.Equal(MyPCSuite.MyResource.GetString("Main.DisConnect"), messages.Last());
+            Assert.DoesNotContain(Application.OpenForms.Cast<Form>(), f => f is ContactForm);
+            // The location search needs no phone.
+            Click(ShowTab("btnSoftwareApp")["location"]);
+            Assert.Contains(Application.OpenForms.Cast<Form>(), f => f is SearchLocation);
+        }
+
+        [Fact]
+        public void TheMenusOpenTheOptionsAndAboutAndSetAutostartAndLanguage()
+        {
+            ((ToolStripMenuItem)Field(main, "MenuOption")).PerformClick();
+            Assert.Contains(Application.OpenForms.Cast<Form>(), f => f is OptionForm);
+            ((ToolStripMenuItem)Field(main, "mnuItem_about")).PerformClick();
+            Assert.Contains(Application.OpenForms.Cast<Form>(), f => f is AboutForm);
+
+            ToolStripMenuItem autostart = (ToolStripMenuItem)Field(main, "mnuItem_AutoStartup");
+            bool before = Config.ActiveRun;
+            autostart.Checked = before;
+            autostart.PerformClick();
+            Assert.Equal(!before, Config.ActiveRun);
+            Config.ActiveRun = before;
+
+            // A language item asks; No keeps the window and sets the language for the next start.
+            string language = Config.Language;
+            ToolStripMenuItem languages = (ToolStripMenuItem)Field(main, "MenuLang");
+            ToolStripItem other = languages.DropDownItems.Cast<ToolStripItem>().First(i => i.Name != Resource.GetInstance().CurrentLang);
+            other.PerformClick();
+            Assert.True(Pump(() => messages.Count == 1, 5));
+            Assert.Equal(Resource.GetInstance().GetString("Main.Message.SetLanguage"), messages[0]);
+            Assert.Equal(other.Name, Config.Language);
+            Assert.True(main.Visible);
+            Config.Language = language;
+        }
+
+        [Fact]
+        public void AnIncomingMessageShowsTheToastAndACallOpensTheDialForm()
+        {
+            PhoneEvent("sms", "event=sms\nfrom=13800138000\nbody=Dinner at eight?\n");
+            Assert.True(Pump(() => Application.OpenForms["NewSMS"] != null && Application.OpenForms["NewSMS"].Visible, 10));
+
+            PhoneEvent("call", "event=call\nnumber=13912345678\n");
+            DialForm dial = null;
+            Assert.True(Pump(() => (dial = Application.OpenForms.OfType<DialForm>().FirstOrDefault()) != null && dial.dialupPanel.ThisHandle != 0, 10));
+        }
+    }
+}

@@ -1,0 +1,167 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using selmevio.ndWin32;
+using SolvaVel.UILibrary.UIForm;
+using WebBackup;
+using WindowsMobile;
+using Xunit;
+
+namespace UnitTests
+{
+    /// <summary>
+    /// UILibrary's backup forms: the backup-and-restore chooser, the local one-click backup and the
+    /// local restore, against a fresh copy of the sample phone.
+    /// </summary>
+    public class UILibraryBackupTests : IDisposable
+    {
+        private readonly string phone;
+        private readonly string tmp;
+
+        public UILibraryBackupTests()
+        {
+            phone = SyncTests.NewPhone();
+            tmp = Path.Combine(Path.GetTempPath(), "backuptest-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(tmp);
+        }
+
+        public void Dispose()
+        {
+            Directory.Delete(phone, true);
+            Directory.Delete(tmp, true);
+        }
+
+        [Fact]
+        public void TheChooserNamesTheFormToOpen()
+        {
+            using (BackupAndRestoreForm form = new BackupAndRestoreForm())
+            using (Timer timer = new Timer { Interval = 100 })
+            {
+                timer.Tick += delegate
+                {
+                    if (form.Visible)
+                    {
+                        timer.Stop();
+                        Control button = (Control)Field(form, "btnRestoreFromLocal");
+                        typeof(Control).GetMethod("OnClick", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(button, new object[] { EventArgs.Empty });
+                    }
+                };
+                timer.Start();
+                Assert.Equal(DialogResult.OK, form.ShowDialog());
+                Assert.Equal("restorefromlocal", form.FormName);
+            }
+        }
+
+        [Fact]
+        public void ABackupOnThisComputerIsRestoredToThePhoneAndKept()
+        {
+            string root = Path.Combine(tmp, "Backup");
+            using (DialogAnswerer answerer = new DialogAnswerer())
+            {
+                OneClickBackup backup = new OneClickBackup();
+                Field(backup, "m_BackupFolder", root);
+                backup.Show();
+                Click(backup, "btnStart_Click");
+                string folder = Directory.GetDirectories(root).Single();
+                Assert.Equal(new[] { string.Format(Text("Backup.Success"), folder) }, answerer.Messages(1));
+                Assert.True(backup.IsDisposed);
+                Assert.True(File.Exists(Path.Combine(folder, "ItemContact", "Contact", "Wang, Li.vcf")));
+                foreach (string item in new[] { "ItemSMS", "ItemCallHistory", "ItemBook", "ItemNote" })
+                {
+                    Assert.NotEmpty(Directory.GetFileSystemEntries(Path.Combine(folder, item)));
+                }
+
+                foreach (string store in new[] { "contacts.txt", "messages.txt", "calllog.txt", "tasks.txt" })
+                {
+                    File.WriteAllText(Path.Combine(phone, store), string.Empty);
+                }
+                RestoreForm restore = new RestoreForm();
+                Field(restore, "m_BackupFolder", root);
+                restore.Show();
+                Click(restore, "btnRestore_Click");
+                Assert.Equal(Text("InterOp.Success"), answerer.Messages(2)[1]);
+                Assert.Contains(Contact.GetContact(), c => c.FileAs == "Wang, Li");
+                Assert.Contains("body=Lunch at 12?", File.ReadAllText(Path.Combine(phone, "messages.txt")));
+                Assert.Contains("number=96106", File.ReadAllText(Path.Combine(phone, "calllog.txt")));
+                Assert.Contains(TaskCollection.GetInstantiated().GetAllTask(), t => t.Subject == "Renew passport");
+                Assert.True(File.Exists(Path.Combine(folder, "ItemContact", "Contact", "Wang, Li.vcf")));
+                restore.Close();
+            }
+        }
+
+        private static string Text(string key)
+        {
+            return Resource.GetInstance().GetString(key);
+        }
+
+        private static object Field(object form, string name, object value = null)
+        {
+            FieldInfo field = form.GetType().GetField(name, BindingFlags.Instance | BindingFlags.NonPublic);
+            if (value != null)
+            {
+                field.SetValue(form, value);
+            }
+            return field.GetValue(form);
+        }
+
+        private static void Click(Form form, string handler)
+        {
+            form.GetType().GetMethod(handler, BindingFlags.Instance | BindingFlags.NonPublic).Invoke(form, new object[] { form, EventArgs.Empty });
+        }
+
+        /// <summary>
+        /// Presses Next on WebRestoreForm and closes message boxes, keeping their texts.
+        /// </summary>
+        private sealed class DialogAnswerer : IDisposable
+        {
+            private readonly Timer timer = new Timer();
+            private readonly List<string> messages = new List<string>();
+
+            public DialogAnswerer()
+            {
+                timer.Interval = 100;
+                timer.Tick += Tick;
+                timer.Start();
+            }
+
+            public string[] Messages(int count)
+            {
+                DateTime end = DateTime.Now.AddSeconds(5);
+                while (messages.Count < count && DateTime.Now < end)
+                {
+                    Application.DoEvents();
+                    System.Threading.Thread.Sleep(20);
+                }
+                return messages.ToArray();
+            }
+
+            private void Tick(object sender, EventArgs e)
+            {
+                foreach (Form form in Application.OpenForms.Cast<Form>().ToList())
+                {
+                    if (!form.Visible)
+                        continue;
+                    if (form is WebRestoreForm && form.Tag == null)
+                    {
+                        form.Tag = "started";
+                        Form restore = form;
+                        form.BeginInvoke((MethodInvoker)(() => Click(restore, "btnNext_Click")));
+                    }
+                    else if (form.GetType().Name == "MessageBoxForm")
+                    {
+                        messages.Add((string)Field(form, "msgbox_text"));
+                        form.Close();
+                    }
+                }
+            }
+
+            public void Dispose()
+            {
+                timer.Dispose();
+            }
+        }
+    }
+}

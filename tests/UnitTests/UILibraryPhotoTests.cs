@@ -1,0 +1,265 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.Drawing;
+using System.Drawing.Imaging;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using ContactSyncGuide;
+using PriviZo.Functions.NetCommunity;
+using PriviZo.SDK.Utility;
+using selmevio.ndWin32;
+using SolvaVel.UILibrary.UIForm;
+using Stubs.Web;
+using WindowsMobile;
+using Xunit;
+
+namespace UnitTests
+{
+    /// <summary>
+    /// The photo window (Photos.dll PhotoForm) and the one-key transfer (OneKeyForm) against a
+    /// fresh copy of the sample phone; the transfer also against a copy of the sample iPhone.
+    /// Modal dialogs are answered by a timer on the test thread.
+    /// </summary>
+    public class UILibraryPhotoTests : IDisposable
+    {
+        private readonly string phone;
+        private readonly string work = Path.Combine(Path.GetTempPath(), "phototest-" + Guid.NewGuid().ToString("N"));
+        private readonly Resource res = Resource.GetInstance();
+        private readonly List<string> messages = new List<string>();
+
+        public UILibraryPhotoTests()
+        {
+            phone = SyncTests.NewPhone();
+            Directory.CreateDirectory(work);
+        }
+
+        public void Dispose()
+        {
+            // The photo window that the web command's way of loading leaves open.
+            foreach (Form form in new ArrayList(Application.OpenForms))
+            {
+                if (form is PhotoForm)
+                {
+                    form.Close();
+                }
+            }
+            Directory.Delete(phone, true);
+            Directory.Delete(work, true);
+        }
+
+        [Fact]
+        public void ShowsThePicturesInThePhonesAlbum()
+        {
+            using (PhotoForm form = new PhotoForm(Resource.GetInstance()))
+            {
+                form.Show();
+                Application.DoEvents();
+                ListView list = Find<ListView>(form, "lvwPhoto");
+                ListViewItem beach = Assert.Single(list.Items.Cast<ListViewItem>());
+                Assert.Equal("Beach.png", beach.Text);
+                Assert.Equal(File.ReadAllBytes(Path.Combine(phone, "files", "My Documents", "My Pictures", "Beach.png")), File.ReadAllBytes((string)beach.Tag));
+                Assert.Equal(res.GetString("Main.Button.Photo"), form.Text);
+            }
+        }
+
+        [Fact]
+        public void WebPicturesAreSavedInTheAlbumAsTheWebCommandDoes()
+        {
+            string picture = Path.Combine(work, "Beach.png");
+            File.WriteAllBytes(picture, Picture(Color.Red));
+            string album = Path.Combine(phone, "files", "My Documents", "My Pictures");
+            using (Answerer answerer = new Answerer(messages))
+            {
+                // As 009's WebCmdHandler does for a "save to album" command.
+                object form = Common2.LoadClass(AppDomain.CurrentDomain.BaseDirectory + "\\Photos.dll", "PhotoForm", new object[] { res });
+                Common2.ndCallByName(form, "Show", Common2.enmCallType.Method);
+                Common2.ndCallByName(form, "UpdaLoadFiles", Common2.enmCallType.Method, new object[] { true, new List<string> { picture } });
+
+                // The phone's own Beach.png stays; the new one gets a numbered name.
+                Assert.Equal(File.ReadAllBytes(picture), File.ReadAllBytes(Path.Combine(album, "Beach_1.png")));
+                Assert.NotEqual(File.ReadAllBytes(picture), File.ReadAllBytes(Path.Combine(album, "Beach.png")));
+                Assert.Equal(new[] { string.Format(res.GetString("Photos.Message.SavePhotoSuccess"), 1) }, messages);
+                Assert.Equal(new[] { "Beach.png", "Beach_1.png" }, Find<ListView>((Form)form, "lvwPhoto").Items.Cast<ListViewItem>().Select(i => i.Text).OrderBy(t => t));
+            }
+        }
+
+        [Fact]
+        public void NothingIsUploadedWithoutSigningIn()
+        {
+            WebServer web = new WebServer(Path.Combine(work, "web"));
+            NetServicesHandler service = NetServicesHandler.Register(web);
+            web.Start(0);
+            string settingsFile = Folder.AppFolder + "Settings.ini";
+            string savedSettings = File.Exists(settingsFile) ? File.ReadAllText(settingsFile) : null;
+            IniClass.SetIniSectionKey("NetServices", "BaseUrl", "http://127.0.0.1:" + web.Port + "/", settingsFile);
+            try
+            {
+                using (Answerer answerer = new Answerer(messages))
+                using (PhotoForm form = new PhotoForm(res))
+                {
+                    form.Show();
+                    Application.DoEvents();
+                    // The web site's upload command: the service doesn't know the token.
+                    form.LoginService("token", true);
+                    Assert.Equal(new[] { res.GetString("Main.Message.NoLogin") }, messages);
+
+                    Find<ListView>(form, "lvwPhoto").Items[0].Selected = true;
+                    Click(Find<Control>(form, "btnUpload"));
+                    Assert.Equal(new[] { res.GetString("Main.Message.NoLogin"), res.GetString("Main.Message.NoLogin") }, messages);
+
+                    Assert.DoesNotContain(Application.OpenForms.Cast<Form>(), f => f is ImageUploadListForm || f is ImageCardListForm);
+                    Assert.Equal(0, service.Pictures.Rows.Count);
+                }
+            }
+            finally
+            {
+                File.Delete(settingsFile);
+                if (savedSettings != null)
+                {
+                    File.WriteAllText(settingsFile, savedSettings);
+                }
+                web.Stop();
+            }
+        }
+
+        [Fact]
+        public void OneKeyMovesTheIPhonesContactsToThePhone()
+        {
+            string iphone = Path.Combine(work, "iphone");
+            Copy(Path.Combine(StubsFolder(), "iPhone", "sample"), iphone);
+            Environment.SetEnvironmentVariable("PCSUITE_IPHONE", iphone);
+            try
+            {
+                int before = Contact.GetContact().Count;
+                using (Answerer answerer = new Answerer(messages))
+                using (OneKeyForm form = new OneKeyForm())
+                {
+                    // The wizard lists the iPhone's contacts; all are picked and exported.
+                    answerer.Wizard = (wizard, list) =>
+                    {
+                        foreach (ListViewItem item in list.Items)
+                        {
+                            item.Selected = true;
+                        }
+                        wizard.BeginInvoke((MethodInvoker)(() => Click(Find<Control>(wizard, "btnNext"))));
+                    };
+                    form.Show();
+                    Application.DoEvents();
+                    Click(Find<Control>(form, "btnStart"));
+
+                    Assert.Equal(new[] { string.Format(res.GetString("OneKey.Message.Success"), 5) }, messages);
+                    List<ContactItem> contacts = Contact.GetContact();
+                    Assert.Equal(before + 5, contacts.Count);
+                    Assert.Equal("13800000001", contacts.Single(c => c.FileAs == "张 三").MobileTelephoneNumber);
+                    Assert.Single(contacts, c => c.FileAs == "Smith John");
+                    ProgressBar progress = Find<ProgressBar>(form, "pgbImport");
+                    Assert.Equal(progress.Maximum, progress.Value);
+                }
+            }
+            finally
+            {
+                Environment.SetEnvironmentVariable("PCSUITE_IPHONE", null);
+            }
+        }
+
+        #region helpers
+
+        /// <summary>
+        /// Answers message boxes with OK and keeps their text; hands a wizard that lists contacts
+        /// to Wizard once. After a minute every window is closed.
+        /// </summary>
+        private class Answerer : IDisposable
+        {
+            public Action<Form, ListView> Wizard;
+            private readonly Timer timer = new Timer { Interval = 100 };
+            private readonly DateTime deadline = DateTime.Now.AddMinutes(1);
+
+            public Answerer(List<string> messages)
+            {
+                timer.Tick += delegate
+                {
+                    foreach (Form form in new ArrayList(Application.OpenForms))
+                    {
+                        if (DateTime.Now > deadline)
+                        {
+                            form.Close();
+                        }
+                        else if (form.GetType().Name == "MessageBoxForm" && form.Visible)
+                        {
+                            messages.Add((string)form.GetType().GetField("msgbox_text", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(form));
+                            form.DialogResult = DialogResult.OK;
+                        }
+                        else if (form is ContactSyncGuideForm && Wizard != null)
+                        {
+                            ListView list = Find<ListView>(form, "lvContactList");
+                            if (list.Visible && list.Items.Count > 0)
+                            {
+                                Wizard(form, list);
+                                Wizard = null;
+                            }
+                        }
+                    }
+                };
+                timer.Start();
+            }
+
+            public void Dispose()
+            {
+                timer.Dispose();
+            }
+        }
+
+        private static T Find<T>(Control parent, string name) where T : Control
+        {
+            return (T)parent.Controls.Find(name, true)[0];
+        }
+
+        private static void Click(Control control)
+        {
+            typeof(Control).GetMethod("OnClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(control, new object[] { EventArgs.Empty });
+            Application.DoEvents();
+        }
+
+        private static byte[] Picture(Color color)
+        {
+            using (Bitmap bitmap = new Bitmap(40, 30))
+            using (MemoryStream stream = new MemoryStream())
+            {
+                using (Graphics g = Graphics.FromImage(bitmap))
+                {
+                    g.Clear(color);
+                }
+                bitmap.Save(stream, ImageFormat.Png);
+                return stream.ToArray();
+            }
+        }
+
+        private static string StubsFolder()
+        {
+            string dir = AppDomain.CurrentDomain.BaseDirectory;
+            while (!Directory.Exists(Path.Combine(dir, "stubs")))
+            {
+                dir = Path.GetDirectoryName(dir.TrimEnd(Path.DirectorySeparatorChar));
+            }
+            return Path.Combine(dir, "stubs");
+        }
+
+        private static void Copy(string from, string to)
+        {
+            Directory.CreateDirectory(to);
+            foreach (string file in Directory.GetFiles(from))
+            {
+                File.Copy(file, Path.Combine(to, Path.GetFileName(file)));
+            }
+            foreach (string dir in Directory.GetDirectories(from))
+            {
+                Copy(dir, Path.Combine(to, Path.GetFileName(dir)));
+            }
+        }
+
+        #endregion
+    }
+}
