@@ -59,6 +59,7 @@ namespace SolvaVel.UILibrary
             this.btn_exit.Name = "btn_exit";
             this.btn_exit.ndGuiPositionData = "20,9,20,9";
             this.btn_exit.Size = new Size(73, 26);
+            this.btn_exit.Click += delegate { this.Close(); };
             // 
             // WmAppointmentForm
             // 

@@ -1,3 +1,4 @@
+using System;
 using System.Drawing;
 using System.Windows.Forms;
 using selmevio.ndWin32;
@@ -74,6 +75,14 @@ namespace SolvaVel.UILibrary.UIForm
             this.Controls.Add(callHistoryPanel);
 
             SetPanel(panel);
+        }
+
+        /// <summary>
+        /// 显示后才接收手机的通话事件（关闭时停止）：只为取名字而创建、没有显示的窗口不接收
+        /// </summary>
+        protected override void OnLoad(EventArgs e)
+        {
+            base.OnLoad(e);
             SocketMessage.Instance.TapiEvent += this.Instance_TapiEvent;
             this.FormClosed += delegate { SocketMessage.Instance.TapiEvent -= this.Instance_TapiEvent; };
         }

@@ -165,6 +165,10 @@ namespace UnitTests
             Assert.Contains(Application.OpenForms.Cast<Form>(), f => f is OptionForm);
             ((ToolStripMenuItem)Field(main, "mnuItem_about")).PerformClick();
             Assert.Contains(Application.OpenForms.Cast<Form>(), f => f is AboutForm);
+            // With no newer updater fetched, the update check says the program is up to date.
+            ((ToolStripMenuItem)Field(main, "MenuUpdate")).PerformClick();
+            Assert.True(Pump(() => messages.Count == 1, 5));
+            Assert.Equal(Resource.GetInstance().GetString("valtaTia.IsNew"), messages[0]);
 
             ToolStripMenuItem autostart = (ToolStripMenuItem)Field(main, "mnuItem_AutoStartup");
             bool before = Config.ActiveRun;
@@ -178,8 +182,8 @@ namespace UnitTests
             ToolStripMenuItem languages = (ToolStripMenuItem)Field(main, "MenuLang");
             ToolStripItem other = languages.DropDownItems.Cast<ToolStripItem>().First(i => i.Name != Resource.GetInstance().CurrentLang);
             other.PerformClick();
-            Assert.True(Pump(() => messages.Count == 1, 5));
-            Assert.Equal(Resource.GetInstance().GetString("Main.Message.SetLanguage"), messages[0]);
+            Assert.True(Pump(() => messages.Count == 2, 5));
+            Assert.Equal(Resource.GetInstance().GetString("Main.Message.SetLanguage"), messages[1]);
             Assert.Equal(other.Name, Config.Language);
             Assert.True(main.Visible);
             Config.Language = language;

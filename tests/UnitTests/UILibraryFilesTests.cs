@@ -22,7 +22,10 @@ namespace UnitTests
         public void Dispose()
         {
             if (form != null)
+            {
+                form.Close();
                 form.Dispose();
+            }
             Application.DoEvents();
             if (phone != null)
                 Directory.Delete(phone, true);
