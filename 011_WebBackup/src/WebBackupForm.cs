@@ -301,26 +301,7 @@ namespace WebBackup
             {
                 Device mobile = Device.Instance;
                 SyncManager manager = NewSyncManager(folder);
-                if (chkContact.Checked)
-                {
-                    manager.SyncList.Add(new ContactSync(mobile, Path.Combine(folder, "ItemContact")));
-                }
-                if (chkSMS.Checked)
-                {
-                    manager.SyncList.Add(new SMSSync(mobile, Directory.CreateDirectory(Path.Combine(folder, "ItemSMS")).FullName));
-                }
-                if (chkCallHistory.Checked)
-                {
-                    manager.SyncList.Add(new CallHistorySync(mobile, Path.Combine(folder, "ItemCallHistory")));
-                }
-                if (chkBook.Checked)
-                {
-                    manager.SyncList.Add(new BookSync(mobile, Path.Combine(folder, "ItemBook")));
-                }
-                if (chkNote.Checked)
-                {
-                    manager.SyncList.Add(new NoteSync(mobile, Directory.CreateDirectory(Path.Combine(folder, "ItemNote")).FullName));
-                }
+                AddItems(manager, folder, chkContact.Checked, chkSMS.Checked, chkCallHistory.Checked, chkBook.Checked, chkNote.Checked);
                 for (int i = 0; i < lstFiles.Items.Count; i++)
                 {
                     string path = (string)lstFiles.Items[i];
@@ -418,6 +399,35 @@ namespace WebBackup
                     DialogResult = DialogResult.OK;
                     Close();
                 }
+            }
+        }
+
+        /// <summary>
+        /// 把选中的项目按备份的目录布局（ItemContact、ItemSMS、ItemCallHistory、ItemBook、ItemNote）加入 manager；
+        /// 本机备份 OneClickBackup 也用它
+        /// </summary>
+        public static void AddItems(SyncManager manager, string folder, bool contact, bool sms, bool callHistory, bool book, bool note)
+        {
+            Device mobile = Device.Instance;
+            if (contact)
+            {
+                manager.SyncList.Add(new ContactSync(mobile, Path.Combine(folder, "ItemContact")));
+            }
+            if (sms)
+            {
+                manager.SyncList.Add(new SMSSync(mobile, Directory.CreateDirectory(Path.Combine(folder, "ItemSMS")).FullName));
+            }
+            if (callHistory)
+            {
+                manager.SyncList.Add(new CallHistorySync(mobile, Path.Combine(folder, "ItemCallHistory")));
+            }
+            if (book)
+            {
+                manager.SyncList.Add(new BookSync(mobile, Path.Combine(folder, "ItemBook")));
+            }
+            if (note)
+            {
+                manager.SyncList.Add(new NoteSync(mobile, Directory.CreateDirectory(Path.Combine(folder, "ItemNote")).FullName));
             }
         }
 

@@ -211,13 +211,8 @@ namespace SolvaVel.UILibrary.UIForm
         {
             string folder = Path.Combine(m_BackupFolder, DateTime.Now.ToString("yyyy-MM-dd HH-mm-ss"));
             Directory.CreateDirectory(folder);
-            Device mobile = Device.Instance;
             SyncManager manager = new SyncManager(folder);
-            manager.SyncList.Add(new ContactSync(mobile, Path.Combine(folder, "ItemContact")));
-            manager.SyncList.Add(new SMSSync(mobile, Directory.CreateDirectory(Path.Combine(folder, "ItemSMS")).FullName));
-            manager.SyncList.Add(new CallHistorySync(mobile, Path.Combine(folder, "ItemCallHistory")));
-            manager.SyncList.Add(new BookSync(mobile, Path.Combine(folder, "ItemBook")));
-            manager.SyncList.Add(new NoteSync(mobile, Directory.CreateDirectory(Path.Combine(folder, "ItemNote")).FullName));
+            WebBackupForm.AddItems(manager, folder, true, true, true, true, true);
             manager.SyncSubProgress += delegate(object sender, SyncProgressEventArgs args)
             {
                 pgbSub.Value = 100 * args.Step / (args.Total == 0 ? 1 : args.Total);
