@@ -135,33 +135,11 @@ namespace WebBackup
             return true;
         }
 
-        #region 手机的通话记录（手机端程序的记录库 calllog）
+        #region 手机的通话记录（手机端程序的记录库 calllog，014 的 AgentStore）
 
         private List<Dictionary<string, string>> List()
         {
-            ByteWriter w = new ByteWriter();
-            w.Write(Store);
-            w.Write(string.Empty);
-            w.Write(string.Empty);
-            List<Dictionary<string, string>> list = new List<Dictionary<string, string>>();
-            byte[] answer = mobile.Command.Invoke(Function.LIST, w.Buffer);
-            if (answer == null || answer.Length == 0)
-            {
-                return list;
-            }
-            ByteReader r = new ByteReader(ref answer);
-            int count = r.ReadInt32();
-            for (int i = 0; i < count; i++)
-            {
-                Dictionary<string, string> record = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase);
-                int fields = r.ReadInt32();
-                for (int j = 0; j < fields; j++)
-                {
-                    record[r.ReadString()] = r.ReadString();
-                }
-                list.Add(record);
-            }
-            return list;
+            return AgentStore.List(Store, null, null);
         }
 
         /// <summary>
@@ -169,26 +147,12 @@ namespace WebBackup
         /// </summary>
         private int Add(List<Dictionary<string, string>> records)
         {
-            ByteWriter w = new ByteWriter();
-            w.Write(Store);
-            w.Write(records.Count);
-            foreach (Dictionary<string, string> record in records)
-            {
-                w.Write(record.Count);
-                foreach (KeyValuePair<string, string> field in record)
-                {
-                    w.Write(field.Key);
-                    w.Write(field.Value);
-                }
-            }
-            byte[] answer = mobile.Command.Invoke(Function.ADD, w.Buffer);
-            return answer == null || answer.Length == 0 ? 0 : new ByteReader(ref answer).ReadInt32();
+            return AgentStore.Add(Store, records).Count;
         }
 
         private static string Get(Dictionary<string, string> record, string key)
         {
-            string value;
-            return record.TryGetValue(key, out value) && value != null ? value : string.Empty;
+            return AgentStore.Get(record, key);
         }
 
         #endregion

@@ -56,35 +56,12 @@ namespace SolvaVel.UILibrary.UIForm
 
         private static List<Dictionary<string, string>> ReadCalls()
         {
-            ByteWriter w = new ByteWriter();
-            w.Write(Store);
-            w.Write(string.Empty);
-            w.Write(string.Empty);
-            List<Dictionary<string, string>> list = new List<Dictionary<string, string>>();
-            byte[] answer = Device.Instance.Command.Invoke(Function.LIST, w.Buffer);
-            if (answer == null || answer.Length == 0)
-            {
-                return list;
-            }
-            ByteReader r = new ByteReader(ref answer);
-            int count = r.ReadInt32();
-            for (int i = 0; i < count; i++)
-            {
-                Dictionary<string, string> call = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase);
-                int fields = r.ReadInt32();
-                for (int j = 0; j < fields; j++)
-                {
-                    call[r.ReadString()] = r.ReadString();
-                }
-                list.Add(call);
-            }
-            return list;
+            return AgentStore.List(Store, null, null);
         }
 
         private static string Get(Dictionary<string, string> call, string key)
         {
-            string value;
-            return call.TryGetValue(key, out value) && value != null ? value : string.Empty;
+            return AgentStore.Get(call, key);
         }
     }
 }
