@@ -42,6 +42,26 @@ namespace selmevio.ndWin32
             btn_minimize.Click += delegate { this.WindowState = FormWindowState.Minimized; };
         }
 
+        /// <summary>
+        /// 标题按钮用皮肤中的 close、minimize 图片（按下 _d、悬停 _h、平时无后缀），maximize 为 true 时也设最大化按钮
+        /// </summary>
+        protected void SetTitleButtonImages(bool maximize)
+        {
+            SetButtonImages(btn_close, "close");
+            SetButtonImages(btn_minimize, "minimize");
+            if (maximize)
+            {
+                SetButtonImages(btn_maximize, "maximize");
+            }
+        }
+
+        private static void SetButtonImages(ndPictureButton button, string name)
+        {
+            button.MouseDownImage = MyResourceDLL.GetImage(name + "_d");
+            button.MouseHoverImage = MyResourceDLL.GetImage(name + "_h");
+            button.MouseLeaveImage = MyResourceDLL.GetImage(name);
+        }
+
         private ndPictureButton NewTitleButton(string name, int right)
         {
             ndPictureButton button = new ndPictureButton();

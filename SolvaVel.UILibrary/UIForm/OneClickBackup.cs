@@ -141,12 +141,7 @@ namespace SolvaVel.UILibrary.UIForm
                 button.ndImageMouseHover = MyResourceDLL.GetImage("button_h");
                 button.ndImageMouseLeave = MyResourceDLL.GetImage("button");
             }
-            this.btn_minimize.MouseDownImage = MyResourceDLL.GetImage("minimize_d");
-            this.btn_minimize.MouseHoverImage = MyResourceDLL.GetImage("minimize_h");
-            this.btn_minimize.MouseLeaveImage = MyResourceDLL.GetImage("minimize");
-            this.btn_close.MouseDownImage = MyResourceDLL.GetImage("close_d");
-            this.btn_close.MouseHoverImage = MyResourceDLL.GetImage("close_h");
-            this.btn_close.MouseLeaveImage = MyResourceDLL.GetImage("close");
+            SetTitleButtonImages(false);
             OneClickBackup_Resize(null, null);
         }
 

@@ -112,12 +112,7 @@ namespace SolvaVel.UILibrary.UIForm
             this.btn_exit.MouseDownImage = MyResourceDLL.GetImage("button_d");
             this.btn_exit.MouseHoverImage = MyResourceDLL.GetImage("button_h");
             this.btn_exit.MouseLeaveImage = MyResourceDLL.GetImage("button");
-            this.btn_minimize.MouseDownImage = MyResourceDLL.GetImage("minimize_d");
-            this.btn_minimize.MouseHoverImage = MyResourceDLL.GetImage("minimize_h");
-            this.btn_minimize.MouseLeaveImage = MyResourceDLL.GetImage("minimize");
-            this.btn_close.MouseDownImage = MyResourceDLL.GetImage("close_d");
-            this.btn_close.MouseHoverImage = MyResourceDLL.GetImage("close_h");
-            this.btn_close.MouseLeaveImage = MyResourceDLL.GetImage("close");
+            SetTitleButtonImages(false);
         }
 
         /// <summary>
