@@ -20,7 +20,7 @@ cp -r stubs/web "$run/web"
 app=$repo/010_selmevioiPhonePcSuite/src/bin/Debug/net48
 ini=$app/Settings.ini
 touch "$ini"
-grep -q '^\[NetServices\]' "$ini" || printf '[NetServices]\r\nBaseUrl=http://127.0.0.1:8614/\r\nFtpServer=127.0.0.1:8621\r\nFtpName=photo\r\nFtpPws=photo\r\n' >> "$ini"
+grep -q "^\($(printf '\357\273\277')\)\?\[NetServices\]" "$ini" || printf '[NetServices]\r\nBaseUrl=http://127.0.0.1:8614/\r\nFtpServer=127.0.0.1:8621\r\nFtpName=photo\r\nFtpPws=photo\r\n' >> "$ini"
 mono stubs/WebServer/bin/Debug/net48/WebServer.exe "$run/web" 8614 &
 web=$!
 mono stubs/FtpServer/bin/Debug/net48/FtpServer.exe "$run/ftp" 8621 photo photo &
