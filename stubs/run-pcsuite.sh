@@ -3,13 +3,15 @@
 # Not part of the product. Copies the sample phone (stubs/WindowsMobilePhone/sample) and the web
 # stand-in's files (stubs/web) to a scratch folder, serves them on port 8614 (hard-coded hosts
 # through http_proxy, the [NetServices] addresses in the program's Settings.ini directly), starts
-# the FTP stand-in on port 8621 and runs the program with the phone connected. MONO_PATH lets the
-# updater that the program starts by a path with a \ find its assemblies.
+# the FTP stand-in on port 8621 and runs the program (the Release build, whose crash handlers start
+# Feedback.exe) with the phone connected. The program writes Settings.ini with a UTF-8 byte-order
+# mark, which the [NetServices] check allows. MONO_PATH lets the updater that the program starts by
+# a path with a \ find its assemblies.
 # From the repo root, with a display: sh stubs/run-pcsuite.sh
 set -e
 cd "$(dirname "$0")/.."
 repo=$(pwd)
-dotnet build -nologo -v q 010_selmevioiPhonePcSuite/src/selmevioiPhonePcSuite.csproj
+dotnet build -nologo -v q -c Release 010_selmevioiPhonePcSuite/src/selmevioiPhonePcSuite.csproj
 dotnet build -nologo -v q stubs/WebServer/WebServer.csproj
 dotnet build -nologo -v q stubs/FtpServer/FtpServer.csproj
 run=${TMPDIR:-/tmp}/pcsuite
@@ -17,7 +19,7 @@ rm -rf "$run"
 mkdir -p "$run/ftp"
 cp -r stubs/WindowsMobilePhone/sample "$run/phone"
 cp -r stubs/web "$run/web"
-app=$repo/010_selmevioiPhonePcSuite/src/bin/Debug/net48
+app=$repo/010_selmevioiPhonePcSuite/src/bin/Release/net48
 ini=$app/Settings.ini
 touch "$ini"
 grep -q "^\($(printf '\357\273\277')\)\?\[NetServices\]" "$ini" || printf '[NetServices]\r\nBaseUrl=http://127.0.0.1:8614/\r\nFtpServer=127.0.0.1:8621\r\nFtpName=photo\r\nFtpPws=photo\r\n' >> "$ini"

@@ -1859,9 +1859,12 @@ namespace selmevio.iPhone.PcSuite
 			try
 			{
 				string path = Path.GetTempPath() + "\\Exception.dat";
-				Common.Serialize<Exception>(path, e.Exception);
+				// An error while the program closes after the first one keeps the first one's report.
+				if (!flag)
+					Common.Serialize<Exception>(path, e.Exception);
 
-				string archer = PriviZo.SDK.Utility.Folder.AppFolder + "Feedback.exe";
+				// Started by a path with a \ before its name, Feedback.exe would take the folder above for its own under Mono.
+				string archer = Path.Combine(Application.StartupPath, "Feedback.exe");
 				if (File.Exists(archer) && !flag)
 				{
 					Process.Start(archer, "2");
@@ -1879,9 +1882,12 @@ namespace selmevio.iPhone.PcSuite
 			try
 			{
 				string path = Path.GetTempPath() + "\\Exception.dat";
-				Common.Serialize<object>(path, e.ExceptionObject);
+				// An error while the program closes after the first one keeps the first one's report.
+				if (!flag)
+					Common.Serialize<object>(path, e.ExceptionObject);
 
-				string archer = PriviZo.SDK.Utility.Folder.AppFolder + "Feedback.exe";
+				// Started by a path with a \ before its name, Feedback.exe would take the folder above for its own under Mono.
+				string archer = Path.Combine(Application.StartupPath, "Feedback.exe");
 				if (File.Exists(archer) && !flag)
 				{
 					Process.Start(archer, "2");

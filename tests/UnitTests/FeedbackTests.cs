@@ -1,5 +1,7 @@
+using System;
 using System.Diagnostics;
 using System.IO;
+using System.Windows.Forms;
 using Feedback;
 using PriviZo.SDK.Utility;
 using Xunit;
@@ -32,6 +34,28 @@ namespace UnitTests
             Assert.Equal(string.Empty, FilePrivoder.GetNdWMUpdateVersion());
             Assert.Equal(string.Empty, FilePrivoder.GeNdIpInstallVersion());
             Assert.Equal(string.Empty, FilePrivoder.GetASyncVersion());
+        }
+
+        [Fact]
+        public void CrashReportShowsTheErrorTheHandlerWrote()
+        {
+            string path = Path.GetTempPath() + "\\Exception.dat";
+            try
+            {
+                throw new InvalidOperationException("phone went away");
+            }
+            catch (Exception ex)
+            {
+                // As MainForm's UchandleException writes it.
+                WindowsMobile.Common.Serialize<object>(path, ex);
+            }
+            using (FeedbackForm form = new FeedbackForm())
+            {
+                form.Show();
+                Assert.Contains("phone went away", form.Controls.Find("txtError", true)[0].Text);
+                Assert.Equal(5, ((ListView)form.Controls.Find("lvwVersion", true)[0]).Items.Count);
+            }
+            File.Delete(path);
         }
     }
 }
