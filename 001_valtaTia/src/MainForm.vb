@@ -253,10 +253,10 @@ Public Class MainForm
             IniClass.SetIniSectionKey("Upgrade", "LastUpgrade", IIf(blnNeedReboot, "0", LatestDate), m_IniFile)
         End If
 
-        If My.Computer.FileSystem.FileExists(Folder.AppFolder & "iphone pc suite.exe") Then
-            Dim rkRun As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Run", True)
+        If My.Computer.FileSystem.FileExists(InAppFolder("iphone pc suite.exe")) Then
+            Dim rkRun As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\Microsoft\Windows\CurrentVersion\Run")
 
-            rkRun.SetValue("iPhone PC Suite", Folder.AppFolder & "iPhone PC Suite.exe /start")
+            rkRun.SetValue("iPhone PC Suite", InAppFolder("iPhone PC Suite.exe") & " /start")
         End If
 
         If My.Computer.FileSystem.FileExists(m_Launcher) AndAlso My.Computer.Info.OSFullName.ToLower.IndexOf("vista") > 0 Then
@@ -658,23 +658,34 @@ Public Class MainForm
     Private Function GetMainApp() As String
         Dim PcSuite As String
 
-        PcSuite = Folder.AppFolder & "iphone pc suite.exe"
+        PcSuite = InAppFolder("iphone pc suite.exe")
 
         If Not My.Computer.FileSystem.FileExists(PcSuite) Then
-            PcSuite = Folder.AppFolder & "panda pc suite.exe"
+            PcSuite = InAppFolder("panda pc suite.exe")
 
             If Not My.Computer.FileSystem.FileExists(PcSuite) Then
                 PcSuite = Folder.AppFolder & IniClass.GetIniSectionKey("Upgrade", "MainApp", m_IniFile).Trim
                 If PcSuite.Length = 0 OrElse Not My.Computer.FileSystem.FileExists(PcSuite) Then
                     PcSuite = IniClass.GetIniSectionKey("Upgrade", "MainApp", m_IniFile).Trim
                     If Not My.Computer.FileSystem.FileExists(PcSuite) Then
-                        PcSuite = Folder.AppFolder & "iphone pc suite.exe"
+                        PcSuite = InAppFolder("iphone pc suite.exe")
                     End If
                 End If
             End If
         End If
 
         Return PcSuite
+    End Function
+
+    ''' <summary>
+    ''' The file of this name in the program folder, whatever the case of its name; the name as
+    ''' given where none is there.
+    ''' </summary>
+    Private Function InAppFolder(ByVal name As String) As String
+        For Each file As String In IO.Directory.GetFiles(Folder.AppFolder)
+            If String.Compare(IO.Path.GetFileName(file), name, True) = 0 Then Return Folder.AppFolder & IO.Path.GetFileName(file)
+        Next
+        Return Folder.AppFolder & name
     End Function
 
     Private Function CheckCmd(ByVal cmd As String) As Boolean

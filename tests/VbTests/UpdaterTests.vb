@@ -26,7 +26,7 @@ Public Class UpdaterTests
     Private ReadOnly server As WebServer
     Private ReadOnly requests As New List(Of String)
     Private ReadOnly dialogs As New List(Of String)
-    Private ReadOnly installed As String() = {"Settings.ini", "History.txt", Path.Combine("Data", "Notes.txt"), "Panda PC Suite.exe", "91Mobile.exe", "Launcher.exe"}
+    Private ReadOnly installed As String() = {"Settings.ini", "History.txt", Path.Combine("Data", "Notes.txt"), "Panda PC Suite.exe", "91Mobile.exe", "Launcher.exe", "iPhone PC Suite.exe"}
     Private ReadOnly answerers As New List(Of Timer)
 
     ''' <summary>
@@ -181,6 +181,24 @@ Public Class UpdaterTests
             waited += 100
         Loop
         Assert.True(IO.File.Exists(started))
+    End Sub
+
+    <Fact>
+    Public Sub TheMainProgramIsFoundWhateverTheCaseOfItsNameGetsTheRunValueAndIsStartedAfterTheUpgrade()
+        Dim started As String = Path.Combine(scratch, "started")
+        MakeExe(Path.Combine(app, "iPhone PC Suite.exe"), "2.0.0.0", started)
+
+        Using form As MainForm = StartUpdater()
+            Assert.EndsWith("Current version:2.0.0", CType(Member(form, "lbl_LocalUpdate"), Control).Text)
+            AnswerDialogs(DialogResult.OK)
+            CType(Member(form, "btn_UpdateNow"), Button).PerformClick()
+        End Using
+
+        Using run As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Run", True)
+            Assert.Equal(Folder.AppFolder & "iPhone PC Suite.exe /start", run.GetValue("iPhone PC Suite"))
+            run.DeleteValue("iPhone PC Suite")
+        End Using
+        Assert.True(WaitUntil(Function() IO.File.Exists(started), 30))
     End Sub
 
     <Fact>
