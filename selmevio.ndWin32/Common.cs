@@ -102,6 +102,21 @@ namespace PriviZo.SDK.Utility
         }
 
         /// <summary>
+        /// 打开网址；Process.Start 打不开时（Mono 下抛 Win32Exception）交给 xdg-open
+        /// </summary>
+        public static void OpenUrl(string url)
+        {
+            try
+            {
+                System.Diagnostics.Process.Start(url);
+            }
+            catch (System.ComponentModel.Win32Exception)
+            {
+                System.Diagnostics.Process.Start("xdg-open", "\"" + url + "\"");
+            }
+        }
+
+        /// <summary>
         /// 按一列排序列表；同一列再排一次就反过来，所以连排两次保持原来的顺序。isNumber 时按该列
         /// 单元格 Tag 中的数（没有时为 -1）比较，否则按文字比较。
         /// </summary>

@@ -662,7 +662,7 @@ namespace PriviZo.Functions.NetCommunity
             {
                 if (DoUpload())
                 {
-                    Process.Start($"{NetUtility.GetQueryValue("BaseUrl")}/Pic/Album.aspx?aid={selectedId}");
+                    Common.OpenUrl($"{NetUtility.GetQueryValue("BaseUrl")}/Pic/Album.aspx?aid={selectedId}");
                 }
             }
             else

@@ -235,7 +235,7 @@ namespace selmevio.iPhone.PcSuite
         {
             // This opens the Tag, not the displayed text, so every link wired here needs a string
             // URL in its Tag.
-            Process.Start((string) ((LinkLabel) sender).Tag);
+            PriviZo.SDK.Utility.Common.OpenUrl((string) ((LinkLabel) sender).Tag);
         }
 
         protected override void SetInterface()

@@ -746,7 +746,7 @@ namespace selmevio.iPhone.PcSuite
                             {
                                 // Opens the URL with the system's default handler. Any failure to
                                 // launch is ignored.
-                                System.Diagnostics.Process.Start(web.URLString);
+                                PriviZo.SDK.Utility.Common.OpenUrl(web.URLString);
                             }
                             catch { }
                         }

@@ -1365,16 +1365,16 @@ namespace selmevio.iPhone.PcSuite
 					this.OpenForm(UServer);
 					return;
 				case "bugreport":
-					System.Diagnostics.Process.Start("http://bbs.portal.example/");
+					PriviZo.SDK.Utility.Common.OpenUrl("http://bbs.portal.example/");
 					return;
 				case "ndcorp":
-					System.Diagnostics.Process.Start("http://www.vendor.example/");
+					PriviZo.SDK.Utility.Common.OpenUrl("http://www.vendor.example/");
 					return;
 				case "91phone":
-					System.Diagnostics.Process.Start("http://zn.portal.example/");
+					PriviZo.SDK.Utility.Common.OpenUrl("http://zn.portal.example/");
 					return;
 				case "resourceshop":
-					System.Diagnostics.Process.Start("http://market.portal.example/");
+					PriviZo.SDK.Utility.Common.OpenUrl("http://market.portal.example/");
 					return;
 				case "location":
 					SearchLocation location = new SearchLocation();
@@ -1545,7 +1545,7 @@ namespace selmevio.iPhone.PcSuite
 							DeviceInformation.Serial,
 							ComputerInformation.PCSuiteSupport);
 						url = url + "&91Ver=" + ComputerInformation.PCSuiteVersion;
-						System.Diagnostics.Process.Start(url);
+						PriviZo.SDK.Utility.Common.OpenUrl(url);
 						break;
 
 					#endregion
@@ -2060,7 +2060,7 @@ namespace selmevio.iPhone.PcSuite
 					this.Logout();
 					break;
 				case "register":
-					System.Diagnostics.Process.Start("http://reg.accounts.example");
+					PriviZo.SDK.Utility.Common.OpenUrl("http://reg.accounts.example");
 					break;
 			}
 		}

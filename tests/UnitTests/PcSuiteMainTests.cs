@@ -190,6 +190,19 @@ namespace UnitTests
         }
 
         [Fact]
+        public void ANetworkCardHandsItsAddressToTheBrowser()
+        {
+            // Mono can't start an address itself; xdg-open runs $BROWSER with it.
+            string log = Path.Combine(phone, "browser.log"), script = Path.Combine(phone, "browser.sh");
+            File.WriteAllText(script, "echo \"$1\" > '" + log + "'\n");
+            Environment.SetEnvironmentVariable("BROWSER", "sh " + script);
+            Click(ShowTab("btnNetworkCentre")["ndcorp"]);
+            Assert.True(Pump(() => File.Exists(log), 10));
+            Environment.SetEnvironmentVariable("BROWSER", null);
+            Assert.Equal("http://www.vendor.example/\n", File.ReadAllText(log));
+        }
+
+        [Fact]
         public void AnIncomingMessageShowsTheToastAndACallOpensTheDialForm()
         {
             PhoneEvent("sms", "event=sms\nfrom=13800138000\nbody=Dinner at eight?\n");
