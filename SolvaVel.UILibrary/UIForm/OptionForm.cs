@@ -43,7 +43,8 @@ namespace SolvaVel.UILibrary.UIForm
 
             Button ok = new Button { Text = res.GetString("Common.Button.OK"), DialogResult = DialogResult.OK, Location = new Point(140, 170) };
             Button cancel = new Button { Text = res.GetString("Common.Button.Cancel"), DialogResult = DialogResult.Cancel, Location = new Point(230, 170) };
-            ok.Click += delegate { Save(); };
+            ok.Click += delegate { Save(); Close(); };
+            cancel.Click += delegate { Close(); };
             this.Controls.Add(ok);
             this.Controls.Add(cancel);
             this.AcceptButton = ok;

@@ -27,6 +27,7 @@ namespace SolvaVel.UILibrary.UIForm
             }
             Label status = new Label { Text = text, Location = new Point(20, 20), Size = new Size(320, 60) };
             Button close = new Button { Text = res.GetString("Common.Button.Close"), DialogResult = DialogResult.OK, Location = new Point(265, 95) };
+            close.Click += delegate { Close(); };
             this.Controls.Add(status);
             this.Controls.Add(close);
             this.AcceptButton = close;

@@ -203,6 +203,20 @@ namespace UnitTests
         }
 
         [Fact]
+        public void TheOptionsOkSavesAndCloses()
+        {
+            Click(ShowTab("btnSystemTool")["option"]);
+            OptionForm options = Application.OpenForms.OfType<OptionForm>().Single();
+            bool call = Config.DisplayCall;
+            options.Controls.OfType<CheckBox>().First().Checked = !call;
+            ((Button)options.AcceptButton).PerformClick();
+            bool saved = Config.DisplayCall != call;
+            Config.DisplayCall = call;
+            Assert.True(options.IsDisposed);
+            Assert.True(saved);
+        }
+
+        [Fact]
         public void AnIncomingMessageShowsTheToastAndACallOpensTheDialForm()
         {
             PhoneEvent("sms", "event=sms\nfrom=13800138000\nbody=Dinner at eight?\n");
