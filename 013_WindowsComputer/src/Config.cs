@@ -1,4 +1,5 @@
 using System;
+using Microsoft.Win32;
 using PriviZo.SDK.Utility;
 using selmevio.ndWin32;
 
@@ -57,12 +58,26 @@ namespace WindowsComputer
         }
 
         /// <summary>
-        /// 开机时自动运行
+        /// 开机时自动运行：同时写入或删除 HKCU\...\Run 的 "iPhone PC Suite" 值（升级程序写的也是它）
         /// </summary>
         public static bool ActiveRun
         {
             get { return GetBool("ActiveRun", false); }
-            set { SetBool("ActiveRun", value); }
+            set
+            {
+                SetBool("ActiveRun", value);
+                using (RegistryKey run = Registry.CurrentUser.CreateSubKey(@"Software\Microsoft\Windows\CurrentVersion\Run"))
+                {
+                    if (value)
+                    {
+                        run.SetValue("iPhone PC Suite", Folder.AppFolder + "iPhone PC Suite.exe /start");
+                    }
+                    else
+                    {
+                        run.DeleteValue("iPhone PC Suite", false);
+                    }
+                }
+            }
         }
 
         /// <summary>

@@ -43,6 +43,11 @@ namespace UnitTests
                 Config.Language = "en-US";
                 Assert.False(Config.DisplayCall);
                 Assert.True(Config.ActiveRun);
+                // Autostart is the Run value that the updater writes too.
+                string run = @"HKEY_CURRENT_USER\Software\Microsoft\Windows\CurrentVersion\Run";
+                Assert.Equal(Folder.AppFolder + "iPhone PC Suite.exe /start", Microsoft.Win32.Registry.GetValue(run, "iPhone PC Suite", null));
+                Config.ActiveRun = false;
+                Assert.Null(Microsoft.Win32.Registry.GetValue(run, "iPhone PC Suite", null));
                 Assert.True(Config.DisplayNewSMS);
                 Assert.Equal("en-US", Config.Language);
                 // The language menu's choice is where Resource looks for it at the next start.
