@@ -387,7 +387,7 @@ namespace selmevio.iPhone.PcSuite
                 {
                     ParameterizedThreadStart task = new ParameterizedThreadStart(delegate(object o)
                     {
-                        try { new WebClient().OpenRead(o as string); }
+                        try { using (new WebClient().OpenRead(o as string)) { } }
                         catch { }
                     });
                     new Thread(task) { IsBackground = true }.Start(url);

@@ -3,12 +3,14 @@ using System.Collections;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Net;
 using System.Reflection;
 using System.Windows.Forms;
 using selmevio.iPhone.PcSuite;
 using selmevio.ndWin32;
 using SolvaVel.UILibrary.CustomControl;
 using SolvaVel.UILibrary.UIForm;
+using Stubs.Web;
 using WebBackup;
 using WindowsComputer;
 using WindowsMobile;
@@ -214,6 +216,25 @@ namespace UnitTests
             Config.DisplayCall = call;
             Assert.True(options.IsDisposed);
             Assert.True(saved);
+        }
+
+        [Fact]
+        public void StatisticsReportsLeaveNoConnectionOpen()
+        {
+            // Each phone connection reports to the statistics address; through one proxy two
+            // connections are allowed, so a report left open stalls the ones after it.
+            int reports = 0;
+            WebServer web = new WebServer(phone);
+            web.Handle("/stat.php", r => { System.Threading.Interlocked.Increment(ref reports); return WebResponseInfo.Text("ok"); });
+            web.Start(0);
+            IWebProxy saved = WebRequest.DefaultWebProxy;
+            WebRequest.DefaultWebProxy = new WebProxy("127.0.0.1", web.Port);
+            for (int i = 0; i < 3; i++)
+                RunStateReport.BinReader.Open("connect", "pandapcsuite", "1.0", "ppc", "ppc", "1.0", "imei");
+            bool done = Pump(() => reports == 3, 10);
+            WebRequest.DefaultWebProxy = saved;
+            web.Stop();
+            Assert.True(done);
         }
 
         [Fact]
