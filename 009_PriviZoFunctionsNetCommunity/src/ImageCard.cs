@@ -60,64 +60,22 @@ namespace PriviZo.Functions.NetCommunity
         /// <summary>
         /// 是否选中上传
         /// </summary>
-        public bool Checked
-        {
-            get { return chkSelect.Checked; }
-            set { chkSelect.Checked = value; }
-        }
+        public bool Checked { get => chkSelect.Checked; set => chkSelect.Checked = value; }
 
         /// <summary>
         /// 照片
         /// </summary>
-        public Image Image
-        {
-            get { return picImage.Image; }
-            set { picImage.Image = value; }
-        }
+        public Image Image { get => picImage.Image; set => picImage.Image = value; }
 
-        public string LabelName
-        {
-            get { return lblName.Text; }
-            set { lblName.Text = value; }
-        }
-
-        public string LabelLocation
-        {
-            get { return lblLocation.Text; }
-            set { lblLocation.Text = value; }
-        }
-
-        public string LabelInfo
-        {
-            get { return lblInfo.Text; }
-            set { lblInfo.Text = value; }
-        }
+        public string LabelName { get => lblName.Text; set => lblName.Text = value; }
+        public string LabelLocation { get => lblLocation.Text; set => lblLocation.Text = value; }
+        public string LabelInfo { get => lblInfo.Text; set => lblInfo.Text = value; }
 
         /// <summary>
-        /// 照片名称
+        /// 照片名称、拍摄地点和标签
         /// </summary>
-        public string TextName
-        {
-            get { return txtName.Text; }
-            set { txtName.Text = value; }
-        }
-
-        /// <summary>
-        /// 拍摄地点
-        /// </summary>
-        public string TextLocation
-        {
-            get { return txtLocation.Text; }
-            set { txtLocation.Text = value; }
-        }
-
-        /// <summary>
-        /// 标签
-        /// </summary>
-        public string TextInfo
-        {
-            get { return txtInfo.Text; }
-            set { txtInfo.Text = value; }
-        }
+        public string TextName { get => txtName.Text; set => txtName.Text = value; }
+        public string TextLocation { get => txtLocation.Text; set => txtLocation.Text = value; }
+        public string TextInfo { get => txtInfo.Text; set => txtInfo.Text = value; }
     }
 }
