@@ -69,29 +69,11 @@ namespace SolvaVel.UILibrary.UIForm
             this.lvwPhoto.Size = new Size(606, 340);
             this.lvwPhoto.TabIndex = 1;
             this.lvwPhoto.View = View.LargeIcon;
-            // 
-            // btnAdd
-            // 
-            this.btnAdd.Location = new Point(17, 60);
-            this.btnAdd.Name = "btnAdd";
-            this.btnAdd.ndGuiPositionData = "20,9,20,9";
-            this.btnAdd.Size = new Size(73, 23);
+            this.InitButton(this.btnAdd, "btnAdd", new Point(17, 60), new Size(73, 23));
             this.btnAdd.Click += new EventHandler(this.btnAdd_Click);
-            // 
-            // btnUpload
-            // 
-            this.btnUpload.Location = new Point(96, 60);
-            this.btnUpload.Name = "btnUpload";
-            this.btnUpload.ndGuiPositionData = "20,9,20,9";
-            this.btnUpload.Size = new Size(73, 23);
+            this.InitButton(this.btnUpload, "btnUpload", new Point(96, 60), new Size(73, 23));
             this.btnUpload.Click += new EventHandler(this.btnUpload_Click);
-            // 
-            // btn_exit
-            // 
-            this.btn_exit.Location = new Point(550, 440);
-            this.btn_exit.Name = "btn_exit";
-            this.btn_exit.ndGuiPositionData = "20,9,20,9";
-            this.btn_exit.Size = new Size(73, 26);
+            this.InitButton(this.btn_exit, "btn_exit", new Point(550, 440), new Size(73, 26));
             this.btn_exit.Click += delegate { this.Close(); };
             // 
             // PhotoForm
@@ -126,17 +108,7 @@ namespace SolvaVel.UILibrary.UIForm
         protected override void SetSkinInterface()
         {
             base.SetSkinInterface();
-            this.ndGuiBackground = MyResourceDLL.GetImage("bgr_white");
-            foreach (ndPictureButton button in new[] { this.btnAdd, this.btnUpload })
-            {
-                button.MouseDownImage = MyResourceDLL.GetImage("button1_d");
-                button.MouseHoverImage = MyResourceDLL.GetImage("button1_h");
-                button.MouseLeaveImage = MyResourceDLL.GetImage("button1");
-            }
-            this.btn_exit.MouseDownImage = MyResourceDLL.GetImage("button_d");
-            this.btn_exit.MouseHoverImage = MyResourceDLL.GetImage("button_h");
-            this.btn_exit.MouseLeaveImage = MyResourceDLL.GetImage("button");
-            SetTitleButtonImages(false);
+            SetListSkin(false, btnAdd, btnUpload, btn_exit);
         }
 
         /// <summary>

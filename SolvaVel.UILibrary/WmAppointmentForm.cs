@@ -44,21 +44,9 @@ namespace SolvaVel.UILibrary
             this.lvwList.Size = new Size(616, 300);
             this.lvwList.TabIndex = 1;
             this.lvwList.View = View.Details;
-            // 
-            // btnRefresh
-            // 
-            this.btnRefresh.Location = new Point(17, 60);
-            this.btnRefresh.Name = "btnRefresh";
-            this.btnRefresh.ndGuiPositionData = "20,9,20,9";
-            this.btnRefresh.Size = new Size(73, 23);
+            this.InitButton(this.btnRefresh, "btnRefresh", new Point(17, 60), new Size(73, 23));
             this.btnRefresh.Click += new EventHandler(this.btnRefresh_Click);
-            // 
-            // btn_exit
-            // 
-            this.btn_exit.Location = new Point(560, 400);
-            this.btn_exit.Name = "btn_exit";
-            this.btn_exit.ndGuiPositionData = "20,9,20,9";
-            this.btn_exit.Size = new Size(73, 26);
+            this.InitButton(this.btn_exit, "btn_exit", new Point(560, 400), new Size(73, 26));
             this.btn_exit.Click += delegate { this.Close(); };
             // 
             // WmAppointmentForm
@@ -94,14 +82,7 @@ namespace SolvaVel.UILibrary
         protected override void SetSkinInterface()
         {
             base.SetSkinInterface();
-            this.ndGuiBackground = MyResourceDLL.GetImage("bgr_white");
-            this.btnRefresh.MouseDownImage = MyResourceDLL.GetImage("button1_d");
-            this.btnRefresh.MouseHoverImage = MyResourceDLL.GetImage("button1_h");
-            this.btnRefresh.MouseLeaveImage = MyResourceDLL.GetImage("button1");
-            this.btn_exit.MouseDownImage = MyResourceDLL.GetImage("button_d");
-            this.btn_exit.MouseHoverImage = MyResourceDLL.GetImage("button_h");
-            this.btn_exit.MouseLeaveImage = MyResourceDLL.GetImage("button");
-            SetTitleButtonImages(true);
+            SetListSkin(true, btnRefresh, btn_exit);
         }
 
         /// <summary>

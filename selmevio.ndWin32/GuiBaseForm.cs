@@ -2,6 +2,7 @@ using System;
 using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
+using PriviZo.Windows.Controls;
 
 namespace selmevio.ndWin32
 {
@@ -53,6 +54,70 @@ namespace selmevio.ndWin32
             {
                 SetButtonImages(btn_maximize, "maximize");
             }
+        }
+
+        /// <summary>
+        /// 白色小窗体（背景 background_white_small）的皮肤：buttons 用 button 图片，标题按钮用皮肤图片，
+        /// 窗体按背景的形状裁剪，改变大小时重新裁剪
+        /// </summary>
+        protected void SetDialogSkin(params ndButton[] buttons)
+        {
+            this.ndGuiBackground = MyResourceDLL.GetImage("background_white_small");
+            foreach (ndButton button in buttons)
+            {
+                button.ndImageMouseDown = MyResourceDLL.GetImage("button_d");
+                button.ndImageMouseHover = MyResourceDLL.GetImage("button_h");
+                button.ndImageMouseLeave = MyResourceDLL.GetImage("button");
+            }
+            SetTitleButtonImages(false);
+            CutToBackground(this, EventArgs.Empty);
+            this.Resize += CutToBackground;
+        }
+
+        private void CutToBackground(object sender, EventArgs e)
+        {
+            BitmapRegion.CreateControlRegion(this, this.ndGuiBackground);
+        }
+
+        /// <summary>
+        /// 列表窗体（背景 bgr_white）的皮肤：buttons 中的 btn_exit 用 button 图片，其余用 button1 图片；
+        /// 标题按钮用皮肤图片，maximize 为 true 时也设最大化按钮
+        /// </summary>
+        protected void SetListSkin(bool maximize, params ndPictureButton[] buttons)
+        {
+            this.ndGuiBackground = MyResourceDLL.GetImage("bgr_white");
+            foreach (ndPictureButton button in buttons)
+            {
+                SetButtonImages(button, button.Name == "btn_exit" ? "button" : "button1");
+            }
+            SetTitleButtonImages(maximize);
+        }
+
+        /// <summary>
+        /// 白色小窗体上的文字按钮
+        /// </summary>
+        protected void InitButton(ndButton button, string name, Point location, Size size)
+        {
+            button.Name = name;
+            button.BackColor = Color.Transparent;
+            button.Location = location;
+            button.Size = size;
+            button.ndAutoSize = false;
+            button.ndSplit = "3,3,3,3";
+            button.ndTextAlign = ContentAlignment.MiddleCenter;
+            button.ndTextColor = Color.White;
+            button.TabStop = false;
+        }
+
+        /// <summary>
+        /// 列表窗体上的图片按钮
+        /// </summary>
+        protected void InitButton(ndPictureButton button, string name, Point location, Size size)
+        {
+            button.Location = location;
+            button.Name = name;
+            button.ndGuiPositionData = "20,9,20,9";
+            button.Size = size;
         }
 
         private static void SetButtonImages(ndPictureButton button, string name)

@@ -19,7 +19,7 @@ namespace WebBackup
     /// 用密码解压后交给 WebRestoreForm。手机以 IMEI（DeviceInformation.Serial）区分，
     /// 服务地址取自 Settings 的 WebBackup_WebReference_ResBackupService。
     /// </summary>
-    public class WebBackupForm : GuiBaseForm
+    public class WebBackupForm : SyncProgressForm
     {
         /// <summary>
         /// 服务上每部手机的备份文件名
@@ -35,16 +35,8 @@ namespace WebBackup
         private CheckBox chkNote;
         private ListBox lstFiles;
         private ndButton btnAddFile;
-        private Label lblSub;
-        private ndProgressBar pgbSub;
-        private Label lblMain;
-        private ndProgressBar pgbMain;
-        private ndButton btnStart;
-        private ndButton btnCancel;
 
         private readonly bool isRestore;
-        private bool isRunning;
-        private bool isCancel;
 
         public WebBackupForm(bool restore)
         {
@@ -68,12 +60,6 @@ namespace WebBackup
             this.chkNote = new CheckBox();
             this.lstFiles = new ListBox();
             this.btnAddFile = new ndButton();
-            this.lblSub = new Label();
-            this.pgbSub = new ndProgressBar();
-            this.lblMain = new Label();
-            this.pgbMain = new ndProgressBar();
-            this.btnStart = new ndButton();
-            this.btnCancel = new ndButton();
             this.SuspendLayout();
 
             this.lblInfo.BackColor = Color.Transparent;
@@ -93,32 +79,11 @@ namespace WebBackup
             this.lstFiles.HorizontalScrollbar = true;
             this.lstFiles.Location = new Point(220, 80);
             this.lstFiles.Size = new Size(310, 100);
-            this.InitButton(this.btnAddFile, new Point(430, 188), new Size(100, 23));
+            this.InitButton(this.btnAddFile, "btnAddFile", new Point(430, 188), new Size(100, 23));
             this.btnAddFile.Click += new EventHandler(this.btnAddFile_Click);
 
-            this.lblSub.BackColor = Color.Transparent;
-            this.lblSub.AutoEllipsis = true;
-            this.lblSub.Location = new Point(30, 222);
-            this.lblSub.Size = new Size(500, 20);
-            this.pgbSub.BackColor = Color.Transparent;
-            this.pgbSub.Location = new Point(30, 244);
-            this.pgbSub.Size = new Size(500, 17);
-            this.pgbSub.Maximum = 100L;
-            this.lblMain.BackColor = Color.Transparent;
-            this.lblMain.AutoEllipsis = true;
-            this.lblMain.Location = new Point(30, 268);
-            this.lblMain.Size = new Size(500, 20);
-            this.pgbMain.BackColor = Color.Transparent;
-            this.pgbMain.Location = new Point(30, 290);
-            this.pgbMain.Size = new Size(500, 17);
-            this.pgbMain.Maximum = 100L;
-
-            this.InitButton(this.btnStart, new Point(374, 330), new Size(75, 23));
-            this.btnStart.Anchor = AnchorStyles.Bottom | AnchorStyles.Right;
+            this.InitProgress(222);
             this.btnStart.Click += new EventHandler(this.btnStart_Click);
-            this.InitButton(this.btnCancel, new Point(455, 330), new Size(75, 23));
-            this.btnCancel.Anchor = AnchorStyles.Bottom | AnchorStyles.Right;
-            this.btnCancel.Click += new EventHandler(this.btnCancel_Click);
 
             this.ClientSize = new Size(560, 370);
             this.Controls.AddRange(new Control[] { lblInfo, chkContact, chkSMS, chkCallHistory, chkBook, chkNote, lstFiles, btnAddFile, lblSub, pgbSub, lblMain, pgbMain, btnStart, btnCancel });
@@ -127,20 +92,7 @@ namespace WebBackup
             this.Name = "WebBackupForm";
             this.ndGuiPositionData = "180,60,20,55";
             this.StartPosition = FormStartPosition.CenterScreen;
-            this.Resize += new EventHandler(this.WebBackupForm_Resize);
             this.ResumeLayout(false);
-        }
-
-        private void InitButton(ndButton button, Point location, Size size)
-        {
-            button.BackColor = Color.Transparent;
-            button.Location = location;
-            button.Size = size;
-            button.ndAutoSize = false;
-            button.ndSplit = "3,3,3,3";
-            button.ndTextAlign = ContentAlignment.MiddleCenter;
-            button.ndTextColor = Color.White;
-            button.TabStop = false;
         }
 
         protected override void SetInterface()
@@ -162,20 +114,7 @@ namespace WebBackup
         protected override void SetSkinInterface()
         {
             base.SetSkinInterface();
-            this.ndGuiBackground = MyResourceDLL.GetImage("background_white_small");
-            foreach (ndButton button in new ndButton[] { btnAddFile, btnStart, btnCancel })
-            {
-                button.ndImageMouseDown = MyResourceDLL.GetImage("button_d");
-                button.ndImageMouseHover = MyResourceDLL.GetImage("button_h");
-                button.ndImageMouseLeave = MyResourceDLL.GetImage("button");
-            }
-            SetTitleButtonImages(false);
-            WebBackupForm_Resize(null, null);
-        }
-
-        private void WebBackupForm_Resize(object sender, EventArgs e)
-        {
-            BitmapRegion.CreateControlRegion(this, ndGuiBackground);
+            SetDialogSkin(btnAddFile, btnStart, btnCancel);
         }
 
         #endregion
@@ -216,56 +155,24 @@ namespace WebBackup
 
         private void btnStart_Click(object sender, EventArgs e)
         {
-            if (isRunning)
+            Run(delegate
             {
-                return;
-            }
-            if (!Device.Instance.IsConnected)
-            {
-                ShowMessage("InterOp.NoConnected");
-                return;
-            }
-            isRunning = true;
-            isCancel = false;
-            btnStart.Enabled = false;
-            try
-            {
-                if (isRestore)
+                try
                 {
-                    Restore();
+                    if (isRestore)
+                    {
+                        Restore();
+                    }
+                    else
+                    {
+                        Backup();
+                    }
                 }
-                else
+                catch (WebException)
                 {
-                    Backup();
+                    ShowMessage("WebBackup.NoService");
                 }
-            }
-            catch (WebException)
-            {
-                ShowMessage("WebBackup.NoService");
-            }
-            finally
-            {
-                isRunning = false;
-                if (!IsDisposed)
-                {
-                    btnStart.Enabled = true;
-                    btnCancel.Enabled = true;
-                }
-            }
-        }
-
-        private void btnCancel_Click(object sender, EventArgs e)
-        {
-            if (isRunning)
-            {
-                btnCancel.Enabled = false;
-                isCancel = true;
-            }
-            else
-            {
-                DialogResult = DialogResult.Cancel;
-                Close();
-            }
+            });
         }
 
         #endregion
@@ -327,8 +234,7 @@ namespace WebBackup
                     ShowMessage("WebBackup.BackupFailed");
                     return;
                 }
-                MessageBox.Show(string.Format(Resource.GetInstance().GetString("WebBackup.BackupSuccess"), saved),
-                    Resource.GetInstance().GetString("InterOp.ContactSyncGuide.Alert"), MessageBoxButtons.OK, MessageBoxIcon.Information);
+                ShowMessage("WebBackup.BackupSuccess", saved);
                 DialogResult = DialogResult.OK;
                 Close();
             }
@@ -426,28 +332,6 @@ namespace WebBackup
             }
         }
 
-        private SyncManager NewSyncManager(string folder)
-        {
-            SyncManager manager = new SyncManager(folder);
-            manager.SyncSubProgress += delegate(object sender, SyncProgressEventArgs args)
-            {
-                pgbSub.Value = 100 * args.Step / (args.Total == 0 ? 1 : args.Total);
-                lblSub.Text = args.Text;
-                Application.DoEvents();
-            };
-            manager.SyncMainProgress += delegate(object sender, SyncProgressEventArgs args)
-            {
-                pgbMain.Value = 100 * args.Step / (args.Total == 0 ? 1 : args.Total);
-                lblMain.Text = args.Text;
-                Application.DoEvents();
-                if (isCancel || !Device.Instance.IsConnected)
-                {
-                    args.Cancel = true;
-                }
-            };
-            return manager;
-        }
-
         /// <summary>
         /// 服务所在的文件夹（服务地址去掉最后一段），如 http://host/service/
         /// </summary>
@@ -476,12 +360,6 @@ namespace WebBackup
             catch (IOException)
             {
             }
-        }
-
-        private void ShowMessage(string key)
-        {
-            MessageBox.Show(Resource.GetInstance().GetString(key), Resource.GetInstance().GetString("InterOp.ContactSyncGuide.Alert"),
-                MessageBoxButtons.OK, MessageBoxIcon.Information);
         }
 
         #endregion

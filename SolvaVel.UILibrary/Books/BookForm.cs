@@ -68,13 +68,13 @@ namespace SolvaVel.UILibrary.Books
             this.lvBooks.Columns.Add("size", "", 120);
             this.lvBooks.DoubleClick += new EventHandler(this.btnRead_Click);
             this.lvBooks.SelectedIndexChanged += delegate { EnableButtons(); };
-            this.InitButton(this.btnRead, "btnRead", new Point(252, 276));
+            this.InitButton(this.btnRead, "btnRead", new Point(252, 276), new Size(75, 23));
             this.btnRead.Click += new EventHandler(this.btnRead_Click);
-            this.InitButton(this.btnAdd, "btnAdd", new Point(332, 276));
+            this.InitButton(this.btnAdd, "btnAdd", new Point(332, 276), new Size(75, 23));
             this.btnAdd.Click += new EventHandler(this.btnAdd_Click);
-            this.InitButton(this.btnDelete, "btnDelete", new Point(412, 276));
+            this.InitButton(this.btnDelete, "btnDelete", new Point(412, 276), new Size(75, 23));
             this.btnDelete.Click += new EventHandler(this.btnDelete_Click);
-            this.InitButton(this.btnRefresh, "btnRefresh", new Point(492, 276));
+            this.InitButton(this.btnRefresh, "btnRefresh", new Point(492, 276), new Size(75, 23));
             this.btnRefresh.Click += delegate { LoadBooks(); };
 
             this.lblHistory.Location = new Point(30, 310);
@@ -89,7 +89,7 @@ namespace SolvaVel.UILibrary.Books
             this.lvHistory.Columns.Add("comment", "", 220);
             this.lvHistory.Columns.Add("time", "", 120);
             this.lvHistory.DoubleClick += new EventHandler(this.lvHistory_DoubleClick);
-            this.InitButton(this.btn_exit, "btn_exit", new Point(492, 445));
+            this.InitButton(this.btn_exit, "btn_exit", new Point(492, 445), new Size(75, 23));
             this.btn_exit.Click += delegate { this.Close(); };
 
             this.ClientSize = new Size(600, 485);
@@ -98,21 +98,7 @@ namespace SolvaVel.UILibrary.Books
             this.Name = "BookForm";
             this.ndGuiPositionData = "180,60,20,55";
             this.StartPosition = FormStartPosition.CenterScreen;
-            this.Resize += new EventHandler(this.BookForm_Resize);
             this.ResumeLayout(false);
-        }
-
-        private void InitButton(ndButton button, string name, Point location)
-        {
-            button.Name = name;
-            button.BackColor = Color.Transparent;
-            button.Location = location;
-            button.Size = new Size(75, 23);
-            button.ndAutoSize = false;
-            button.ndSplit = "3,3,3,3";
-            button.ndTextAlign = ContentAlignment.MiddleCenter;
-            button.ndTextColor = Color.White;
-            button.TabStop = false;
         }
 
         protected override void InitControls()
@@ -142,20 +128,7 @@ namespace SolvaVel.UILibrary.Books
         protected override void SetSkinInterface()
         {
             base.SetSkinInterface();
-            this.ndGuiBackground = MyResourceDLL.GetImage("background_white_small");
-            foreach (ndButton button in new ndButton[] { btnRead, btnAdd, btnDelete, btnRefresh, btn_exit })
-            {
-                button.ndImageMouseDown = MyResourceDLL.GetImage("button_d");
-                button.ndImageMouseHover = MyResourceDLL.GetImage("button_h");
-                button.ndImageMouseLeave = MyResourceDLL.GetImage("button");
-            }
-            SetTitleButtonImages(false);
-            BookForm_Resize(null, null);
-        }
-
-        private void BookForm_Resize(object sender, EventArgs e)
-        {
-            BitmapRegion.CreateControlRegion(this, ndGuiBackground);
+            SetDialogSkin(btnRead, btnAdd, btnDelete, btnRefresh, btn_exit);
         }
 
         protected override void Dispose(bool disposing)

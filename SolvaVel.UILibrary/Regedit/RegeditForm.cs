@@ -47,14 +47,8 @@ namespace SolvaVel.UILibrary.Regedit
             this.txtKey.Size = new Size(585, 21);
             this.txtKey.TabIndex = 0;
             this.txtKey.KeyDown += new KeyEventHandler(this.txtKey_KeyDown);
-            // 
-            // btnOpen
-            // 
             this.btnOpen.Anchor = AnchorStyles.Top | AnchorStyles.Right;
-            this.btnOpen.Location = new Point(610, 60);
-            this.btnOpen.Name = "btnOpen";
-            this.btnOpen.ndGuiPositionData = "20,9,20,9";
-            this.btnOpen.Size = new Size(73, 23);
+            this.InitButton(this.btnOpen, "btnOpen", new Point(610, 60), new Size(73, 23));
             this.btnOpen.Click += new EventHandler(this.btnOpen_Click);
             // 
             // tvwKeys
@@ -79,13 +73,7 @@ namespace SolvaVel.UILibrary.Regedit
             this.lvwValues.Size = new Size(440, 340);
             this.lvwValues.TabIndex = 2;
             this.lvwValues.View = View.Details;
-            // 
-            // btn_exit
-            // 
-            this.btn_exit.Location = new Point(610, 440);
-            this.btn_exit.Name = "btn_exit";
-            this.btn_exit.ndGuiPositionData = "20,9,20,9";
-            this.btn_exit.Size = new Size(73, 26);
+            this.InitButton(this.btn_exit, "btn_exit", new Point(610, 440), new Size(73, 26));
             this.btn_exit.Click += delegate { this.Close(); };
             // 
             // RegeditForm
@@ -132,14 +120,7 @@ namespace SolvaVel.UILibrary.Regedit
         protected override void SetSkinInterface()
         {
             base.SetSkinInterface();
-            this.ndGuiBackground = MyResourceDLL.GetImage("bgr_white");
-            this.btnOpen.MouseDownImage = MyResourceDLL.GetImage("button1_d");
-            this.btnOpen.MouseHoverImage = MyResourceDLL.GetImage("button1_h");
-            this.btnOpen.MouseLeaveImage = MyResourceDLL.GetImage("button1");
-            this.btn_exit.MouseDownImage = MyResourceDLL.GetImage("button_d");
-            this.btn_exit.MouseHoverImage = MyResourceDLL.GetImage("button_h");
-            this.btn_exit.MouseLeaveImage = MyResourceDLL.GetImage("button");
-            SetTitleButtonImages(true);
+            SetListSkin(true, btnOpen, btn_exit);
         }
 
         private void txtKey_KeyDown(object sender, KeyEventArgs e)

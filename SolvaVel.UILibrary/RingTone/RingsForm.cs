@@ -39,13 +39,7 @@ namespace SolvaVel.UILibrary.RingTone
             this.btnDelete = new ndPictureButton();
             this.btn_exit = new ndPictureButton();
             this.SuspendLayout();
-            // 
-            // btnAdd
-            // 
-            this.btnAdd.Location = new Point(17, 60);
-            this.btnAdd.Name = "btnAdd";
-            this.btnAdd.ndGuiPositionData = "20,9,20,9";
-            this.btnAdd.Size = new Size(73, 23);
+            this.InitButton(this.btnAdd, "btnAdd", new Point(17, 60), new Size(73, 23));
             this.btnAdd.Click += new EventHandler(this.btnAdd_Click);
             // 
             // btnDelete
@@ -70,13 +64,7 @@ namespace SolvaVel.UILibrary.RingTone
             this.lvwRings.TabIndex = 1;
             this.lvwRings.View = View.Details;
             this.lvwRings.SelectedIndexChanged += new EventHandler(this.lvwRings_SelectedIndexChanged);
-            // 
-            // btn_exit
-            // 
-            this.btn_exit.Location = new Point(510, 400);
-            this.btn_exit.Name = "btn_exit";
-            this.btn_exit.ndGuiPositionData = "20,9,20,9";
-            this.btn_exit.Size = new Size(73, 26);
+            this.InitButton(this.btn_exit, "btn_exit", new Point(510, 400), new Size(73, 26));
             this.btn_exit.Click += delegate { this.Close(); };
             // 
             // RingsForm
@@ -114,17 +102,7 @@ namespace SolvaVel.UILibrary.RingTone
         protected override void SetSkinInterface()
         {
             base.SetSkinInterface();
-            this.ndGuiBackground = MyResourceDLL.GetImage("bgr_white");
-            foreach (ndPictureButton button in new ndPictureButton[] { btnAdd, btnDelete })
-            {
-                button.MouseDownImage = MyResourceDLL.GetImage("button1_d");
-                button.MouseHoverImage = MyResourceDLL.GetImage("button1_h");
-                button.MouseLeaveImage = MyResourceDLL.GetImage("button1");
-            }
-            this.btn_exit.MouseDownImage = MyResourceDLL.GetImage("button_d");
-            this.btn_exit.MouseHoverImage = MyResourceDLL.GetImage("button_h");
-            this.btn_exit.MouseLeaveImage = MyResourceDLL.GetImage("button");
-            SetTitleButtonImages(false);
+            SetListSkin(false, btnAdd, btnDelete, btn_exit);
         }
 
         /// <summary>

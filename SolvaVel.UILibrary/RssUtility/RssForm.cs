@@ -124,21 +124,7 @@ namespace SolvaVel.UILibrary.RssUtility
             this.Name = "RssForm";
             this.ndGuiPositionData = "180,60,20,55";
             this.StartPosition = FormStartPosition.CenterScreen;
-            this.Resize += new EventHandler(this.RssForm_Resize);
             this.ResumeLayout(false);
-        }
-
-        private void InitButton(ndButton button, string name, Point location, Size size)
-        {
-            button.Name = name;
-            button.BackColor = Color.Transparent;
-            button.Location = location;
-            button.Size = size;
-            button.ndAutoSize = false;
-            button.ndSplit = "3,3,3,3";
-            button.ndTextAlign = ContentAlignment.MiddleCenter;
-            button.ndTextColor = Color.White;
-            button.TabStop = false;
         }
 
         protected override void InitControls()
@@ -176,20 +162,7 @@ namespace SolvaVel.UILibrary.RssUtility
         protected override void SetSkinInterface()
         {
             base.SetSkinInterface();
-            this.ndGuiBackground = MyResourceDLL.GetImage("background_white_small");
-            foreach (ndButton button in new ndButton[] { btnAdd, btnDelete, btnRefresh, btnSendToPhone, btn_exit })
-            {
-                button.ndImageMouseDown = MyResourceDLL.GetImage("button_d");
-                button.ndImageMouseHover = MyResourceDLL.GetImage("button_h");
-                button.ndImageMouseLeave = MyResourceDLL.GetImage("button");
-            }
-            SetTitleButtonImages(false);
-            RssForm_Resize(null, null);
-        }
-
-        private void RssForm_Resize(object sender, EventArgs e)
-        {
-            BitmapRegion.CreateControlRegion(this, ndGuiBackground);
+            SetDialogSkin(btnAdd, btnDelete, btnRefresh, btnSendToPhone, btn_exit);
         }
 
         protected override void Dispose(bool disposing)

@@ -41,29 +41,11 @@ namespace SolvaVel.UILibrary.Screensnap
             this.mobileShow.Name = "mobileShow";
             this.mobileShow.Size = new Size(326, 404);
             this.mobileShow.TabIndex = 1;
-            // 
-            // btnRefresh
-            // 
-            this.btnRefresh.Location = new Point(17, 60);
-            this.btnRefresh.Name = "btnRefresh";
-            this.btnRefresh.ndGuiPositionData = "20,9,20,9";
-            this.btnRefresh.Size = new Size(73, 23);
+            this.InitButton(this.btnRefresh, "btnRefresh", new Point(17, 60), new Size(73, 23));
             this.btnRefresh.Click += new EventHandler(this.btnRefresh_Click);
-            // 
-            // btnSave
-            // 
-            this.btnSave.Location = new Point(95, 60);
-            this.btnSave.Name = "btnSave";
-            this.btnSave.ndGuiPositionData = "20,9,20,9";
-            this.btnSave.Size = new Size(73, 23);
+            this.InitButton(this.btnSave, "btnSave", new Point(95, 60), new Size(73, 23));
             this.btnSave.Click += new EventHandler(this.btnSave_Click);
-            // 
-            // btn_exit
-            // 
-            this.btn_exit.Location = new Point(270, 504);
-            this.btn_exit.Name = "btn_exit";
-            this.btn_exit.ndGuiPositionData = "20,9,20,9";
-            this.btn_exit.Size = new Size(73, 26);
+            this.InitButton(this.btn_exit, "btn_exit", new Point(270, 504), new Size(73, 26));
             this.btn_exit.Click += delegate { this.Close(); };
             // 
             // Screensnap
@@ -105,17 +87,7 @@ namespace SolvaVel.UILibrary.Screensnap
         protected override void SetSkinInterface()
         {
             base.SetSkinInterface();
-            this.ndGuiBackground = MyResourceDLL.GetImage("bgr_white");
-            foreach (ndPictureButton button in new ndPictureButton[] { btnRefresh, btnSave })
-            {
-                button.MouseDownImage = MyResourceDLL.GetImage("button1_d");
-                button.MouseHoverImage = MyResourceDLL.GetImage("button1_h");
-                button.MouseLeaveImage = MyResourceDLL.GetImage("button1");
-            }
-            this.btn_exit.MouseDownImage = MyResourceDLL.GetImage("button_d");
-            this.btn_exit.MouseHoverImage = MyResourceDLL.GetImage("button_h");
-            this.btn_exit.MouseLeaveImage = MyResourceDLL.GetImage("button");
-            SetTitleButtonImages(true);
+            SetListSkin(true, btnRefresh, btnSave, btn_exit);
         }
 
         /// <summary>

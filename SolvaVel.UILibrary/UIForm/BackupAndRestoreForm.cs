@@ -54,14 +54,7 @@ namespace SolvaVel.UILibrary.UIForm
             string[] names = { "backuptolocal", "restorefromlocal", "backuptonet", "restorefromnet" };
             for (int i = 0; i < buttons.Length; i++)
             {
-                buttons[i].BackColor = Color.Transparent;
-                buttons[i].Location = new Point(60, 84 + i * 36);
-                buttons[i].Size = new Size(240, 28);
-                buttons[i].ndAutoSize = false;
-                buttons[i].ndSplit = "3,3,3,3";
-                buttons[i].ndTextAlign = ContentAlignment.MiddleCenter;
-                buttons[i].ndTextColor = Color.White;
-                buttons[i].TabStop = false;
+                this.InitButton(buttons[i], names[i], new Point(60, 84 + i * 36), new Size(240, 28));
                 buttons[i].Tag = names[i];
                 buttons[i].Click += new EventHandler(this.btnItem_Click);
             }
@@ -75,7 +68,6 @@ namespace SolvaVel.UILibrary.UIForm
             this.ndGuiPositionData = "180,60,20,55";
             this.ShowInTaskbar = false;
             this.StartPosition = FormStartPosition.CenterScreen;
-            this.Resize += new EventHandler(this.BackupAndRestoreForm_Resize);
             this.ResumeLayout(false);
         }
 
@@ -94,22 +86,7 @@ namespace SolvaVel.UILibrary.UIForm
         protected override void SetSkinInterface()
         {
             base.SetSkinInterface();
-            this.ndGuiBackground = MyResourceDLL.GetImage("background_white_small");
-            foreach (ndButton button in new ndButton[] { btnBackupToLocal, btnRestoreFromLocal, btnBackupToNet, btnRestoreFromNet })
-            {
-                button.ndImageMouseDown = MyResourceDLL.GetImage("button_d");
-                button.ndImageMouseHover = MyResourceDLL.GetImage("button_h");
-                button.ndImageMouseLeave = MyResourceDLL.GetImage("button");
-            }
-            this.btn_close.MouseDownImage = MyResourceDLL.GetImage("close_d");
-            this.btn_close.MouseHoverImage = MyResourceDLL.GetImage("close_h");
-            this.btn_close.MouseLeaveImage = MyResourceDLL.GetImage("close");
-            BackupAndRestoreForm_Resize(null, null);
-        }
-
-        private void BackupAndRestoreForm_Resize(object sender, EventArgs e)
-        {
-            BitmapRegion.CreateControlRegion(this, ndGuiBackground);
+            SetDialogSkin(btnBackupToLocal, btnRestoreFromLocal, btnBackupToNet, btnRestoreFromNet);
         }
 
         #endregion

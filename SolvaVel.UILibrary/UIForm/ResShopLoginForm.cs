@@ -56,9 +56,9 @@ namespace SolvaVel.UILibrary.UIForm
             this.txtPassword.Location = new Point(120, 87);
             this.txtPassword.Size = new Size(180, 21);
             this.txtPassword.PasswordChar = '*';
-            this.InitButton(this.btnOK, "btnOK", new Point(144, 135));
+            this.InitButton(this.btnOK, "btnOK", new Point(144, 135), new Size(75, 23));
             this.btnOK.Click += new EventHandler(this.btnOK_Click);
-            this.InitButton(this.btnCancel, "btnCancel", new Point(225, 135));
+            this.InitButton(this.btnCancel, "btnCancel", new Point(225, 135), new Size(75, 23));
             this.btnCancel.Click += delegate { this.DialogResult = DialogResult.Cancel; };
 
             this.ClientSize = new Size(330, 180);
@@ -68,21 +68,7 @@ namespace SolvaVel.UILibrary.UIForm
             this.Name = "ResShopLoginForm";
             this.ndGuiPositionData = "180,60,20,55";
             this.StartPosition = FormStartPosition.CenterScreen;
-            this.Resize += new EventHandler(this.ResShopLoginForm_Resize);
             this.ResumeLayout(false);
-        }
-
-        private void InitButton(ndButton button, string name, Point location)
-        {
-            button.Name = name;
-            button.BackColor = Color.Transparent;
-            button.Location = location;
-            button.Size = new Size(75, 23);
-            button.ndAutoSize = false;
-            button.ndSplit = "3,3,3,3";
-            button.ndTextAlign = ContentAlignment.MiddleCenter;
-            button.ndTextColor = Color.White;
-            button.TabStop = false;
         }
 
         protected override void SetInterface()
@@ -98,22 +84,7 @@ namespace SolvaVel.UILibrary.UIForm
         protected override void SetSkinInterface()
         {
             base.SetSkinInterface();
-            this.ndGuiBackground = MyResourceDLL.GetImage("background_white_small");
-            foreach (ndButton button in new ndButton[] { btnOK, btnCancel })
-            {
-                button.ndImageMouseDown = MyResourceDLL.GetImage("button_d");
-                button.ndImageMouseHover = MyResourceDLL.GetImage("button_h");
-                button.ndImageMouseLeave = MyResourceDLL.GetImage("button");
-            }
-            this.btn_close.MouseDownImage = MyResourceDLL.GetImage("close_d");
-            this.btn_close.MouseHoverImage = MyResourceDLL.GetImage("close_h");
-            this.btn_close.MouseLeaveImage = MyResourceDLL.GetImage("close");
-            ResShopLoginForm_Resize(null, null);
-        }
-
-        private void ResShopLoginForm_Resize(object sender, EventArgs e)
-        {
-            BitmapRegion.CreateControlRegion(this, ndGuiBackground);
+            SetDialogSkin(btnOK, btnCancel);
         }
 
         protected override void Dispose(bool disposing)

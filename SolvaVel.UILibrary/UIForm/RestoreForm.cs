@@ -48,10 +48,12 @@ namespace SolvaVel.UILibrary.UIForm
             this.lstBackups.Size = new Size(500, 160);
             this.lstBackups.SelectedIndexChanged += delegate { btnRestore.Enabled = lstBackups.SelectedIndex >= 0; };
 
-            this.InitButton(this.btnRestore, new Point(374, 260));
+            this.InitButton(this.btnRestore, "btnRestore", new Point(374, 260), new Size(75, 23));
+            this.AddToControl(this.btnRestore);
             this.btnRestore.Enabled = false;
             this.btnRestore.Click += new EventHandler(this.btnRestore_Click);
-            this.InitButton(this.btnCancel, new Point(455, 260));
+            this.InitButton(this.btnCancel, "btnCancel", new Point(455, 260), new Size(75, 23));
+            this.AddToControl(this.btnCancel);
             this.btnCancel.Click += delegate { DialogResult = DialogResult.Cancel; Close(); };
 
             this.ClientSize = new Size(560, 300);
@@ -61,21 +63,7 @@ namespace SolvaVel.UILibrary.UIForm
             this.Name = "RestoreForm";
             this.ndGuiPositionData = "180,60,20,55";
             this.StartPosition = FormStartPosition.CenterScreen;
-            this.Resize += new EventHandler(this.RestoreForm_Resize);
             this.ResumeLayout(false);
-        }
-
-        private void InitButton(ndButton button, Point location)
-        {
-            button.Anchor = AnchorStyles.Bottom | AnchorStyles.Right;
-            button.BackColor = Color.Transparent;
-            button.Location = location;
-            button.Size = new Size(75, 23);
-            button.ndAutoSize = false;
-            button.ndSplit = "3,3,3,3";
-            button.ndTextAlign = ContentAlignment.MiddleCenter;
-            button.ndTextColor = Color.White;
-            button.TabStop = false;
         }
 
         /// <summary>
@@ -113,20 +101,7 @@ namespace SolvaVel.UILibrary.UIForm
         protected override void SetSkinInterface()
         {
             base.SetSkinInterface();
-            this.ndGuiBackground = MyResourceDLL.GetImage("background_white_small");
-            foreach (ndButton button in new ndButton[] { btnRestore, btnCancel })
-            {
-                button.ndImageMouseDown = MyResourceDLL.GetImage("button_d");
-                button.ndImageMouseHover = MyResourceDLL.GetImage("button_h");
-                button.ndImageMouseLeave = MyResourceDLL.GetImage("button");
-            }
-            SetTitleButtonImages(false);
-            RestoreForm_Resize(null, null);
-        }
-
-        private void RestoreForm_Resize(object sender, EventArgs e)
-        {
-            BitmapRegion.CreateControlRegion(this, ndGuiBackground);
+            SetDialogSkin(btnRestore, btnCancel);
         }
 
         #endregion

@@ -76,21 +76,7 @@ namespace SolvaVel.UILibrary.Wallpaper
             this.Name = "Wallpaper";
             this.ndGuiPositionData = "180,60,20,55";
             this.StartPosition = FormStartPosition.CenterScreen;
-            this.Resize += new EventHandler(this.Wallpaper_Resize);
             this.ResumeLayout(false);
-        }
-
-        private void InitButton(ndButton button, string name, Point location, Size size)
-        {
-            button.Name = name;
-            button.BackColor = Color.Transparent;
-            button.Location = location;
-            button.Size = size;
-            button.ndAutoSize = false;
-            button.ndSplit = "3,3,3,3";
-            button.ndTextAlign = ContentAlignment.MiddleCenter;
-            button.ndTextColor = Color.White;
-            button.TabStop = false;
         }
 
         protected override void InitControls()
@@ -118,20 +104,7 @@ namespace SolvaVel.UILibrary.Wallpaper
         protected override void SetSkinInterface()
         {
             base.SetSkinInterface();
-            this.ndGuiBackground = MyResourceDLL.GetImage("background_white_small");
-            foreach (ndButton button in new ndButton[] { btnBrowse, btnSetWallpaper, btn_exit })
-            {
-                button.ndImageMouseDown = MyResourceDLL.GetImage("button_d");
-                button.ndImageMouseHover = MyResourceDLL.GetImage("button_h");
-                button.ndImageMouseLeave = MyResourceDLL.GetImage("button");
-            }
-            SetTitleButtonImages(false);
-            Wallpaper_Resize(null, null);
-        }
-
-        private void Wallpaper_Resize(object sender, EventArgs e)
-        {
-            BitmapRegion.CreateControlRegion(this, ndGuiBackground);
+            SetDialogSkin(btnBrowse, btnSetWallpaper, btn_exit);
         }
 
         protected override void Dispose(bool disposing)
