@@ -11,7 +11,7 @@ namespace SolvaVel.UILibrary
     /// <summary>
     /// 任务：手机上的任务列表，新建、编辑（写回手机），以及用 NoteSync 导出到 note.dat 和从 note.dat 导入
     /// </summary>
-    public class WmNote : Form
+    public class WmNote : GuiBaseForm
     {
         private readonly ListView lvwTask = new ListView();
         private readonly FlowLayoutPanel pnlButtons = new FlowLayoutPanel();
@@ -21,7 +21,10 @@ namespace SolvaVel.UILibrary
             Resource res = Resource.GetInstance();
             this.Text = res.GetString("Main.Button.Task");
             this.StartPosition = FormStartPosition.CenterScreen;
-            this.ClientSize = new Size(640, 400);
+            this.ClientSize = new Size(674, 477);
+            this.Padding = new Padding(17, 60, 17, 17);
+            this.ndGuiPositionData = "185,70,39,73";
+            this.Resizeable = true;
 
             lvwTask.Name = "lvwTask";
             lvwTask.Dock = DockStyle.Fill;
@@ -47,6 +50,12 @@ namespace SolvaVel.UILibrary
             this.Controls.Add(lvwTask);
             this.Controls.Add(pnlButtons);
             this.Load += delegate { LoadTasks(); };
+        }
+
+        protected override void SetSkinInterface()
+        {
+            base.SetSkinInterface();
+            SetListSkin(true);
         }
 
         private void AddButton(string name, string key, EventHandler click)

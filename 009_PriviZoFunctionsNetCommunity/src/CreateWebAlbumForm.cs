@@ -8,7 +8,7 @@ namespace PriviZo.Functions.NetCommunity
     /// <summary>
     /// 新建网络相册：输入相册名称，选择相册类型（0 公开，1 私有）
     /// </summary>
-    public class CreateWebAlbumForm : Form
+    public class CreateWebAlbumForm : GuiBaseForm
     {
         private Label lblName;
         private TextBox txtName;
@@ -27,28 +27,28 @@ namespace PriviZo.Functions.NetCommunity
             btnOK = new Button();
             btnCancel = new Button();
 
-            lblName.Location = new Point(12, 18);
+            lblName.Location = new Point(30, 52);
             lblName.Size = new Size(70, 20);
             lblName.TextAlign = ContentAlignment.MiddleRight;
             txtName.Name = "txtName";
-            txtName.Location = new Point(88, 18);
+            txtName.Location = new Point(106, 52);
             txtName.Size = new Size(190, 21);
             txtName.MaxLength = 50;
 
-            lblType.Location = new Point(12, 50);
+            lblType.Location = new Point(30, 84);
             lblType.Size = new Size(70, 20);
             lblType.TextAlign = ContentAlignment.MiddleRight;
             cbbType.Name = "cbbType";
-            cbbType.Location = new Point(88, 50);
+            cbbType.Location = new Point(106, 84);
             cbbType.Size = new Size(190, 20);
             cbbType.DropDownStyle = ComboBoxStyle.DropDownList;
 
             btnOK.Name = "btnOK";
-            btnOK.Location = new Point(122, 88);
+            btnOK.Location = new Point(140, 122);
             btnOK.Size = new Size(75, 23);
             btnOK.Click += new EventHandler(btnOK_Click);
             btnCancel.Name = "btnCancel";
-            btnCancel.Location = new Point(203, 88);
+            btnCancel.Location = new Point(221, 122);
             btnCancel.Size = new Size(75, 23);
             btnCancel.DialogResult = DialogResult.Cancel;
 
@@ -61,12 +61,12 @@ namespace PriviZo.Functions.NetCommunity
             cbbType.Items.Add(ndResource.GetString("Photos.AlbumType.1"));
             cbbType.SelectedIndex = 0;
 
-            this.FormBorderStyle = FormBorderStyle.FixedDialog;
             this.MaximizeBox = false;
             this.MinimizeBox = false;
             this.ShowInTaskbar = false;
             this.StartPosition = FormStartPosition.CenterParent;
-            this.ClientSize = new Size(294, 124);
+            this.ClientSize = new Size(330, 165);
+            this.ndGuiPositionData = "180,60,20,55";
             this.AcceptButton = btnOK;
             this.CancelButton = btnCancel;
             this.Controls.AddRange(new Control[] { lblName, txtName, lblType, cbbType, btnOK, btnCancel });
@@ -95,6 +95,12 @@ namespace PriviZo.Functions.NetCommunity
                 return;
             }
             this.DialogResult = DialogResult.OK;
+        }
+
+        protected override void SetSkinInterface()
+        {
+            base.SetSkinInterface();
+            SetDialogSkin();
         }
     }
 }

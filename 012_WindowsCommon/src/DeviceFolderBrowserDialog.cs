@@ -8,7 +8,7 @@ namespace WindowsCommon
     /// <summary>
     /// 选择手机上的文件夹：树的根是 rootPath（显示为 rootName），SelectedPath 以 "\" 结尾
     /// </summary>
-    public class DeviceFolderBrowserDialog : Form
+    public class DeviceFolderBrowserDialog : GuiBaseForm
     {
         private TreeView treeView;
         private Button btnOK;
@@ -72,6 +72,12 @@ namespace WindowsCommon
             this.DialogResult = DialogResult.OK;
         }
 
+        protected override void SetSkinInterface()
+        {
+            base.SetSkinInterface();
+            SetDialogSkin();
+        }
+
         private void InitializeComponent()
         {
             this.treeView = new TreeView();
@@ -83,7 +89,7 @@ namespace WindowsCommon
             // 
             this.treeView.Anchor = AnchorStyles.Top | AnchorStyles.Bottom | AnchorStyles.Left | AnchorStyles.Right;
             this.treeView.HideSelection = false;
-            this.treeView.Location = new System.Drawing.Point(12, 12);
+            this.treeView.Location = new System.Drawing.Point(30, 52);
             this.treeView.Name = "treeView";
             this.treeView.Size = new System.Drawing.Size(310, 300);
             this.treeView.TabIndex = 0;
@@ -92,7 +98,7 @@ namespace WindowsCommon
             // btnOK
             // 
             this.btnOK.Anchor = AnchorStyles.Bottom | AnchorStyles.Right;
-            this.btnOK.Location = new System.Drawing.Point(166, 322);
+            this.btnOK.Location = new System.Drawing.Point(184, 362);
             this.btnOK.Name = "btnOK";
             this.btnOK.Size = new System.Drawing.Size(75, 23);
             this.btnOK.TabIndex = 1;
@@ -102,7 +108,7 @@ namespace WindowsCommon
             // 
             this.btnCancel.Anchor = AnchorStyles.Bottom | AnchorStyles.Right;
             this.btnCancel.DialogResult = DialogResult.Cancel;
-            this.btnCancel.Location = new System.Drawing.Point(247, 322);
+            this.btnCancel.Location = new System.Drawing.Point(265, 362);
             this.btnCancel.Name = "btnCancel";
             this.btnCancel.Size = new System.Drawing.Size(75, 23);
             this.btnCancel.TabIndex = 2;
@@ -111,13 +117,15 @@ namespace WindowsCommon
             // 
             this.AcceptButton = this.btnOK;
             this.CancelButton = this.btnCancel;
-            this.ClientSize = new System.Drawing.Size(334, 357);
+            this.ClientSize = new System.Drawing.Size(370, 405);
             this.Controls.Add(this.treeView);
             this.Controls.Add(this.btnOK);
             this.Controls.Add(this.btnCancel);
             this.MaximizeBox = false;
             this.MinimizeBox = false;
             this.Name = "DeviceFolderBrowserDialog";
+            this.ndGuiPositionData = "180,60,20,55";
+            this.Resizeable = true;
             this.ShowInTaskbar = false;
             this.StartPosition = FormStartPosition.CenterScreen;
             this.ResumeLayout(false);

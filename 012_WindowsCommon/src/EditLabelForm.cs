@@ -8,7 +8,7 @@ namespace WindowsCommon
     /// 输入一行文字：TxtNote 是上方的说明，LabelInfo 是输入框前的标签，TxtBoxInfo 是输入的文字。
     /// IsEmpty 为 false 时文字为空不能确定
     /// </summary>
-    public class EditLabelForm : Form
+    public class EditLabelForm : GuiBaseForm
     {
         private Label labelNote;
         private Label labelInfo;
@@ -70,6 +70,12 @@ namespace WindowsCommon
             this.btnOK.Enabled = isEmpty || this.TxtBoxInfo.Length > 0;
         }
 
+        protected override void SetSkinInterface()
+        {
+            base.SetSkinInterface();
+            SetDialogSkin();
+        }
+
         private void InitializeComponent()
         {
             this.labelNote = new Label();
@@ -81,14 +87,14 @@ namespace WindowsCommon
             // 
             // labelNote
             // 
-            this.labelNote.Location = new System.Drawing.Point(12, 12);
+            this.labelNote.Location = new System.Drawing.Point(30, 52);
             this.labelNote.Name = "labelNote";
             this.labelNote.Size = new System.Drawing.Size(310, 30);
             this.labelNote.TabIndex = 0;
             // 
             // labelInfo
             // 
-            this.labelInfo.Location = new System.Drawing.Point(12, 52);
+            this.labelInfo.Location = new System.Drawing.Point(30, 92);
             this.labelInfo.Name = "labelInfo";
             this.labelInfo.Size = new System.Drawing.Size(90, 20);
             this.labelInfo.TabIndex = 1;
@@ -96,7 +102,7 @@ namespace WindowsCommon
             // 
             // textBoxInfo
             // 
-            this.textBoxInfo.Location = new System.Drawing.Point(108, 52);
+            this.textBoxInfo.Location = new System.Drawing.Point(126, 92);
             this.textBoxInfo.Name = "textBoxInfo";
             this.textBoxInfo.Size = new System.Drawing.Size(214, 20);
             this.textBoxInfo.TabIndex = 2;
@@ -105,7 +111,7 @@ namespace WindowsCommon
             // btnOK
             // 
             this.btnOK.DialogResult = DialogResult.OK;
-            this.btnOK.Location = new System.Drawing.Point(166, 88);
+            this.btnOK.Location = new System.Drawing.Point(184, 128);
             this.btnOK.Name = "btnOK";
             this.btnOK.Size = new System.Drawing.Size(75, 23);
             this.btnOK.TabIndex = 3;
@@ -113,7 +119,7 @@ namespace WindowsCommon
             // btnCancel
             // 
             this.btnCancel.DialogResult = DialogResult.Cancel;
-            this.btnCancel.Location = new System.Drawing.Point(247, 88);
+            this.btnCancel.Location = new System.Drawing.Point(265, 128);
             this.btnCancel.Name = "btnCancel";
             this.btnCancel.Size = new System.Drawing.Size(75, 23);
             this.btnCancel.TabIndex = 4;
@@ -122,16 +128,16 @@ namespace WindowsCommon
             // 
             this.AcceptButton = this.btnOK;
             this.CancelButton = this.btnCancel;
-            this.ClientSize = new System.Drawing.Size(334, 123);
+            this.ClientSize = new System.Drawing.Size(370, 171);
             this.Controls.Add(this.labelNote);
             this.Controls.Add(this.labelInfo);
             this.Controls.Add(this.textBoxInfo);
             this.Controls.Add(this.btnOK);
             this.Controls.Add(this.btnCancel);
-            this.FormBorderStyle = FormBorderStyle.FixedDialog;
             this.MaximizeBox = false;
             this.MinimizeBox = false;
             this.Name = "EditLabelForm";
+            this.ndGuiPositionData = "180,60,20,55";
             this.ShowInTaskbar = false;
             this.StartPosition = FormStartPosition.CenterScreen;
             this.ResumeLayout(false);

@@ -9,7 +9,7 @@ namespace WindowsCommon
     /// 安装前选择安装方式：自动安装（手机上不再询问），或在手机上选择安装位置。
     /// 确定时把选择存入 Config.AutoInstall
     /// </summary>
-    public class InstallModeSelectForm : Form
+    public class InstallModeSelectForm : GuiBaseForm
     {
         private Label labelTitle;
         private RadioButton radioAuto;
@@ -51,6 +51,12 @@ namespace WindowsCommon
             this.DialogResult = DialogResult.OK;
         }
 
+        protected override void SetSkinInterface()
+        {
+            base.SetSkinInterface();
+            SetDialogSkin();
+        }
+
         private void InitializeComponent()
         {
             this.labelTitle = new Label();
@@ -62,28 +68,28 @@ namespace WindowsCommon
             // 
             // labelTitle
             // 
-            this.labelTitle.Location = new System.Drawing.Point(12, 12);
+            this.labelTitle.Location = new System.Drawing.Point(30, 52);
             this.labelTitle.Name = "labelTitle";
             this.labelTitle.Size = new System.Drawing.Size(330, 30);
             this.labelTitle.TabIndex = 0;
             // 
             // radioAuto
             // 
-            this.radioAuto.Location = new System.Drawing.Point(24, 48);
+            this.radioAuto.Location = new System.Drawing.Point(42, 88);
             this.radioAuto.Name = "radioAuto";
             this.radioAuto.Size = new System.Drawing.Size(318, 20);
             this.radioAuto.TabIndex = 1;
             // 
             // radioManual
             // 
-            this.radioManual.Location = new System.Drawing.Point(24, 74);
+            this.radioManual.Location = new System.Drawing.Point(42, 114);
             this.radioManual.Name = "radioManual";
             this.radioManual.Size = new System.Drawing.Size(318, 20);
             this.radioManual.TabIndex = 2;
             // 
             // btnOK
             // 
-            this.btnOK.Location = new System.Drawing.Point(186, 108);
+            this.btnOK.Location = new System.Drawing.Point(204, 148);
             this.btnOK.Name = "btnOK";
             this.btnOK.Size = new System.Drawing.Size(75, 23);
             this.btnOK.TabIndex = 3;
@@ -92,7 +98,7 @@ namespace WindowsCommon
             // btnCancel
             // 
             this.btnCancel.DialogResult = DialogResult.Cancel;
-            this.btnCancel.Location = new System.Drawing.Point(267, 108);
+            this.btnCancel.Location = new System.Drawing.Point(285, 148);
             this.btnCancel.Name = "btnCancel";
             this.btnCancel.Size = new System.Drawing.Size(75, 23);
             this.btnCancel.TabIndex = 4;
@@ -101,16 +107,16 @@ namespace WindowsCommon
             // 
             this.AcceptButton = this.btnOK;
             this.CancelButton = this.btnCancel;
-            this.ClientSize = new System.Drawing.Size(354, 143);
+            this.ClientSize = new System.Drawing.Size(390, 191);
             this.Controls.Add(this.labelTitle);
             this.Controls.Add(this.radioAuto);
             this.Controls.Add(this.radioManual);
             this.Controls.Add(this.btnOK);
             this.Controls.Add(this.btnCancel);
-            this.FormBorderStyle = FormBorderStyle.FixedDialog;
             this.MaximizeBox = false;
             this.MinimizeBox = false;
             this.Name = "InstallModeSelectForm";
+            this.ndGuiPositionData = "180,60,20,55";
             this.ShowInTaskbar = false;
             this.StartPosition = FormStartPosition.CenterScreen;
             this.ResumeLayout(false);

@@ -12,7 +12,7 @@ namespace SolvaVel.UILibrary.Files
     /// 手机文件管理：左边文件夹树，右边 WindowsCommon.FileListView（右键菜单、拖放、改名等都在它里面）。
     /// FileForm() 从手机根目录开始；FileForm(true) 只看手机的“我的文档”。手机断开时关闭。
     /// </summary>
-    public class FileForm : Form
+    public class FileForm : GuiBaseForm
     {
         /// <summary>
         /// FileListView 右键菜单项的 Tag 对应的语言键（菜单项自带的是 "#打开" 这类占位文字）
@@ -88,6 +88,12 @@ namespace SolvaVel.UILibrary.Files
             this.lvwFile.LoadListItem();
         }
 
+        protected override void SetSkinInterface()
+        {
+            base.SetSkinInterface();
+            SetListSkin(true);
+        }
+
         protected override void OnFormClosed(FormClosedEventArgs e)
         {
             Device.Instance.Disconnect -= new InactiveHandler(Instance_Disconnect);
@@ -138,11 +144,16 @@ namespace SolvaVel.UILibrary.Files
             // 
             // FileForm
             // 
-            this.ClientSize = new Size(760, 480);
+            this.ClientSize = new Size(794, 557);
+            this.Padding = new Padding(17, 60, 17, 17);
             this.Controls.Add(this.lvwFile);
             this.Controls.Add(this.splitter);
             this.Controls.Add(this.tvwFolder);
             this.Name = "FileForm";
+            this.ndGuiPositionData = "185,70,39,73";
+            // Esc 留给列表和树的改名
+            this.PressEscCanClose = false;
+            this.Resizeable = true;
             this.StartPosition = FormStartPosition.CenterScreen;
             this.ResumeLayout(false);
         }

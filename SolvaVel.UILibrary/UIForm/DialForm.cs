@@ -9,7 +9,7 @@ namespace SolvaVel.UILibrary.UIForm
     /// <summary>
     /// 拨号：拨号面板，以及显示来电和手机通话记录的通话记录面板
     /// </summary>
-    public class DialForm : Form
+    public class DialForm : GuiBaseForm
     {
         /// <summary>
         /// 窗体显示的面板
@@ -41,7 +41,9 @@ namespace SolvaVel.UILibrary.UIForm
             this.Name = "DialForm";
             this.Text = res.GetString("Main.Button.call");
             this.StartPosition = FormStartPosition.CenterScreen;
-            this.ClientSize = new Size(520, 300);
+            this.ClientSize = new Size(554, 369);
+            this.ndGuiPositionData = "185,70,39,73";
+            this.Resizeable = true;
 
             RadioButton[] tabs = { rbtnDialup, rbtnCallHistory };
             string[] keys = { "Main.Button.call", "Main.Button.CallRecord" };
@@ -50,14 +52,14 @@ namespace SolvaVel.UILibrary.UIForm
                 tabs[i].Appearance = Appearance.Button;
                 tabs[i].TextAlign = ContentAlignment.MiddleCenter;
                 tabs[i].Text = res.GetString(keys[i]);
-                tabs[i].Location = new Point(10 + i * 110, 8);
+                tabs[i].Location = new Point(17 + i * 110, 60);
                 tabs[i].Size = new Size(105, 28);
                 this.Controls.Add(tabs[i]);
             }
             rbtnDialup.Click += delegate { SetPanel(DialPanel.DialupPanel); };
             rbtnCallHistory.Click += delegate { SetPanel(DialPanel.CallHistoryPanel); };
 
-            dialupPanel.Location = new Point(0, 44);
+            dialupPanel.Location = new Point(17, 96);
             dialupPanel.Size = new Size(520, 256);
             dialupPanel.Anchor = AnchorStyles.Top | AnchorStyles.Bottom | AnchorStyles.Left | AnchorStyles.Right;
             callHistoryPanel.Location = dialupPanel.Location;
@@ -85,6 +87,12 @@ namespace SolvaVel.UILibrary.UIForm
             base.OnLoad(e);
             SocketMessage.Instance.TapiEvent += this.Instance_TapiEvent;
             this.FormClosed += delegate { SocketMessage.Instance.TapiEvent -= this.Instance_TapiEvent; };
+        }
+
+        protected override void SetSkinInterface()
+        {
+            base.SetSkinInterface();
+            SetListSkin(true);
         }
 
         /// <summary>
