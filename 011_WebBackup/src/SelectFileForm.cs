@@ -12,18 +12,15 @@ namespace WebBackup
         private const String dName = "移动设备";
 
         public bool StructureChange;
+        private String selectedPath = String.Empty;
 
         public String SelectedPath
         {
             get
             {
-                // Returns the device path stored in the selected node's Tag, or an empty string
-                // when nothing is selected.
-                if (this.tvwTree.SelectedNode != null)
-                {
-                    return this.tvwTree.SelectedNode.Tag as String;
-                }
-                return String.Empty;
+                // The path of the last selected node, kept by AfterSelect: under Mono the tree has
+                // no selected node once the dialog has closed.
+                return selectedPath;
             }
         }
 
@@ -153,7 +150,7 @@ namespace WebBackup
 
         private void tvwTree_AfterSelect(object sender, TreeViewEventArgs e)
         {
-            TreeNode tnParNode = e.Node;
+            selectedPath = e.Node.Tag as String;
         }
 
         private void tvwTree_NodeMouseClick(object sender, TreeNodeMouseClickEventArgs e)

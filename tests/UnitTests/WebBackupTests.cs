@@ -142,6 +142,19 @@ namespace UnitTests
         }
 
         [Fact]
+        public void AddFilesListsThePhoneFolderPickedInTheDialog()
+        {
+            using (new DialogAnswerer("secret"))
+            using (WebBackupForm backup = new WebBackupForm(false))
+            {
+                backup.Show();
+                Click(backup, "btnAddFile_Click");
+                ListBox files = (ListBox)typeof(WebBackupForm).GetField("lstFiles", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(backup);
+                Assert.Equal(new object[] { @"\My Documents\" }, files.Items.Cast<object>());
+            }
+        }
+
+        [Fact]
         public void APhoneWithoutAnAccountIsNotBackedUp()
         {
             using (Service service = new Service(tmp))
@@ -222,8 +235,9 @@ namespace UnitTests
         }
 
         /// <summary>
-        /// Answers the modal dialogs while a test runs the forms: types the password into PwdInputForm,
-        /// presses Next on WebRestoreForm, and closes message boxes, keeping the language keys of their texts.
+        /// Answers the modal dialogs while a test runs the forms: types the password into PwdInputForm, picks
+        /// My Documents in SelectFileForm, presses Next on WebRestoreForm, and closes message boxes, keeping the
+        /// language keys of their texts.
         /// </summary>
         private sealed class DialogAnswerer : IDisposable
         {
@@ -255,6 +269,12 @@ namespace UnitTests
                     {
                         Field(form, "txtPassword").Text = password;
                         Click(form, "btnOK_Click");
+                    }
+                    else if (form is SelectFileForm)
+                    {
+                        TreeView tree = (TreeView)Field(form, "tvwTree");
+                        tree.SelectedNode = tree.Nodes[0].Nodes["My Documents"];
+                        ((Button)Field(form, "btnConfirm")).PerformClick();
                     }
                     else if (form is WebRestoreForm && form.Tag == null)
                     {
