@@ -236,13 +236,13 @@ namespace MobileSyncGuide
                         {
                             foreach (EmailAddress email in vcard.EmailAddresses)
                             {
-                                // The last address in the list always ends up in Email1. Preferred
-                                // and Internet addresses also go to Email2 and Email3, so one
-                                // address can fill several slots.
-                                contact.Email1Address = email.Email;
-                                if(EmailAddressType_enum.Preferred==(email.EmailType & EmailAddressType_enum.Preferred))
+                                // The addresses fill Email1, Email2 and Email3 in their order, as
+                                // the export wrote them.
+                                if (contact.Email1Address.Length == 0)
+                                    contact.Email1Address = email.Email;
+                                else if (contact.Email2Address.Length == 0)
                                     contact.Email2Address = email.Email;
-                                if (EmailAddressType_enum.Internet == (email.EmailType & EmailAddressType_enum.Internet))
+                                else if (contact.Email3Address.Length == 0)
                                     contact.Email3Address = email.Email;
                             }
                         }

@@ -95,6 +95,20 @@ namespace UnitTests
         }
 
         [Fact]
+        public void ARestoredContactGetsEachEmailAddressOnceInItsSlot()
+        {
+            string store = Path.Combine(phone, "contacts.txt");
+            File.WriteAllText(store, File.ReadAllText(store).Replace("Email1Address=li.wang@example.com", "Email1Address=li.wang@example.com\nEmail2Address=li@work.example"));
+            ContactSync sync = new ContactSync(Device.Instance, tmp);
+            sync.Export();
+            File.WriteAllText(store, string.Empty);
+            Assert.True(sync.Import());
+
+            ContactItem li = Contact.GetContact().Find(c => c.FileAs == "Wang, Li");
+            Assert.Equal(new[] { "li.wang@example.com", "li@work.example", "" }, new[] { li.Email1Address, li.Email2Address, li.Email3Address });
+        }
+
+        [Fact]
         public void VCardWritesVersion21AndReadsBackTheFieldsContactSyncMaps()
         {
             vCardTool card = new vCardTool();
