@@ -380,9 +380,9 @@ namespace ContactSyncGuide
                         }
                         if (property.Property == PropertyTypes.PhoneNumber)
                         {
-                            // Home, work, mobile, main and pager map to their own vCard types.
-                            // Both fax labels share Fax, and any other label is written as
-                            // NotSpecified.
+                            // Home, work, mobile and work fax map to the vCard types that 006's
+                            // import reads; any other label (main, pager, home fax, the user's own)
+                            // is written as NotSpecified, which the import puts in a free field.
                             switch (property.LabelKey)
                             {
                                 case "_$!<Home>!$_":
@@ -397,17 +397,8 @@ namespace ContactSyncGuide
                                     vCard.PhoneNumbers.Add(PhoneNumberType_enum.Cellular, property.Value.ToString());
                                     break;
 
-                                case "_$!<Main>!$_":
-                                    vCard.PhoneNumbers.Add(PhoneNumberType_enum.Preferred, property.Value.ToString());
-                                    break;
-
-                                case "_$!<Pager>!$_":
-                                    vCard.PhoneNumbers.Add(PhoneNumberType_enum.Pager, property.Value.ToString());
-                                    break;
-
-                                case "_$!<HomeFAX>!$_":
                                 case "_$!<WorkFAX>!$_":
-                                    vCard.PhoneNumbers.Add(PhoneNumberType_enum.Fax, property.Value.ToString());
+                                    vCard.PhoneNumbers.Add(PhoneNumberType_enum.Fax | PhoneNumberType_enum.Work, property.Value.ToString());
                                     break;
 
                                 default:

@@ -60,7 +60,7 @@ namespace UnitTests
             Assert.Equal("经理", zhang.Title);
             Assert.Equal("老同学", zhang.NoteText);
             Assert.Equal(new DateTime(1980, 5, 17), zhang.BirthDate);
-            Assert.Equal(new[] { "Cellular 13800000001", "Home 010-62345678", "Work 010-87654321", "Preferred 400-800-0001" },
+            Assert.Equal(new[] { "Cellular 13800000001", "Home 010-62345678", "Work 010-87654321", "NotSpecified 400-800-0001" },
                 zhang.PhoneNumbers.Cast<PhoneNumber>().Select(p => p.NumberType + " " + p.Number));
             Assert.Equal(new[] { "Preferred zhang@example.com", "NotSpecified zhangsan@example.net" },
                 zhang.EmailAddresses.Cast<EmailAddress>().Select(e => e.EmailType + " " + e.Email));
@@ -78,8 +78,8 @@ namespace UnitTests
             Assert.Equal("Dr.", smith.Name.HonorificPrefix);
             Assert.Equal("Jr.", smith.Name.HonorificSuffix);
             Assert.Equal(new DateTime(1975, 11, 3), smith.BirthDate);
-            // A label of the user's own ("iPhone") is NotSpecified; fax and pager keep their kinds.
-            Assert.Equal(new[] { "NotSpecified +1 555 0100", "Fax +1 555 0101", "Pager +1 555 0102" },
+            // A label of the user's own ("iPhone") and a pager are NotSpecified; a work fax is Work and Fax.
+            Assert.Equal(new[] { "NotSpecified +1 555 0100", (PhoneNumberType_enum.Fax | PhoneNumberType_enum.Work) + " +1 555 0101", "NotSpecified +1 555 0102" },
                 smith.PhoneNumbers.Cast<PhoneNumber>().Select(p => p.NumberType + " " + p.Number));
             Assert.Equal("NotSpecified john@example.org", smith.EmailAddresses.Cast<EmailAddress>().Select(e => e.EmailType + " " + e.Email).Single());
             DeliveryAddress work = Assert.Single(smith.Addresses.Cast<DeliveryAddress>());

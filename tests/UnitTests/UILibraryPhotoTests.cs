@@ -153,8 +153,11 @@ namespace UnitTests
                     Assert.Equal(new[] { string.Format(res.GetString("OneKey.Message.Success"), 5) }, messages);
                     List<ContactItem> contacts = Contact.GetContact();
                     Assert.Equal(before + 5, contacts.Count);
-                    Assert.Equal("13800000001", contacts.Single(c => c.FileAs == "张 三").MobileTelephoneNumber);
-                    Assert.Single(contacts, c => c.FileAs == "Smith John");
+                    ContactItem zhang = contacts.Single(c => c.FileAs == "张 三"), smith = contacts.Single(c => c.FileAs == "Smith John");
+                    // Main, fax and pager numbers too, each in its field or a free one.
+                    Assert.Equal(new[] { "13800000001", "400-800-0001" }, new[] { zhang.MobileTelephoneNumber, zhang.CarTelephoneNumber });
+                    Assert.Equal("+15550101", smith.BusinessFaxNumber);
+                    Assert.Contains("+15550102", new[] { smith.HomeTelephoneNumber, smith.BusinessTelephoneNumber, smith.MobileTelephoneNumber });
                     ProgressBar progress = Find<ProgressBar>(form, "pgbImport");
                     Assert.Equal(progress.Maximum, progress.Value);
                 }
