@@ -493,6 +493,24 @@ namespace UnitTests
             }
         }
 
+        [Fact]
+        public void BooksOnThePhoneWithoutBookInfoShowEachPartUnderItsName()
+        {
+            string src = Path.Combine(pc, "book");
+            Directory.CreateDirectory(src);
+            Zip(Path.Combine(src, "Poems.zip"), "Autumn.txt", "Leaves fall.");
+            File.Copy(Path.Combine(src, "Poems.zip"), Local(@"My Documents\Poems.zip"));
+            new FastZip().CreateZip(Local(@"My Documents\Poems.ndz"), src, false, null);
+            foreach (string book in new[] { @"\My Documents\Poems.zip", @"\My Documents\Poems.ndz" })
+            {
+                NDZReaderForm reader = new NDZReaderForm(book);
+                reader.Show();
+                string text = Find<RichTextBoxEx>(reader, "txtReader").Text.Replace("\r", "");
+                reader.Close();
+                Assert.Contains("\nAutumn\nLeaves fall.", text);
+            }
+        }
+
         private bool savedDisplayInstallMode, savedAutoInstall;
 
         /// <summary>The install settings live in the test folder's Settings.ini; tests put them back.</summary>

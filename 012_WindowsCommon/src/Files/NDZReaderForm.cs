@@ -275,10 +275,10 @@ namespace WindowsCommon.Files
                     string str13 = Path.GetFileNameWithoutExtension(str12).Trim();
                     if (!string.IsNullOrEmpty(str13))
                     {
-                        Clipboard.SetDataObject(Strings.Chr(10) + Strings.Chr(13) + str13, false);
+                        Clipboard.SetDataObject("\r\n" + str13, false);
                         this.txtReader.Paste();
                     }
-                    Clipboard.SetDataObject(Strings.Chr(10) + Strings.Chr(13) + this.FormatHtml(str12), false);
+                    Clipboard.SetDataObject("\r\n" + this.FormatHtml(str12), false);
                     this.txtReader.Paste();
                 }
                 ZipHelper.ClearFolder(this.unZipToPath);
@@ -448,6 +448,10 @@ namespace WindowsCommon.Files
                         else if (this.bookFile.EndsWith(".ndz"))
                         {
                             this.FormatNDZ(this.bookOnPC);
+                        }
+                        else if (this.bookFile.EndsWith(".zip"))
+                        {
+                            this.FormatZip(this.bookOnPC);
                         }
                         else
                         {
