@@ -239,8 +239,6 @@ namespace WindowsCommon
             this.Columns.Add("type", "类型", 100);
             this.Columns.Add("time", "时间", 130);
 
-            //开放此选项
-            LabelEdit = true;
             AfterLabelEdit += new LabelEditEventHandler(FileListView_AfterLabelEdit);
             MouseUp += new MouseEventHandler(this.FileListView_MouseUp);
             MouseDoubleClick += new MouseEventHandler(this.FileListView_MouseDoubleClick);
@@ -2313,8 +2311,11 @@ namespace WindowsCommon
         /// </summary>
         public void MenuRenameFile()
         {
-            if (SelectedItems.Count == 1 && LabelEdit)
+            // LabelEdit is on only while a rename runs: with it on, Mono's ListView starts an edit
+            // on any click of a selected row. The edit's end turns it off.
+            if (SelectedItems.Count == 1)
             {
+                LabelEdit = true;
                 SelectedItems[0].BeginEdit();
             }
         }
@@ -2350,6 +2351,7 @@ namespace WindowsCommon
 
         private void FileListView_AfterLabelEdit(object sender, LabelEditEventArgs e)
         {
+            LabelEdit = false;
             // Label is null when the edit was cancelled.
             if (e.Label == null)
             {

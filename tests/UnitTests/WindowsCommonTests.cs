@@ -359,6 +359,20 @@ namespace UnitTests
         }
 
         [Fact]
+        public void NamesAreEditableOnlyWhileTheRenameMenuRuns()
+        {
+            // With LabelEdit on, Mono's list starts an edit on a click of a selected row and later
+            // throws on a right-click, which closes the program.
+            TestView view = Explorer(@"\My Documents");
+            Assert.False(view.LabelEdit);
+            Select(view, "Notes.txt");
+            Menu(view, "rename");
+            Assert.True(view.LabelEdit);
+            view.EditLabel(view.SelectedIndices[0], null);
+            Assert.False(view.LabelEdit);
+        }
+
+        [Fact]
         public void NewFoldersTakeTheNextFreeName()
         {
             TestView view = Explorer(@"\My Documents");
