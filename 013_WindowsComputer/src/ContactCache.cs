@@ -5,7 +5,7 @@ using WindowsMobile;
 namespace WindowsComputer
 {
     /// <summary>
-    /// 手机联系人在电脑上的缓存：第一次使用时从手机读取，手机连上或断开时清空，下次使用时重新读取。
+    /// 手机联系人在电脑上的缓存：第一次使用时从手机读取，手机连上或断开时、电脑往手机写入联系人后清空，下次使用时重新读取。
     /// </summary>
     public class ContactCache
     {
@@ -119,7 +119,10 @@ namespace WindowsComputer
             categories = names;
         }
 
-        private void Clear()
+        /// <summary>
+        /// 清空缓存，下次使用时从手机重新读取
+        /// </summary>
+        public void Clear()
         {
             lock (sync)
             {

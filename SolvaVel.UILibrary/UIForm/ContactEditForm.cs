@@ -85,6 +85,7 @@ namespace SolvaVel.UILibrary.UIForm
             contact.Email1Address = txtEmail.Text.Trim();
             contact.CompanyName = txtCompany.Text.Trim();
             Contact.Add(new List<ContactItem> { contact });
+            WindowsComputer.ContactCache.Instance.Clear();
             this.DialogResult = DialogResult.OK;
             this.Close();
         }

@@ -130,6 +130,7 @@ namespace SolvaVel.UILibrary.UIForm
                 }
                 this.Cursor = Cursors.WaitCursor;
                 bool done = new ContactSync(Device.Instance, tmp).Import();
+                WindowsComputer.ContactCache.Instance.Clear();
                 this.Cursor = Cursors.Default;
                 LoadContacts();
                 ShowInfo(done ? string.Format(Resource.GetInstance().GetString("Contact.Message.Imported"), files.Length) : Resource.GetInstance().GetString("Application.Message.HandleFail"));
@@ -201,6 +202,7 @@ namespace SolvaVel.UILibrary.UIForm
             }
             List<ContactItem> contacts = outlook.GetOutlookContacts();
             Contact.Add(contacts);
+            WindowsComputer.ContactCache.Instance.Clear();
             LoadContacts();
             ShowInfo(string.Format(Resource.GetInstance().GetString("Contact.Message.Imported"), contacts.Count));
         }

@@ -9,6 +9,7 @@ using PriviZo.SDK.Utility;
 using selmevio.ndWin32;
 using SolvaVel.UILibrary;
 using SolvaVel.UILibrary.UIForm;
+using WindowsComputer;
 using WindowsMobile;
 using Xunit;
 
@@ -142,6 +143,7 @@ namespace UnitTests
         {
             ContactForm form = Open(new ContactForm());
             Assert.Equal(new[] { "Liu, Fang", "Taxi", "Wang, Li", "Zhang, Wei" }, Rows(form, "lvwContact"));
+            Assert.DoesNotContain(ContactCache.Instance.Contacts.Values, c => c.FileAs == "Chen, Jie");
 
             Answering(edit =>
             {
@@ -156,6 +158,8 @@ namespace UnitTests
             ContactItem added = Contact.GetContact().Single(c => c.FileAs == "Chen, Jie");
             Assert.Equal("jie@example.com", added.Email1Address);
             Assert.Equal(string.Empty, added.MobileTelephoneNumber);
+            // The caller lookup and the SMS composer see the new contact.
+            Assert.Contains(ContactCache.Instance.Contacts.Values, c => c.FileAs == "Chen, Jie");
         }
 
         /// <summary>008 SMSForm's "save to contacts": created by class name from UILibrary.dll with the number, then shown.</summary>
@@ -189,9 +193,12 @@ namespace UnitTests
             File.WriteAllText(Path.Combine(phone, "contacts.txt"), string.Empty);
             Find<Button>(form, "btnRefresh").PerformClick();
             Assert.Empty(Rows(form, "lvwContact"));
+            ContactCache.Instance.Clear();
+            Assert.Empty(ContactCache.Instance.Contacts);
             Answering(PickFiles(files[2], files[3]), () => Find<Button>(form, "btnImportVCard").PerformClick());
             Assert.Equal(new[] { "Wang, Li", "Zhang, Wei" }, Rows(form, "lvwContact"));
             Assert.Equal("13912345678", Contact.GetContact().Single(c => c.FileAs == "Wang, Li").MobileTelephoneNumber);
+            Assert.Equal(2, ContactCache.Instance.Contacts.Count);
             Assert.Equal(string.Format(Text("Contact.Message.Imported"), 2), messages.Last());
         }
 
@@ -210,8 +217,11 @@ namespace UnitTests
             Assert.Equal(4, Directory.GetFiles(contacts, "*.txt").Length);
 
             File.WriteAllText(Path.Combine(phone, "contacts.txt"), string.Empty);
+            ContactCache.Instance.Clear();
+            Assert.Empty(ContactCache.Instance.Contacts);
             Answering(null, () => Find<Button>(form, "btnImportOutlook").PerformClick());
             Assert.Equal(new[] { "Liu, Fang", "Taxi", "Wang, Li", "Zhang, Wei" }, Rows(form, "lvwContact"));
+            Assert.Equal(4, ContactCache.Instance.Contacts.Count);
             Assert.Equal("15800002222", Contact.GetContact().Single(c => c.FileAs == "Liu, Fang").MobileTelephoneNumber);
         }
 
