@@ -1,11 +1,12 @@
 using System.Drawing;
 using System.Windows.Forms;
 using selmevio.ndWin32;
+using WindowsMobile;
 
 namespace SolvaVel.UILibrary.UIForm
 {
     /// <summary>
-    /// 通话记录：列出手机的通话记录
+    /// 通话记录：列出手机的通话记录；显示时每次通话结束后重新读取
     /// </summary>
     public class CallLogForm : Form
     {
@@ -20,7 +21,28 @@ namespace SolvaVel.UILibrary.UIForm
             lvwCallLog.Name = "lvwCallLog";
             lvwCallLog.Dock = DockStyle.Fill;
             this.Controls.Add(lvwCallLog);
-            this.Load += delegate { lvwCallLog.LoadCalls(); };
+            this.Load += delegate
+            {
+                lvwCallLog.LoadCalls();
+                SocketMessage.Instance.TapiEvent += this.Instance_TapiEvent;
+            };
+            this.FormClosed += delegate { SocketMessage.Instance.TapiEvent -= this.Instance_TapiEvent; };
+        }
+
+        private void Instance_TapiEvent(object sender, TapiArgs args)
+        {
+            if (this.InvokeRequired)
+            {
+                if (this.IsHandleCreated)
+                {
+                    this.BeginInvoke(new SocketMessage.TapiDelegate(this.Instance_TapiEvent), new object[] { sender, args });
+                }
+                return;
+            }
+            if (args.Message == TapiMessage.LineCallState && (TapiCallState)args.dwParam1 == TapiCallState.Disconnected)
+            {
+                lvwCallLog.LoadCalls();
+            }
         }
     }
 }

@@ -192,6 +192,12 @@ namespace UnitTests
             Assert.Equal(new[] { "Liu, Fang", "15800002222", PublicModule.TimerFormat(res, "2010-03-03 12:10:00"), "00:00:00" },
                 missed.SubItems.Cast<ListViewItem.ListViewSubItem>().Skip(1).Select(s => s.Text));
             Assert.Equal("00:01:05", list.Items[2].SubItems[4].Text);
+
+            // A call that ends while the window is open is listed.
+            PhoneEvent("call", "event=call\nnumber=10086\n");
+            PhoneEvent("hangup", "event=hangup\n");
+            Assert.True(Pump(() => list.Items.Count == 4, 10));
+            Assert.Equal("10086", list.Items[0].SubItems[2].Text);
         }
     }
 }
