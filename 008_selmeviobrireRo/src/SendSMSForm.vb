@@ -946,11 +946,12 @@ Public Class SendSMSForm
 
     ''' <summary>
     ''' Unchecks by name, so every number of a selected contact is unchecked. Clearing lvwSelect
-    ''' afterwards also drops numbers typed in by hand.
+    ''' afterwards also drops numbers typed in by hand. A copy of lvwSelect is walked, since each
+    ''' uncheck removes its row from it.
     ''' </summary>
     Private Sub InitContactByType(contactType As String)
         '先去掉已选中项的选中状态
-        For Each li As ListViewItem In lvwSelect.Items
+        For Each li As ListViewItem In New ArrayList(lvwSelect.Items)
             For Each lis As ListViewItem In lvwList.Items
                 If lis.Text = li.Text Then
                     lis.Checked = False
@@ -959,6 +960,8 @@ Public Class SendSMSForm
         Next
 
         lvwSelect.Items.Clear()
+        LoadLabel()
+        EnabledSendButton()
 
         Dim DicContact As Generic.SortedList(Of Integer, WindowsMobile.ContactItem) = WindowsComputer.ContactCache.Instance.Contacts
         For Each itemContact As KeyValuePair(Of Integer, WindowsMobile.ContactItem) In DicContact

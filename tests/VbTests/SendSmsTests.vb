@@ -62,6 +62,20 @@ Public Class SendSmsTests
     End Sub
 
     <Fact>
+    Public Sub AnotherGroupUnticksEveryRecipientAndEmptiesTheToList()
+        Dim form As SendSMSForm = Open(New SendSMSForm())
+        Click(CType(Part(form, "btnSelectAll"), Control))
+        form.AddNumber("13500004444")
+        Type(form, "Hello")
+        Dim combo As ComboBox = CType(Part(form, "CoboContactType"), ComboBox)
+        combo.Text = "Nobody"
+        Fire(combo, "OnKeyDown", New KeyEventArgs(Keys.Enter))
+        Assert.Empty(Picker(form).CheckedItems)
+        Assert.Equal("To (0):", CType(Part(form, "LabelSendTo"), Label).Text)
+        Assert.False(CType(Part(form, "btnSend"), Control).Enabled)
+    End Sub
+
+    <Fact>
     Public Sub QuickSearchFindsByNameOrByPinyinInitials()
         AddRecords(phone, "contacts.txt", {"id=5" & vbLf & "FileAs=王小明" & vbLf & "MobileTelephoneNumber=13600003333"})
         Reconnect()
