@@ -359,6 +359,20 @@ namespace UnitTests
         }
 
         [Fact]
+        public void NamesAreEditableOnlyWhileTheRenameMenuRuns()
+        {
+            // With LabelEdit on, Mono's list starts an edit on a click of a selected row and later
+            // throws on a right-click, which closes the program.
+            TestView view = Explorer(@"\My Documents");
+            Assert.False(view.LabelEdit);
+            Select(view, "Notes.txt");
+            Menu(view, "rename");
+            Assert.True(view.LabelEdit);
+            view.EditLabel(view.SelectedIndices[0], null);
+            Assert.False(view.LabelEdit);
+        }
+
+        [Fact]
         public void NewFoldersTakeTheNextFreeName()
         {
             TestView view = Explorer(@"\My Documents");
@@ -490,6 +504,24 @@ namespace UnitTests
             finally
             {
                 reader.Close();
+            }
+        }
+
+        [Fact]
+        public void BooksOnThePhoneWithoutBookInfoShowEachPartUnderItsName()
+        {
+            string src = Path.Combine(pc, "book");
+            Directory.CreateDirectory(src);
+            Zip(Path.Combine(src, "Poems.zip"), "Autumn.txt", "Leaves fall.");
+            File.Copy(Path.Combine(src, "Poems.zip"), Local(@"My Documents\Poems.zip"));
+            new FastZip().CreateZip(Local(@"My Documents\Poems.ndz"), src, false, null);
+            foreach (string book in new[] { @"\My Documents\Poems.zip", @"\My Documents\Poems.ndz" })
+            {
+                NDZReaderForm reader = new NDZReaderForm(book);
+                reader.Show();
+                string text = Find<RichTextBoxEx>(reader, "txtReader").Text.Replace("\r", "");
+                reader.Close();
+                Assert.Contains("\nAutumn\nLeaves fall.", text);
             }
         }
 
