@@ -7,6 +7,7 @@ using System.Windows.Forms;
 using ContactSyncGuide;
 using MobileSyncGuide;
 using Xunit;
+using static UnitTests.TestHelpers;
 
 namespace UnitTests
 {
@@ -21,11 +22,8 @@ namespace UnitTests
 
         public ContactSyncGuideTests()
         {
-            string dir = AppDomain.CurrentDomain.BaseDirectory;
-            while (!Directory.Exists(Path.Combine(dir, "stubs")))
-                dir = Path.GetDirectoryName(dir.TrimEnd(Path.DirectorySeparatorChar));
             phone = Path.Combine(Path.GetTempPath(), "iphone-" + Guid.NewGuid().ToString("N"));
-            Copy(Path.Combine(dir, "stubs", "iPhone", "sample"), phone);
+            Copy(Path.Combine(StubsFolder(), "iPhone", "sample"), phone);
             Environment.SetEnvironmentVariable("PCSUITE_IPHONE", phone);
         }
 
@@ -174,15 +172,6 @@ namespace UnitTests
             vCardTool card = new vCardTool();
             card.Parse(Path.Combine(folder, file));
             return card;
-        }
-
-        private static void Copy(string from, string to)
-        {
-            Directory.CreateDirectory(to);
-            foreach (string file in Directory.GetFiles(from))
-                File.Copy(file, Path.Combine(to, Path.GetFileName(file)));
-            foreach (string dir in Directory.GetDirectories(from))
-                Copy(dir, Path.Combine(to, Path.GetFileName(dir)));
         }
     }
 }

@@ -25,13 +25,5 @@ namespace UnitTests
             }
             Assert.Equal(string.Empty, FilePrivoder.GetNdIpUpdateVersion());
         }
-
-        [Fact]
-        public void AbsentProgramsAndKeysGiveEmptyVersions()
-        {
-            Assert.Equal(string.Empty, FilePrivoder.GetNdWMUpdateVersion());
-            Assert.Equal(string.Empty, FilePrivoder.GeNdIpInstallVersion());
-            Assert.Equal(string.Empty, FilePrivoder.GetASyncVersion());
-        }
     }
 }

@@ -7,6 +7,7 @@ using System.Windows.Forms;
 using PriviZo.SDK.Utility;
 using selmevio.ndWin32;
 using Xunit;
+using static UnitTests.TestHelpers;
 
 namespace UnitTests
 {
@@ -59,12 +60,6 @@ namespace UnitTests
                 Steps.Add("BeforeFormClose");
                 pblnCancelClose = RefuseClose;
             }
-        }
-
-        private static void Click(Control control)
-        {
-            typeof(Control).GetMethod("OnClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(control, new object[] { EventArgs.Empty });
-            Application.DoEvents();
         }
 
         [Fact]

@@ -20,6 +20,7 @@ using Stubs.Ftp;
 using Stubs.Web;
 using WindowsMobile;
 using Xunit;
+using static UnitTests.TestHelpers;
 
 namespace UnitTests
 {
@@ -140,22 +141,6 @@ namespace UnitTests
             return true;
         }
 
-        private static void Click(Control control)
-        {
-            typeof(Control).GetMethod("OnClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(control, new object[] { EventArgs.Empty });
-            Application.DoEvents();
-        }
-
-        private static T Find<T>(Control parent, string name) where T : Control
-        {
-            return (T)parent.Controls.Find(name, true)[0];
-        }
-
-        private static object Field(object target, string name)
-        {
-            return target.GetType().GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(target);
-        }
-
         /// <summary>
         /// Answers the modal dialogs as a user would: each message box takes the next queued answer
         /// (OK when none is queued) and its text is kept; the new-album dialog gets AlbumName and
@@ -258,31 +243,14 @@ namespace UnitTests
         /// </summary>
         private string PlugPhone()
         {
-            string dir = AppDomain.CurrentDomain.BaseDirectory;
-            while (!Directory.Exists(Path.Combine(dir, "stubs")))
-            {
-                dir = Path.GetDirectoryName(dir.TrimEnd(Path.DirectorySeparatorChar));
-            }
             string phone = Path.Combine(work, "phone");
-            Copy(Path.Combine(dir, "stubs", "WindowsMobilePhone", "sample"), phone);
+            Copy(Path.Combine(StubsFolder(), "WindowsMobilePhone", "sample"), phone);
             Environment.SetEnvironmentVariable("PCSUITE_PHONE", phone);
             SocketAgent.Instance.StartListen();
             Stubs.Phone.Phone.Plug(true);
             Assert.True(Device.Instance.IsConnected);
+            Assert.True(Device.Instance.Agent.Check());
             return phone;
-        }
-
-        private static void Copy(string from, string to)
-        {
-            Directory.CreateDirectory(to);
-            foreach (string file in Directory.GetFiles(from))
-            {
-                File.Copy(file, Path.Combine(to, Path.GetFileName(file)));
-            }
-            foreach (string folder in Directory.GetDirectories(from))
-            {
-                Copy(folder, Path.Combine(to, Path.GetFileName(folder)));
-            }
         }
 
         /// <summary>
@@ -321,6 +289,7 @@ namespace UnitTests
         public void DroppedCommandsAreDispatchedAndDownloadedThroughTheManager()
         {
             byte[] picture = Publish("pics.example", "wall/sea.jpg", Picture(Color.Blue));
+            byte[] photo = Publish("pics.example", "album/beach.png", Picture(Color.Green));
             byte[] ring = Publish("rings.example", "r/bell.mp3", Encoding.ASCII.GetBytes("ID3 bell"));
             byte[] book = Publish("books.example", "b/tale.zip", Encoding.ASCII.GetBytes("PK book"));
             string phone = PlugPhone();
@@ -332,6 +301,9 @@ namespace UnitTests
                 {
                     WebCmdHandler handler = StartWatcher(main);
                     FlowLayoutPanel bars = Find<FlowLayoutPanel>(DownloadManagerForm.GetInstance(), "flpTaskContainer");
+                    // The wallpaper plug-in, where the build puts it beside the program.
+                    Directory.CreateDirectory(Folder.DllsFolder);
+                    File.Copy(Path.Combine(Folder.AppFolder, "Wallpaper.dll"), Folder.DllsFolder + "Wallpaper.dll", true);
                     try
                     {
                         // Wallpaper: src arrives URL-encoded inside the command.
@@ -343,20 +315,30 @@ namespace UnitTests
                         string saved = DownloadedFiles().Except(before).Single();
                         Assert.Equal(picture, File.ReadAllBytes(saved));
                         Assert.False(File.Exists(file));
+                        // Then it is the phone's wallpaper.
+                        Assert.True(Until(() => File.Exists(Path.Combine(phone, "files", "Windows", "tdywater.001")) && dialogs.Messages.Count == 1));
+                        Assert.Equal(resource.GetString("Wallpaper.Message.Success"), dialogs.Messages[0]);
+
+                        // Save to album: into the phone's My Pictures, through the photo window.
+                        DropCommand("at=06&src=" + Uri.EscapeDataString("http://pics.example/album/beach.png") + "&s=tok");
+                        string album = Path.Combine(phone, "files", "My Documents", "My Pictures");
+                        Assert.True(Until(() => Directory.GetFiles(album).Length == 2 && dialogs.Messages.Count == 2));
+                        Assert.Equal(photo, File.ReadAllBytes(Directory.GetFiles(album).Single(f => Path.GetFileName(f) != "Beach.png")));
+                        Assert.Equal(string.Format(resource.GetString("Photos.Message.SavePhotoSuccess"), 1), dialogs.Messages[1]);
 
                         // Ringtone: onto the phone's storage card, which has room.
                         DropCommand("at=22&src=bell.mp3&fullsrc=http://rings.example/r/bell.mp3&s=tok");
                         string ringOnPhone = Path.Combine(phone, "files", "Storage Card", "My Documents", "bell.mp3");
-                        Assert.True(Until(() => File.Exists(ringOnPhone) && dialogs.Messages.Count == 1));
+                        Assert.True(Until(() => File.Exists(ringOnPhone) && dialogs.Messages.Count == 3));
                         Assert.Equal(ring, File.ReadAllBytes(ringOnPhone));
 
                         // Book: asked, then copied as <bookname>.ndz into the folder picked on the phone.
                         dialogs.Answers.Enqueue(DialogResult.Yes);
                         DropCommand("at=01&url=" + Uri.EscapeDataString("http://books.example/b/tale.zip") + "&bookname=Tale&bookid=7&s=tok");
                         string bookOnPhone = Path.Combine(phone, "files", "My Documents", "91Mobile", "Book", "Tale.ndz");
-                        Assert.True(Until(() => File.Exists(bookOnPhone) && dialogs.Messages.Count == 3));
+                        Assert.True(Until(() => File.Exists(bookOnPhone) && dialogs.Messages.Count == 5));
                         Assert.Equal(book, File.ReadAllBytes(bookOnPhone));
-                        Assert.Equal(string.Format(resource.GetString("WebSite.Message.IsUpload"), "Tale"), dialogs.Messages[1]);
+                        Assert.Equal(string.Format(resource.GetString("WebSite.Message.IsUpload"), "Tale"), dialogs.Messages[3]);
                         Assert.Equal(7L, service.NovelHistory.Rows[0]["bookid"]);
                         Assert.True(Until(() => bars.Controls.Count == 0));
                     }
@@ -366,6 +348,11 @@ namespace UnitTests
                         foreach (string saved in DownloadedFiles().Except(before))
                         {
                             File.Delete(saved);
+                        }
+                        File.Delete(Folder.DllsFolder + "Wallpaper.dll");
+                        foreach (Form photos in Application.OpenForms.Cast<Form>().Where(f => f.GetType().Name == "PhotoForm").ToList())
+                        {
+                            photos.Close();
                         }
                     }
                 }

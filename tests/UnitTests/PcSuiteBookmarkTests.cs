@@ -10,6 +10,7 @@ using selmevio.iPhone.PcSuite;
 using selmevio.iPhone.PcSuite.ndBookMark;
 using selmevio.ndWin32;
 using Xunit;
+using static UnitTests.TestHelpers;
 
 namespace UnitTests
 {
@@ -61,17 +62,6 @@ namespace UnitTests
             return Path.Combine(phone, "files", "Windows", "Favorites", devicePath.Replace('\\', Path.DirectorySeparatorChar));
         }
 
-        private static T Find<T>(Control parent, string name) where T : Control
-        {
-            return (T)parent.Controls.Find(name, true)[0];
-        }
-
-        private static void Click(Control control)
-        {
-            typeof(Control).GetMethod("OnClick", Private).Invoke(control, new object[] { EventArgs.Empty });
-            Application.DoEvents();
-        }
-
         private void Menu(string item)
         {
             ((ToolStripItem)typeof(BookMarkForm).GetField(item, Private).GetValue(form)).PerformClick();
@@ -108,40 +98,6 @@ namespace UnitTests
         private static string Url(string file)
         {
             return File.ReadAllLines(file).Single(l => l.StartsWith("URL=")).Substring(4);
-        }
-
-        /// <summary>
-        /// Runs action while a timer answers each modal window once: a message box gets its first
-        /// button (OK or Yes) and its text goes to messages; any other window goes to answer.
-        /// </summary>
-        private void Answering(Action<Form> answer, Action action)
-        {
-            HashSet<Form> seen = new HashSet<Form>();
-            HashSet<Form> done = new HashSet<Form>();
-            using (System.Windows.Forms.Timer timer = new System.Windows.Forms.Timer())
-            {
-                timer.Interval = 100;
-                timer.Tick += delegate
-                {
-                    foreach (Form modal in Application.OpenForms.Cast<Form>().Where(f => f.Modal && f.Visible).ToArray())
-                    {
-                        if (seen.Add(modal) || !done.Add(modal))
-                            continue;
-                        FieldInfo text = modal.GetType().GetField("msgbox_text", Private);
-                        if (text != null)
-                        {
-                            messages.Add((string)text.GetValue(modal));
-                            ((Button[])modal.GetType().GetField("buttons", Private).GetValue(modal))[0].PerformClick();
-                        }
-                        else
-                        {
-                            answer(modal);
-                        }
-                    }
-                };
-                timer.Start();
-                action();
-            }
         }
 
         /// <summary>Fills the add/edit dialog's visible fields and presses OK.</summary>
@@ -184,12 +140,12 @@ namespace UnitTests
         [Fact]
         public void NewBookmarkAndFolderAreWrittenToThePhone()
         {
-            Answering(Fill("txtTitle", "Weather", "txtUrl", "http://weather.example/"), () => Menu("tsmiCreateBookMarke"));
+            Answering(messages, Fill("txtTitle", "Weather", "txtUrl", "http://weather.example/"), () => Menu("tsmiCreateBookMarke"));
             Assert.Equal("http://weather.example/", Url(Local("Weather.url")));
             Assert.Equal(new[] { "News", "Portal", "Weather" }, Rows());
             Assert.True(Row("Weather").Selected);
 
-            Answering(Fill("txtFolderName", "Work"), () => Menu("tsmiCreateFolder"));
+            Answering(messages, Fill("txtFolderName", "Work"), () => Menu("tsmiCreateFolder"));
             Assert.True(Directory.Exists(Local("Work")));
             Assert.Equal(new[] { "News", "Work" }, tree.Nodes[0].Nodes.Cast<TreeNode>().Select(n => n.Text).ToArray());
             Assert.Contains("Work", Rows());
@@ -201,7 +157,7 @@ namespace UnitTests
         {
             Select("Portal");
             string title = null, url = null;
-            Answering(dialog =>
+            Answering(messages, dialog =>
             {
                 title = Find<Control>(dialog, "txtTitle").Text;
                 url = Find<Control>(dialog, "txtUrl").Text;
@@ -218,7 +174,7 @@ namespace UnitTests
         public void DeleteRemovesTheSelectedEntryAfterAsking()
         {
             Select("News");
-            Answering(null, () => Click(Find<Control>(form, "btnDelete")));
+            Answering(messages, null, () => Click(Find<Control>(form, "btnDelete")));
             Assert.Equal(new[] { Text("Common.Message.DeleteConfirm") }, messages);
             Assert.False(Directory.Exists(Local("News")));
             Assert.True(File.Exists(Local("Portal.url")));
@@ -275,7 +231,7 @@ namespace UnitTests
             File.WriteAllText(Path.Combine(favorites, "Maps.url"), "[InternetShortcut]\r\nURL=http://maps.example/\r\n");
             File.WriteAllText(Path.Combine(favorites, "Tools", "Dictionary.url"), "[InternetShortcut]\r\nURL=http://dict.example/\r\n");
             string[] shown = null;
-            Answering(dialog =>
+            Answering(messages, dialog =>
             {
                 TreeView folders = Find<TreeView>(dialog, "tvFolder");
                 shown = folders.Nodes[0].Nodes.Cast<TreeNode>().Select(n => n.Text).ToArray();
@@ -295,12 +251,9 @@ namespace UnitTests
         public void ExportCopiesThePhoneBookmarksToThePcFavorites()
         {
             // The export then shows the folder with explorer.exe, the stand-in in stubs/explorer.
-            string root = AppDomain.CurrentDomain.BaseDirectory;
-            while (!Directory.Exists(Path.Combine(root, "stubs")))
-                root = Path.GetDirectoryName(root.TrimEnd(Path.DirectorySeparatorChar));
             string path = Environment.GetEnvironmentVariable("PATH");
-            Environment.SetEnvironmentVariable("PATH", Path.Combine(root, "stubs", "explorer") + ":" + path);
-            Answering(dialog =>
+            Environment.SetEnvironmentVariable("PATH", Path.Combine(StubsFolder(), "explorer") + ":" + path);
+            Answering(messages, dialog =>
             {
                 TreeView folders = Find<TreeView>(dialog, "tvFolder");
                 folders.Nodes[0].Checked = true;
@@ -317,7 +270,7 @@ namespace UnitTests
         public void RenamingAFolderKeepsItsBookmarksReachable()
         {
             Select("News");
-            Answering(Fill("txtFolderName", "Daily"), () => Click(Find<Control>(form, "btnEdit")));
+            Answering(messages, Fill("txtFolderName", "Daily"), () => Click(Find<Control>(form, "btnEdit")));
             Assert.True(File.Exists(Local(@"Daily\Mobile News.url")));
             Assert.Equal("Daily", tree.Nodes[0].Nodes[0].Text);
 
@@ -325,7 +278,7 @@ namespace UnitTests
             Application.DoEvents();
             Select("Mobile News");
             string url = null;
-            Answering(dialog =>
+            Answering(messages, dialog =>
             {
                 url = Find<Control>(dialog, "txtUrl").Text;
                 Fill("txtUrl", "http://daily.example/")(dialog);
@@ -337,7 +290,7 @@ namespace UnitTests
         [Fact]
         public void DroppingAFolderOnAnotherMovesItWithItsBookmarks()
         {
-            Answering(Fill("txtFolderName", "Work"), () => Menu("tsmiCreateFolder"));
+            Answering(messages, Fill("txtFolderName", "Work"), () => Menu("tsmiCreateFolder"));
             TreeNode work = tree.Nodes[0].Nodes.Cast<TreeNode>().Single(n => n.Text == "Work");
             Drop(tree, new Point(work.Bounds.X + 5, work.Bounds.Y + work.Bounds.Height / 2), "News");
             Assert.False(Directory.Exists(Local("News")));

@@ -3,7 +3,6 @@ using System.Collections;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
-using System.Reflection;
 using System.Windows.Forms;
 using selmevio.iPhone.PcSuite;
 using selmevio.ndWin32;
@@ -13,6 +12,7 @@ using WebBackup;
 using WindowsComputer;
 using WindowsMobile;
 using Xunit;
+using static UnitTests.TestHelpers;
 
 namespace UnitTests
 {
@@ -43,7 +43,7 @@ namespace UnitTests
                     }
                     else if (form is BackupAndRestoreForm && form.Visible)
                     {
-                        form.DialogResult = DialogResult.Cancel;
+                        Click((Control)Field(form, "btnRestoreFromLocal"));
                     }
                 }
             };
@@ -67,34 +67,6 @@ namespace UnitTests
             Application.DoEvents();
             Stubs.Phone.Phone.Plug(true);
             Directory.Delete(phone, true);
-        }
-
-        private static object Field(object target, string name)
-        {
-            return target.GetType().GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(target);
-        }
-
-        private static bool Pump(Func<bool> done, int seconds)
-        {
-            DateTime end = DateTime.Now.AddSeconds(seconds);
-            while (!done() && DateTime.Now < end)
-            {
-                Application.DoEvents();
-                System.Threading.Thread.Sleep(20);
-            }
-            return done();
-        }
-
-        private static void Click(Control control)
-        {
-            typeof(Control).GetMethod("OnClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(control, new object[] { EventArgs.Empty });
-            Application.DoEvents();
-        }
-
-        private void PhoneEvent(string name, string lines)
-        {
-            Directory.CreateDirectory(Path.Combine(phone, "events"));
-            File.WriteAllText(Path.Combine(phone, "events", name + ".txt"), lines);
         }
 
         /// <summary>Checks a category tab and answers its cards by their tags.</summary>
@@ -133,9 +105,9 @@ namespace UnitTests
                     opened.Dispose();
                 }
             }
-            // The chooser of backup and restore opens modally; cancelled, nothing follows.
+            // The chooser of backup and restore opens modally; what is chosen there opens next.
             Click(ShowTab("btnSoftwareApp").First(c => c.Key.ToLower() == "backuprestore").Value);
-            Assert.DoesNotContain(Application.OpenForms.Cast<Form>(), f => f is OneClickBackup);
+            Assert.Contains(Application.OpenForms.Cast<Form>(), f => f is RestoreForm);
             Assert.Empty(messages);
         }
 
@@ -143,9 +115,8 @@ namespace UnitTests
         public void WithoutThePhoneAFunctionSaysSoAndAnUnknownOneHasNoPage()
         {
             DescribeButton contact = ShowTab("btnMaterial")["contact"];
-            DescribeButton hidden = (DescribeButton)Field(main, "tbtnButton10");
-            hidden.Tag = "webBackup";
-            Click(hidden);
+            // The tenth card, which no tab shows, is the web backup's, which has no page.
+            Click((DescribeButton)Field(main, "tbtnButton10"));
             Assert.Equal(MyPCSuite.MyResource.GetString("Main.NoPage"), messages.Single());
 
             Stubs.Phone.Phone.Plug(false);
@@ -190,14 +161,57 @@ namespace UnitTests
         }
 
         [Fact]
-        public void AnIncomingMessageShowsTheToastAndACallOpensTheDialForm()
+        public void AnIncomingMessageShowsTheToast()
         {
             PhoneEvent("sms", "event=sms\nfrom=13800138000\nbody=Dinner at eight?\n");
             Assert.True(Pump(() => Application.OpenForms["NewSMS"] != null && Application.OpenForms["NewSMS"].Visible, 10));
+        }
 
+        [Fact]
+        public void AnIncomingCallShowsItsCallerUntilItEndsInTheCallLog()
+        {
             PhoneEvent("call", "event=call\nnumber=13912345678\n");
             DialForm dial = null;
             Assert.True(Pump(() => (dial = Application.OpenForms.OfType<DialForm>().FirstOrDefault()) != null && dial.dialupPanel.ThisHandle != 0, 10));
+            Assert.False(dial.dialupPanel.Visible);
+            Assert.Equal(string.Format(Resource.GetInstance().GetString("Dial.Label.Incoming"), "Wang, Li 13912345678"), Find<Label>(dial, "lblCall").Text);
+            ListView history = Find<ListView>(dial, "lvwCallHistory");
+            Assert.Equal(3, history.Items.Count);
+
+            PhoneEvent("hangup", "event=hangup\n");
+            Assert.True(Pump(() => dial.dialupPanel.ThisHandle == 0, 10));
+            Assert.Equal(4, history.Items.Count);
+            Assert.Equal("13912345678", history.Items[0].SubItems[2].Text);
+            Assert.Equal(Resource.GetInstance().GetString("CallLog.Type.incoming"), history.Items[0].Text);
+
+            // The next call reuses the window that no longer shows a call.
+            PhoneEvent("call2", "event=call\nnumber=10086\n");
+            Assert.True(Pump(() => dial.dialupPanel.ThisHandle != 0, 10));
+            Assert.Single(Application.OpenForms.OfType<DialForm>());
+            Assert.Equal(string.Format(Resource.GetInstance().GetString("Dial.Label.Incoming"), "10086"), Find<Label>(dial, "lblCall").Text);
+        }
+
+        [Fact]
+        public void WithIncomingCallsUntickedInTheOptionsACallOpensNoWindow()
+        {
+            ((ToolStripMenuItem)Field(main, "MenuOption")).PerformClick();
+            OptionForm options = Application.OpenForms.OfType<OptionForm>().Single();
+            ((CheckBox)Field(options, "chkDisplayCall")).Checked = false;
+            ((Button)options.AcceptButton).PerformClick();
+            try
+            {
+                // The phone sends the call's start, its caller and its end in order: once the window has
+                // taken the end, it has taken the caller.
+                PhoneEvent("call", "event=call\nnumber=13912345678\n");
+                Assert.True(Pump(() => (bool)Field(main, "isCall"), 10));
+                PhoneEvent("hangup", "event=hangup\n");
+                Assert.True(Pump(() => !(bool)Field(main, "isCall"), 10));
+                Assert.Empty(Application.OpenForms.OfType<DialForm>());
+            }
+            finally
+            {
+                Config.DisplayCall = true;
+            }
         }
     }
 }

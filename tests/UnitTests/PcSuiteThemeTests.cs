@@ -8,6 +8,7 @@ using System.Threading;
 using System.Windows.Forms;
 using selmevio.iPhone.PcSuite;
 using Xunit;
+using static UnitTests.TestHelpers;
 
 namespace UnitTests
 {
@@ -36,11 +37,8 @@ namespace UnitTests
 
         public PcSuiteThemeTests()
         {
-            string root = AppDomain.CurrentDomain.BaseDirectory;
-            while (!Directory.Exists(Path.Combine(root, "stubs")))
-                root = Path.GetDirectoryName(root.TrimEnd(Path.DirectorySeparatorChar));
             path = Environment.GetEnvironmentVariable("PATH");
-            Environment.SetEnvironmentVariable("PATH", Path.Combine(root, "stubs", "expand") + ":" + Path.Combine(root, "stubs", "explorer") + ":" + path);
+            Environment.SetEnvironmentVariable("PATH", Path.Combine(StubsFolder(), "expand") + ":" + Path.Combine(StubsFolder(), "explorer") + ":" + path);
             phone = SyncTests.NewPhone();
             pc = Path.Combine(Path.GetTempPath(), "wmthemes-" + Guid.NewGuid().ToString("N"));
             Directory.CreateDirectory(pc);
@@ -72,17 +70,6 @@ namespace UnitTests
             return selmevio.ndWin32.Resource.GetInstance().GetString(key);
         }
 
-        private static T Find<T>(Control parent, string name) where T : Control
-        {
-            return (T)parent.Controls.Find(name, true)[0];
-        }
-
-        private static void Click(Control control)
-        {
-            typeof(Control).GetMethod("OnClick", Private).Invoke(control, new object[] { EventArgs.Empty });
-            Application.DoEvents();
-        }
-
         private void Button(string name)
         {
             Click(Find<Control>(form, name));
@@ -102,40 +89,6 @@ namespace UnitTests
         private Color Preview()
         {
             return ((Bitmap)Find<SolvaVel.UILibrary.Controls.ndMobileShow>(form, "mobileShow").ImageShow).GetPixel(0, 0);
-        }
-
-        /// <summary>
-        /// Runs action while a timer answers each modal window once: a message box gets its first
-        /// button (OK or Yes) and its text goes to messages; any other window goes to answer.
-        /// </summary>
-        private void Answering(Action<Form> answer, Action action)
-        {
-            HashSet<Form> seen = new HashSet<Form>();
-            HashSet<Form> done = new HashSet<Form>();
-            using (System.Windows.Forms.Timer timer = new System.Windows.Forms.Timer())
-            {
-                timer.Interval = 100;
-                timer.Tick += delegate
-                {
-                    foreach (Form modal in Application.OpenForms.Cast<Form>().Where(f => f.Modal && f.Visible).ToArray())
-                    {
-                        if (seen.Add(modal) || !done.Add(modal))
-                            continue;
-                        FieldInfo text = modal.GetType().GetField("msgbox_text", Private);
-                        if (text != null)
-                        {
-                            messages.Add((string)text.GetValue(modal));
-                            ((Button[])modal.GetType().GetField("buttons", Private).GetValue(modal))[0].PerformClick();
-                        }
-                        else
-                        {
-                            answer(modal);
-                        }
-                    }
-                };
-                timer.Start();
-                action();
-            }
         }
 
         private static object Field(object owner, string name)
@@ -163,7 +116,7 @@ namespace UnitTests
         public void UseThemeMakesTheSelectedThemeThePhones()
         {
             Click(Find<Control>(Tile("Sunset"), "picImage"));
-            Answering(null, () => Button("btnSetTheme"));
+            Answering(messages, null, () => Button("btnSetTheme"));
             Assert.Equal(Sunset, WindowsMobile.Theme.GetCurrentTheme());
             Assert.Equal(new[] { Text("Theme.Message.ThemeSuccess") }, messages);
             Assert.True(Find<Control>(form, "btnCancelTheme").Enabled);
@@ -174,8 +127,8 @@ namespace UnitTests
         {
             Assert.False(Find<Control>(form, "btnCancelTheme").Enabled);
             Click(Find<Control>(Tile("Sunset"), "picImage"));
-            Answering(null, () => Button("btnSetTheme"));
-            Answering(null, () => Button("btnCancelTheme"));
+            Answering(messages, null, () => Button("btnSetTheme"));
+            Answering(messages, null, () => Button("btnCancelTheme"));
             Assert.Equal(Ocean, WindowsMobile.Theme.GetCurrentTheme());
             Assert.Equal(Text("Theme.Message.RestoreLast"), messages.Last());
             Assert.False(Find<Control>(form, "btnCancelTheme").Enabled);
@@ -189,7 +142,7 @@ namespace UnitTests
             string forest = Path.Combine(pc, "Forest.tsk"), sunset = Path.Combine(pc, "Sunset.tsk");
             File.WriteAllBytes(forest, Convert.FromBase64String(ForestTsk));
             File.Copy(Local(Ocean), sunset);
-            Answering(dialog =>
+            Answering(messages, dialog =>
             {
                 object owner = dialog.GetType().GetField("owner", Private).GetValue(dialog);
                 ((ComboBox)Field(owner, "fileNameComboBox")).Text = "\"" + forest + "\" \"" + sunset + "\"";
@@ -210,7 +163,7 @@ namespace UnitTests
             Assert.False(Find<Control>(form, "btnDelete").Enabled);
             Click(Find<CheckBox>(Tile("Sunset"), "chkImage"));
             Assert.True(Find<Control>(form, "btnDelete").Enabled);
-            Answering(null, () => Button("btnDelete"));
+            Answering(messages, null, () => Button("btnDelete"));
             Assert.Equal(new[] { Text("Theme.Message.IsDeleteTheme") }, messages);
             Assert.False(File.Exists(Local(Sunset)));
             Assert.True(File.Exists(Local(Ocean)));
@@ -239,11 +192,7 @@ namespace UnitTests
         {
             Click(Find<CheckBox>(Tile("Ocean"), "chkImage"));
             Click(Find<CheckBox>(Tile("Sunset"), "chkImage"));
-            Answering(dialog =>
-            {
-                ((FolderBrowserDialog)dialog.GetType().GetField("owner", Private).GetValue(dialog)).SelectedPath = pc;
-                dialog.DialogResult = DialogResult.OK;
-            }, () => Button("btnDownload"));
+            Answering(messages, PickFolder(pc), () => Button("btnDownload"));
             Assert.Equal(File.ReadAllBytes(Local(Ocean)), File.ReadAllBytes(Path.Combine(pc, "Ocean.tsk")));
             Assert.Equal(File.ReadAllBytes(Local(Sunset)), File.ReadAllBytes(Path.Combine(pc, "Sunset.tsk")));
             Assert.True(Find<Control>(form, "btnAdd").Enabled);

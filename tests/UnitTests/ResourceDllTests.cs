@@ -2,6 +2,7 @@ using System.Net;
 using System.Text;
 using System.Threading;
 using Xunit;
+using static UnitTests.TestHelpers;
 
 namespace UnitTests
 {
@@ -21,9 +22,10 @@ namespace UnitTests
         [Fact]
         public void UserInfoIsReadFromTheScorePage()
         {
+            int port = FreePort();
             using (HttpListener listener = new HttpListener())
             {
-                listener.Prefixes.Add("http://127.0.0.1:18731/");
+                listener.Prefixes.Add("http://127.0.0.1:" + port + "/");
                 listener.Start();
                 string asked = null;
                 Thread server = new Thread(() =>
@@ -38,7 +40,7 @@ namespace UnitTests
                     }
                 });
                 server.Start();
-                string url = "http://127.0.0.1:18731/ScoreGetting.aspx?uid={0}";
+                string url = "http://127.0.0.1:" + port + "/ScoreGetting.aspx?uid={0}";
                 Assert.Equal("10", ResourceDll.ResourceCookie.GetUserInfo(url, "7", "total"));
                 Assert.Equal("?uid=7", asked);
                 Assert.Equal("4", ResourceDll.ResourceCookie.GetUserInfo(url, "7", "Available"));

@@ -5,6 +5,7 @@ using System.IO;
 using MobileSyncGuide;
 using WindowsMobile;
 using Xunit;
+using static UnitTests.TestHelpers;
 
 namespace UnitTests
 {
@@ -34,26 +35,14 @@ namespace UnitTests
         /// </summary>
         internal static string NewPhone()
         {
-            string dir = AppDomain.CurrentDomain.BaseDirectory;
-            while (!Directory.Exists(Path.Combine(dir, "stubs")))
-                dir = Path.GetDirectoryName(dir.TrimEnd(Path.DirectorySeparatorChar));
             string phone = Path.Combine(Path.GetTempPath(), "wmphone-" + Guid.NewGuid().ToString("N"));
-            Copy(Path.Combine(dir, "stubs", "WindowsMobilePhone", "sample"), phone);
+            Copy(Path.Combine(StubsFolder(), "WindowsMobilePhone", "sample"), phone);
             Environment.SetEnvironmentVariable("PCSUITE_PHONE", phone);
             SocketAgent.Instance.StartListen();
             Stubs.Phone.Phone.Plug(true);
             Assert.True(Device.Instance.IsConnected);
             Assert.True(Device.Instance.Agent.Check());
             return phone;
-        }
-
-        private static void Copy(string from, string to)
-        {
-            Directory.CreateDirectory(to);
-            foreach (string file in Directory.GetFiles(from))
-                File.Copy(file, Path.Combine(to, Path.GetFileName(file)));
-            foreach (string dir in Directory.GetDirectories(from))
-                Copy(dir, Path.Combine(to, Path.GetFileName(dir)));
         }
 
         [Fact]

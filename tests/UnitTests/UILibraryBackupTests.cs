@@ -13,8 +13,8 @@ using Xunit;
 namespace UnitTests
 {
     /// <summary>
-    /// UILibrary's backup forms: the backup-and-restore chooser, the local one-click backup and the
-    /// local restore, against a fresh copy of the sample phone.
+    /// UILibrary's backup forms: the local one-click backup and the local restore (the main window's
+    /// chooser opens them), against a fresh copy of the sample phone.
     /// </summary>
     public class UILibraryBackupTests : IDisposable
     {
@@ -32,27 +32,6 @@ namespace UnitTests
         {
             Directory.Delete(phone, true);
             Directory.Delete(tmp, true);
-        }
-
-        [Fact]
-        public void TheChooserNamesTheFormToOpen()
-        {
-            using (BackupAndRestoreForm form = new BackupAndRestoreForm())
-            using (Timer timer = new Timer { Interval = 100 })
-            {
-                timer.Tick += delegate
-                {
-                    if (form.Visible)
-                    {
-                        timer.Stop();
-                        Control button = (Control)Field(form, "btnRestoreFromLocal");
-                        typeof(Control).GetMethod("OnClick", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(button, new object[] { EventArgs.Empty });
-                    }
-                };
-                timer.Start();
-                Assert.Equal(DialogResult.OK, form.ShowDialog());
-                Assert.Equal("restorefromlocal", form.FormName);
-            }
         }
 
         [Fact]

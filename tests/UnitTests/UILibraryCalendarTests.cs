@@ -51,13 +51,12 @@ namespace UnitTests
 
         private T Find<T>(string name) where T : Control
         {
-            return (T)form.Controls.Find(name, true)[0];
+            return TestHelpers.Find<T>(form, name);
         }
 
         private void Click(string button)
         {
-            typeof(Control).GetMethod("OnClick", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(Find<Control>(button), new object[] { EventArgs.Empty });
-            Application.DoEvents();
+            TestHelpers.Click(Find<Control>(button));
         }
 
         private static void Same(Image expected, Image actual)

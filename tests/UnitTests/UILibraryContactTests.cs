@@ -5,12 +5,13 @@ using System.Linq;
 using System.Reflection;
 using System.Windows.Forms;
 using Registry = Microsoft.Win32.Registry;
-using PriviZo.SDK.Utility;
 using selmevio.ndWin32;
+using selmevio.brireRo;
 using SolvaVel.UILibrary;
 using SolvaVel.UILibrary.UIForm;
 using WindowsMobile;
 using Xunit;
+using static UnitTests.TestHelpers;
 
 namespace UnitTests
 {
@@ -59,11 +60,6 @@ namespace UnitTests
             return form;
         }
 
-        private static T Find<T>(Control parent, string name) where T : Control
-        {
-            return (T)parent.Controls.Find(name, true)[0];
-        }
-
         private static string[] Rows(Form form, string list)
         {
             return Find<ListView>(form, list).Items.Cast<ListViewItem>().Select(i => i.Text).ToArray();
@@ -72,64 +68,6 @@ namespace UnitTests
         private static string Text(string key)
         {
             return Resource.GetInstance().GetString(key);
-        }
-
-        /// <summary>
-        /// Runs action while a timer answers each modal window once it has been up for a tick: a
-        /// message box gets its first button and its text goes to messages; any other window goes
-        /// to answer.
-        /// </summary>
-        private void Answering(Action<Form> answer, Action action)
-        {
-            Dictionary<Form, int> seen = new Dictionary<Form, int>();
-            using (Timer timer = new Timer())
-            {
-                timer.Interval = 100;
-                timer.Tick += delegate
-                {
-                    foreach (Form form in Application.OpenForms.Cast<Form>().ToArray())
-                    {
-                        int ticks;
-                        seen.TryGetValue(form, out ticks);
-                        seen[form] = ++ticks;
-                        if (!form.Modal || ticks != 2)
-                            continue;
-                        FieldInfo text = form.GetType().GetField("msgbox_text", BindingFlags.NonPublic | BindingFlags.Instance);
-                        if (text != null)
-                        {
-                            messages.Add((string)text.GetValue(form));
-                            ((Button[])form.GetType().GetField("buttons", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form))[0].PerformClick();
-                        }
-                        else
-                        {
-                            answer(form);
-                        }
-                    }
-                };
-                timer.Start();
-                action();
-            }
-        }
-
-        /// <summary>Answers a folder dialog with the folder.</summary>
-        private static Action<Form> PickFolder(string folder)
-        {
-            return form =>
-            {
-                ((FolderBrowserDialog)form.GetType().GetField("owner", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form)).SelectedPath = folder;
-                form.DialogResult = DialogResult.OK;
-            };
-        }
-
-        /// <summary>Answers an open-file dialog with the files.</summary>
-        private static Action<Form> PickFiles(params string[] files)
-        {
-            return form =>
-            {
-                Label label = form.Controls.OfType<Label>().First(l => l.Text == "File name:");
-                form.Controls.OfType<ComboBox>().OrderBy(c => Math.Abs(c.Top - label.Top)).First().Text = string.Join(" ", files.Select(f => "\"" + f + "\""));
-                form.Controls.OfType<Button>().First(x => x.Text == "Open").PerformClick();
-            };
         }
 
         private static void Fill(Form form, string name, string value)
@@ -143,7 +81,7 @@ namespace UnitTests
             ContactForm form = Open(new ContactForm());
             Assert.Equal(new[] { "Liu, Fang", "Taxi", "Wang, Li", "Zhang, Wei" }, Rows(form, "lvwContact"));
 
-            Answering(edit =>
+            Answering(messages, edit =>
             {
                 Assert.IsType<ContactEditForm>(edit);
                 Fill(edit, "txtFirstName", "Jie");
@@ -158,20 +96,28 @@ namespace UnitTests
             Assert.Equal(string.Empty, added.MobileTelephoneNumber);
         }
 
-        /// <summary>008 SMSForm's "save to contacts": created by class name from UILibrary.dll with the number, then shown.</summary>
+        /// <summary>008's SMS manager: its list's right-click menu saves the message's number through UILibrary's ContactEditForm.</summary>
         [Fact]
         public void SaveToContactCreatesAPhoneContactWithTheNumber()
         {
-            object obj = Common2.LoadClass(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "UILibrary.dll"), "ContactEditForm", new object[] { "13800001111" });
-            Form edit = Open((Form)obj);
-            Assert.Equal("13800001111", Find<TextBox>(edit, "txtMobile").Text);
-            Fill(edit, "txtFileAs", "Courier");
+            SMSForm sms = Open(new SMSForm());
+            ListView list = Find<ListView>(sms, "lvwList");
+            list.Items.Cast<ListViewItem>().First(i => i.Text == "10086").Selected = true;
+            typeof(Control).GetMethod("OnMouseUp", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(list, new object[] { new MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0) });
+            // The menu is shown, not kept; Mono's ToolStripManager knows it.
+            List<WeakReference> strips = (List<WeakReference>)typeof(ToolStripManager).GetField("toolstrips", BindingFlags.NonPublic | BindingFlags.Static).GetValue(null);
+            ContextMenuStrip menu = strips.Select(r => r.Target).OfType<ContextMenuStrip>().Last(m => m.Visible);
+            menu.Items["save"].PerformClick();
+            Form edit = Application.OpenForms.OfType<ContactEditForm>().Single();
+            forms.Add(edit);
+            Assert.Equal("10086", Find<TextBox>(edit, "txtMobile").Text);
+            Fill(edit, "txtFileAs", "China Mobile");
             Find<Button>(edit, "btnOK").PerformClick();
             Application.DoEvents();
 
             Assert.True(edit.IsDisposed);
-            ContactItem added = Contact.GetContact().Single(c => c.MobileTelephoneNumber == "13800001111");
-            Assert.Equal("Courier", added.FileAs);
+            ContactItem added = Contact.GetContact().Single(c => c.MobileTelephoneNumber == "10086");
+            Assert.Equal("China Mobile", added.FileAs);
             Assert.Equal(5, Contact.GetContact().Count);
         }
 
@@ -181,7 +127,7 @@ namespace UnitTests
             ContactForm form = Open(new ContactForm());
             string folder = Path.Combine(tmp, "cards");
             Directory.CreateDirectory(folder);
-            Answering(PickFolder(folder), () => Find<Button>(form, "btnExportVCard").PerformClick());
+            Answering(messages, PickFolder(folder), () => Find<Button>(form, "btnExportVCard").PerformClick());
             string[] files = Directory.GetFiles(folder, "*.vcf").OrderBy(f => f).ToArray();
             Assert.Equal(new[] { "Liu, Fang.vcf", "Taxi.vcf", "Wang, Li.vcf", "Zhang, Wei.vcf" }, files.Select(Path.GetFileName).ToArray());
             Assert.Equal(string.Format(Text("Contact.Message.Exported"), 4), messages.Last());
@@ -189,7 +135,7 @@ namespace UnitTests
             File.WriteAllText(Path.Combine(phone, "contacts.txt"), string.Empty);
             Find<Button>(form, "btnRefresh").PerformClick();
             Assert.Empty(Rows(form, "lvwContact"));
-            Answering(PickFiles(files[2], files[3]), () => Find<Button>(form, "btnImportVCard").PerformClick());
+            Answering(messages, PickFiles(files[2], files[3]), () => Find<Button>(form, "btnImportVCard").PerformClick());
             Assert.Equal(new[] { "Wang, Li", "Zhang, Wei" }, Rows(form, "lvwContact"));
             Assert.Equal("13912345678", Contact.GetContact().Single(c => c.FileAs == "Wang, Li").MobileTelephoneNumber);
             Assert.Equal(string.Format(Text("Contact.Message.Imported"), 2), messages.Last());
@@ -200,17 +146,17 @@ namespace UnitTests
         {
             Registry.LocalMachine.CreateSubKey(OutlookKey).SetValue("", Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "OutlookApplication.dll"));
             ContactForm form = Open(new ContactForm());
-            Answering(null, () => Find<Button>(form, "btnExportOutlook").PerformClick());
+            Answering(messages, null, () => Find<Button>(form, "btnExportOutlook").PerformClick());
             string contacts = Path.Combine(tmp, "outlook", "Contacts");
             Assert.Equal(4, Directory.GetFiles(contacts, "*.txt").Length);
             Assert.Equal(string.Format(Text("Contact.Message.Exported"), 4), messages.Last());
 
             // A second export updates the Outlook contacts with the same name instead of adding more.
-            Answering(null, () => Find<Button>(form, "btnExportOutlook").PerformClick());
+            Answering(messages, null, () => Find<Button>(form, "btnExportOutlook").PerformClick());
             Assert.Equal(4, Directory.GetFiles(contacts, "*.txt").Length);
 
             File.WriteAllText(Path.Combine(phone, "contacts.txt"), string.Empty);
-            Answering(null, () => Find<Button>(form, "btnImportOutlook").PerformClick());
+            Answering(messages, null, () => Find<Button>(form, "btnImportOutlook").PerformClick());
             Assert.Equal(new[] { "Liu, Fang", "Taxi", "Wang, Li", "Zhang, Wei" }, Rows(form, "lvwContact"));
             Assert.Equal("15800002222", Contact.GetContact().Single(c => c.FileAs == "Liu, Fang").MobileTelephoneNumber);
         }
@@ -219,7 +165,7 @@ namespace UnitTests
         public void OutlookMissingIsReported()
         {
             ContactForm form = Open(new ContactForm());
-            Answering(null, () => Find<Button>(form, "btnImportOutlook").PerformClick());
+            Answering(messages, null, () => Find<Button>(form, "btnImportOutlook").PerformClick());
             Assert.Equal(Text("Contact.Message.NoOutlook"), messages.Single());
             Assert.Equal(4, Contact.GetContact().Count);
         }
@@ -230,7 +176,7 @@ namespace UnitTests
             WmNote form = Open(new WmNote());
             Assert.Equal(new[] { "Renew passport", "Water the plants" }, Rows(form, "lvwTask"));
 
-            Answering(edit =>
+            Answering(messages, edit =>
             {
                 Fill(edit, "txtSubject", "Call Li");
                 Fill(edit, "txtBody", "About the trip.");
@@ -244,7 +190,7 @@ namespace UnitTests
             Assert.Equal(DateTime.Today, added.DueDate);
 
             Find<ListView>(form, "lvwTask").Items[0].Selected = true;
-            Answering(edit =>
+            Answering(messages, edit =>
             {
                 Assert.Equal("Renew passport", Find<TextBox>(edit, "txtSubject").Text);
                 Find<CheckBox>(edit, "chkComplete").Checked = true;
@@ -262,13 +208,13 @@ namespace UnitTests
         public void WmNoteExportsAndImportsTheTasks()
         {
             WmNote form = Open(new WmNote());
-            Answering(PickFolder(tmp), () => Find<Button>(form, "btnExport").PerformClick());
+            Answering(messages, PickFolder(tmp), () => Find<Button>(form, "btnExport").PerformClick());
             string file = Path.Combine(tmp, "note.dat");
             Assert.True(File.Exists(file));
             Assert.Equal(Text("Backup.Completed"), messages.Last());
 
             File.WriteAllText(Path.Combine(phone, "tasks.txt"), string.Empty);
-            Answering(PickFiles(file), () => Find<Button>(form, "btnImport").PerformClick());
+            Answering(messages, PickFiles(file), () => Find<Button>(form, "btnImport").PerformClick());
             Assert.Equal(new[] { "Renew passport", "Water the plants" }, Rows(form, "lvwTask"));
             Assert.Equal(Text("Task.Message.Imported"), messages.Last());
             Assert.True(TaskCollection.GetInstantiated().GetAllTask()[1].Complete);

@@ -7,6 +7,7 @@ using SolvaVel.UILibrary.Files;
 using SolvaVel.UILibrary.UIForm;
 using WindowsCommon;
 using Xunit;
+using static UnitTests.TestHelpers;
 
 namespace UnitTests
 {
@@ -34,11 +35,6 @@ namespace UnitTests
         private static string Text(string key)
         {
             return Resource.GetInstance().GetString(key);
-        }
-
-        private static T Find<T>(Control parent, string name) where T : Control
-        {
-            return (T)parent.Controls.Find(name, true)[0];
         }
 
         private static string[] Rows(ListView view)

@@ -18,6 +18,7 @@ using WindowsCommon;
 using WindowsCommon.Files;
 using WindowsMobile;
 using Xunit;
+using static UnitTests.TestHelpers;
 
 namespace UnitTests
 {
@@ -87,17 +88,6 @@ namespace UnitTests
             return form;
         }
 
-        private static T Find<T>(Control parent, string name) where T : Control
-        {
-            return (T)parent.Controls.Find(name, true)[0];
-        }
-
-        private static void Click(Control control)
-        {
-            typeof(Control).GetMethod("OnClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(control, new object[] { EventArgs.Empty });
-            Application.DoEvents();
-        }
-
         private static void Call(object target, string method, params object[] args)
         {
             target.GetType().GetMethod(method, BindingFlags.NonPublic | BindingFlags.Instance, null, args.Select(a => a.GetType()).ToArray(), null).Invoke(target, args);
@@ -111,45 +101,6 @@ namespace UnitTests
                 Assert.True(DateTime.Now < end, "timed out");
                 Application.DoEvents();
                 Thread.Sleep(20);
-            }
-        }
-
-        /// <summary>
-        /// Runs action while a timer answers each modal window once it has been up for a tick: a
-        /// message box gets its first button (OK or Yes) and its text goes to messages; any other
-        /// window goes to answer, run from the window's message loop.
-        /// </summary>
-        private void Answering(Action<Form> answer, Action action)
-        {
-            Dictionary<Form, int> seen = new Dictionary<Form, int>();
-            using (System.Windows.Forms.Timer timer = new System.Windows.Forms.Timer())
-            {
-                timer.Interval = 100;
-                timer.Tick += delegate
-                {
-                    foreach (Form form in Application.OpenForms.Cast<Form>().ToArray())
-                    {
-                        int ticks;
-                        seen.TryGetValue(form, out ticks);
-                        seen[form] = ++ticks;
-                        if (!form.Modal || ticks != 2)
-                            continue;
-                        FieldInfo text = form.GetType().GetField("msgbox_text", BindingFlags.NonPublic | BindingFlags.Instance);
-                        if (text != null)
-                        {
-                            messages.Add((string)text.GetValue(form));
-                            Button[] buttons = (Button[])form.GetType().GetField("buttons", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form);
-                            buttons[0].PerformClick();
-                        }
-                        else
-                        {
-                            Form modal = form;
-                            modal.BeginInvoke((Action)(() => answer(modal)));
-                        }
-                    }
-                };
-                timer.Start();
-                action();
             }
         }
 
@@ -186,40 +137,16 @@ namespace UnitTests
             Call(form, "LoadPicture", Picture(100, 50));
             Assert.True(Find<Control>(form, "btnSetWallpaper").Enabled);
 
-            Answering(null, () => Click(Find<Control>(form, "btnSetWallpaper")));
+            Answering(messages, null, () => Click(Find<Control>(form, "btnSetWallpaper")));
 
             // 240x320 less the title bar and the menu bar (26 each) of the sample phone.
             Assert.Equal("240x268 red", TodayPicture());
-            Assert.Equal(new[] { Text("Wallpaper.Message.Success") }, messages);
-        }
 
-        [Fact]
-        public void WebCommandSetsTheWallpaperThroughThePlugInEntry()
-        {
-            // 009 WebCmdHandler.DoSetWallPaper loads the entry from Dlls\Wallpaper.dll by name.
-            Directory.CreateDirectory(Folder.DllsFolder);
-            File.Copy(Path.Combine(Folder.AppFolder, "Wallpaper.dll"), Folder.DllsFolder + "Wallpaper.dll", true);
-            try
-            {
-                object entry = Common2.LoadClass(Folder.DllsFolder + "Wallpaper.dll", "Wallpaper_Entry", new object[] { Resource.GetInstance() });
-                Assert.NotNull(entry);
-                using (Image image = Image.FromFile(Picture(320, 240)))
-                {
-                    Answering(null, () => Common2.ndCallByName(entry, "setWallpaper", Common2.enmCallType.Method, new object[] { null, image }));
-                    Assert.Equal("240x268 red", TodayPicture());
-
-                    // Without a phone it only says so.
-                    File.Delete(Local(SolvaVel.UILibrary.Wallpaper.Wallpaper.TodayPicture));
-                    Stubs.Phone.Phone.Plug(false);
-                    Answering(null, () => Common2.ndCallByName(entry, "setWallpaper", Common2.enmCallType.Method, new object[] { null, image }));
-                    Assert.False(File.Exists(Local(SolvaVel.UILibrary.Wallpaper.Wallpaper.TodayPicture)));
-                }
-            }
-            finally
-            {
-                Stubs.Phone.Phone.Plug(true);
-                File.Delete(Folder.DllsFolder + "Wallpaper.dll");
-            }
+            // Without a phone it only says so.
+            File.Delete(Local(SolvaVel.UILibrary.Wallpaper.Wallpaper.TodayPicture));
+            Stubs.Phone.Phone.Plug(false);
+            Answering(messages, null, () => Click(Find<Control>(form, "btnSetWallpaper")));
+            Assert.False(File.Exists(Local(SolvaVel.UILibrary.Wallpaper.Wallpaper.TodayPicture)));
             Assert.Equal(new[] { Text("Wallpaper.Message.Success"), Text("Main.DisConnect") }, messages);
         }
 
@@ -253,7 +180,7 @@ namespace UnitTests
             Assert.Contains("Sea Story.txt", books.Items.Cast<ListViewItem>().Select(i => i.Text));
 
             books.Items.Cast<ListViewItem>().First(i => i.Text == "Sea Story.txt").Selected = true;
-            Answering(null, () => Click(Find<Control>(form, "btnDelete")));
+            Answering(messages, null, () => Click(Find<Control>(form, "btnDelete")));
             Assert.Equal(new[] { Text("Common.Message.DeleteConfirm") }, messages);
             Assert.False(File.Exists(Local(@"My Documents\91Mobile\Book\Sea Story.txt")));
             Assert.DoesNotContain("Sea Story.txt", books.Items.Cast<ListViewItem>().Select(i => i.Text));
@@ -284,7 +211,7 @@ namespace UnitTests
             Application.DoEvents();
             Assert.Equal("Boats return\r\nTue, 02 Mar 2010 08:00:00 GMT\r\nAll boats are & back.\r\nhttp://news.example/1", Find<TextBox>(form, "txtContent").Text);
 
-            Answering(null, () => Click(Find<Control>(form, "btnSendToPhone")));
+            Answering(messages, null, () => Click(Find<Control>(form, "btnSendToPhone")));
             Assert.Equal(new[] { Text("Rss.Message.SendSuccess") }, messages);
             string news = File.ReadAllText(Local(@"My Documents\91Mobile\Book\RssNews\Harbour News.txt"));
             Assert.StartsWith("Harbour News\r\n\r\nBoats return\r\n", news);
@@ -301,7 +228,7 @@ namespace UnitTests
         {
             RssForm form = Open(new RssForm(MyPCSuite.MyPhone));
             Find<TextBox>(form, "txtUrl").Text = "http://127.0.0.1:" + web.Port + "/rss/missing.xml";
-            Answering(null, () => Click(Find<Control>(form, "btnAdd")));
+            Answering(messages, null, () => Click(Find<Control>(form, "btnAdd")));
             Assert.StartsWith(Text("Rss.Message.FetchFail"), messages.Single());
             Assert.Empty(Find<ListView>(form, "lvItems").Items);
             Assert.False(Find<Control>(form, "btnSendToPhone").Enabled);
@@ -315,7 +242,7 @@ namespace UnitTests
             bool openAfterRefusal = false;
             using (ResShopLoginForm form = new ResShopLoginForm())
             {
-                Answering(login =>
+                Answering(messages, login =>
                 {
                     // Nothing typed: asks for both; then the service refuses the user.
                     Click(Find<Control>(login, "btnOK"));

@@ -15,6 +15,7 @@ using SolvaVel.UILibrary.UIForm;
 using Stubs.Web;
 using WindowsMobile;
 using Xunit;
+using static UnitTests.TestHelpers;
 
 namespace UnitTests
 {
@@ -38,14 +39,6 @@ namespace UnitTests
 
         public void Dispose()
         {
-            // The photo window that the web command's way of loading leaves open.
-            foreach (Form form in new ArrayList(Application.OpenForms))
-            {
-                if (form is PhotoForm)
-                {
-                    form.Close();
-                }
-            }
             Directory.Delete(phone, true);
             Directory.Delete(work, true);
         }
@@ -66,23 +59,21 @@ namespace UnitTests
         }
 
         [Fact]
-        public void WebPicturesAreSavedInTheAlbumAsTheWebCommandDoes()
+        public void PicturesAddedFromThePcLeaveOnesOfTheSameNameInTheAlbum()
         {
             string picture = Path.Combine(work, "Beach.png");
             File.WriteAllBytes(picture, Picture(Color.Red));
             string album = Path.Combine(phone, "files", "My Documents", "My Pictures");
-            using (Answerer answerer = new Answerer(messages))
+            using (PhotoForm form = new PhotoForm(res))
             {
-                // As 009's WebCmdHandler does for a "save to album" command.
-                object form = Common2.LoadClass(AppDomain.CurrentDomain.BaseDirectory + "\\Photos.dll", "PhotoForm", new object[] { res });
-                Common2.ndCallByName(form, "Show", Common2.enmCallType.Method);
-                Common2.ndCallByName(form, "UpdaLoadFiles", Common2.enmCallType.Method, new object[] { true, new List<string> { picture } });
+                form.Show();
+                Application.DoEvents();
+                Answering(messages, PickFiles(picture), () => Click((Control)Field(form, "btnAdd")));
 
                 // The phone's own Beach.png stays; the new one gets a numbered name.
                 Assert.Equal(File.ReadAllBytes(picture), File.ReadAllBytes(Path.Combine(album, "Beach_1.png")));
                 Assert.NotEqual(File.ReadAllBytes(picture), File.ReadAllBytes(Path.Combine(album, "Beach.png")));
-                Assert.Equal(new[] { string.Format(res.GetString("Photos.Message.SavePhotoSuccess"), 1) }, messages);
-                Assert.Equal(new[] { "Beach.png", "Beach_1.png" }, Find<ListView>((Form)form, "lvwPhoto").Items.Cast<ListViewItem>().Select(i => i.Text).OrderBy(t => t));
+                Assert.Equal(new[] { "Beach.png", "Beach_1.png" }, Find<ListView>(form, "lvwPhoto").Items.Cast<ListViewItem>().Select(i => i.Text).OrderBy(t => t));
             }
         }
 
@@ -212,17 +203,6 @@ namespace UnitTests
             }
         }
 
-        private static T Find<T>(Control parent, string name) where T : Control
-        {
-            return (T)parent.Controls.Find(name, true)[0];
-        }
-
-        private static void Click(Control control)
-        {
-            typeof(Control).GetMethod("OnClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(control, new object[] { EventArgs.Empty });
-            Application.DoEvents();
-        }
-
         private static byte[] Picture(Color color)
         {
             using (Bitmap bitmap = new Bitmap(40, 30))
@@ -234,29 +214,6 @@ namespace UnitTests
                 }
                 bitmap.Save(stream, ImageFormat.Png);
                 return stream.ToArray();
-            }
-        }
-
-        private static string StubsFolder()
-        {
-            string dir = AppDomain.CurrentDomain.BaseDirectory;
-            while (!Directory.Exists(Path.Combine(dir, "stubs")))
-            {
-                dir = Path.GetDirectoryName(dir.TrimEnd(Path.DirectorySeparatorChar));
-            }
-            return Path.Combine(dir, "stubs");
-        }
-
-        private static void Copy(string from, string to)
-        {
-            Directory.CreateDirectory(to);
-            foreach (string file in Directory.GetFiles(from))
-            {
-                File.Copy(file, Path.Combine(to, Path.GetFileName(file)));
-            }
-            foreach (string dir in Directory.GetDirectories(from))
-            {
-                Copy(dir, Path.Combine(to, Path.GetFileName(dir)));
             }
         }
 

@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
-using System.Reflection;
 using System.Windows.Forms;
 using selmevio.ndWin32;
 using SolvaVel.UILibrary.Regedit;
@@ -10,6 +9,7 @@ using SolvaVel.UILibrary.RingTone;
 using SolvaVel.UILibrary.UIForm;
 using WindowsMobile;
 using Xunit;
+using static UnitTests.TestHelpers;
 
 namespace UnitTests
 {
@@ -72,53 +72,17 @@ namespace UnitTests
 
         private T Find<T>(string name) where T : Control
         {
-            return (T)form.Controls.Find(name, true)[0];
+            return TestHelpers.Find<T>(form, name);
         }
 
         private void Click(string name)
         {
-            typeof(Control).GetMethod("OnClick", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(Find<Control>(name), new object[] { EventArgs.Empty });
-            Application.DoEvents();
+            TestHelpers.Click(Find<Control>(name));
         }
 
         private static string[] Column(ListView list, int column)
         {
             return list.Items.Cast<ListViewItem>().Select(i => i.SubItems[column].Text).ToArray();
-        }
-
-        /// <summary>
-        /// Runs the action while a timer answers the modal windows it opens: a message box gets its
-        /// first button (OK or Yes) and its text goes to messages; a file dialog gets the files.
-        /// </summary>
-        private void Answering(Action action, params string[] files)
-        {
-            HashSet<Form> seen = new HashSet<Form>();
-            using (Timer timer = new Timer())
-            {
-                timer.Interval = 100;
-                timer.Tick += delegate
-                {
-                    foreach (Form modal in Application.OpenForms.Cast<Form>().Where(f => f.Modal).ToArray())
-                    {
-                        if (seen.Add(modal))
-                            continue;
-                        FieldInfo text = modal.GetType().GetField("msgbox_text", BindingFlags.NonPublic | BindingFlags.Instance);
-                        if (text != null)
-                        {
-                            messages.Add((string)text.GetValue(modal));
-                            ((Button[])modal.GetType().GetField("buttons", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(modal))[0].PerformClick();
-                        }
-                        else
-                        {
-                            Label label = modal.Controls.OfType<Label>().First(l => l.Text == "File name:");
-                            modal.Controls.OfType<ComboBox>().OrderBy(c => Math.Abs(c.Top - label.Top)).First().Text = string.Join(" ", files.Select(f => "\"" + f + "\""));
-                            modal.Controls.OfType<Button>().First(b => b.Text == "Open").PerformClick();
-                        }
-                    }
-                };
-                timer.Start();
-                action();
-            }
         }
 
         [Fact]
@@ -158,7 +122,7 @@ namespace UnitTests
 
             // A second key joins the nodes already there; a key without values is refused.
             Find<TextBox>("txtKey").Text = @"HKEY_LOCAL_MACHINE\Software\PriviZo\Panda Reader\Skins";
-            Answering(() => Click("btnOpen"));
+            Answering(messages, null, () => Click("btnOpen"));
             Assert.Equal(new[] { Text("Regedit.Message.NoKey") }, messages);
             Find<TextBox>("txtKey").Text = @"HKEY_CURRENT_USER\ControlPanel\Owner";
             Click("btnOpen");
@@ -184,8 +148,8 @@ namespace UnitTests
             // Rings from the PC go to the card's My Documents, under a new name when taken.
             string bell = Path.Combine(pc, "bell.mp3");
             File.WriteAllText(bell, "ID3 bell");
-            Answering(() => Click("btnAdd"), bell);
-            Answering(() => Click("btnAdd"), bell);
+            Answering(messages, PickFiles(bell), () => Click("btnAdd"));
+            Answering(messages, PickFiles(bell), () => Click("btnAdd"));
             Assert.Equal(new[] { "bell.mp3", "bell_1.mp3", "Morning.wav" }, Column(list, 0).OrderBy(n => n).ToArray());
             Assert.Equal("ID3 bell", File.ReadAllText(Local(@"Storage Card\My Documents\bell_1.mp3")));
             Assert.Equal(new[] { "bell_1.mp3" }, list.SelectedItems.Cast<ListViewItem>().Select(i => i.Text).ToArray());
@@ -193,7 +157,7 @@ namespace UnitTests
             // Deleting asks first, then removes the selected rings from the phone.
             foreach (ListViewItem item in list.Items)
                 item.Selected = item.Text != "bell.mp3";
-            Answering(() => Click("btnDelete"));
+            Answering(messages, null, () => Click("btnDelete"));
             Assert.Equal(new[] { Text("Common.Message.DeleteConfirm") }, messages);
             Assert.Equal(new[] { "bell.mp3" }, Column(list, 0));
             Assert.False(File.Exists(Local(@"Storage Card\My Documents\Morning.wav")));
@@ -207,13 +171,13 @@ namespace UnitTests
             File.WriteAllText(bell, "ID3 bell");
             RingsForm rings = Open(new RingsForm());
             Assert.Empty(Find<ListView>("lvwRings").Items);
-            Answering(() => Click("btnAdd"), bell);
+            Answering(messages, PickFiles(bell), () => Click("btnAdd"));
             Assert.Equal(new[] { @"\My Documents\" }, Column(Find<ListView>("lvwRings"), 2));
             Assert.True(File.Exists(Local(@"My Documents\bell.mp3")));
 
             Edit("device.txt", "StoreSize", "1");
             File.Delete(Local(@"My Documents\bell.mp3"));
-            Answering(() => Click("btnAdd"), bell);
+            Answering(messages, PickFiles(bell), () => Click("btnAdd"));
             Assert.Equal(new[] { Text("Ringtone.Message.NoSpaceRoom") }, messages);
             Assert.False(File.Exists(Local(@"My Documents\bell.mp3")));
         }

@@ -15,6 +15,7 @@ using WindowsCommon.Files;
 using WindowsComputer;
 using WindowsMobile;
 using Xunit;
+using static UnitTests.TestHelpers;
 
 namespace UnitTests
 {
@@ -52,7 +53,6 @@ namespace UnitTests
         // A cab whose _setup.xml names the program "Contoso Notes" (made with gcab).
         private const string NotesCab = "TVNDRgAAAAAEAQAAAAAAACwAAAAAAAAAAwEBAAEAAAAAAAAARwAAAAEAAAC1AAAAAAAAAAAAj100SCAAX3NldHVwLnhtbACKLoJHtQC1ADx3YXAtcHJvdmlzaW9uaW5nZG9jPjxjaGFyYWN0ZXJpc3RpYyB0eXBlPSJJbnN0YWxsIj48cGFybSBuYW1lPSJJbnN0YWxsUGhhc2UiIHZhbHVlPSJpbnN0YWxsIiAvPjxwYXJtIG5hbWU9IkFwcE5hbWUiIHZhbHVlPSJDb250b3NvIE5vdGVzIiAvPjwvY2hhcmFjdGVyaXN0aWM+PC93YXAtcHJvdmlzaW9uaW5nZG9jPgo=";
 
-        private readonly string root;
         private readonly string phone;
         private readonly string pc;
         private readonly List<string> messages = new List<string>();
@@ -61,17 +61,9 @@ namespace UnitTests
 
         public WindowsCommonTests()
         {
-            root = AppDomain.CurrentDomain.BaseDirectory;
-            while (!Directory.Exists(Path.Combine(root, "stubs")))
-                root = Path.GetDirectoryName(root.TrimEnd(Path.DirectorySeparatorChar));
-            phone = Path.Combine(Path.GetTempPath(), "wmphone-" + Guid.NewGuid().ToString("N"));
+            phone = SyncTests.NewPhone();
             pc = Path.Combine(Path.GetTempPath(), "wmpc-" + Guid.NewGuid().ToString("N"));
-            Copy(Path.Combine(root, "stubs", "WindowsMobilePhone", "sample"), phone);
             Directory.CreateDirectory(pc);
-            Environment.SetEnvironmentVariable("PCSUITE_PHONE", phone);
-            SocketAgent.Instance.StartListen();
-            Stubs.Phone.Phone.Plug(true);
-            Assert.True(Device.Instance.Agent.Check());
         }
 
         public void Dispose()
@@ -81,15 +73,6 @@ namespace UnitTests
             Application.DoEvents();
             Directory.Delete(phone, true);
             Directory.Delete(pc, true);
-        }
-
-        private static void Copy(string from, string to)
-        {
-            Directory.CreateDirectory(to);
-            foreach (string file in Directory.GetFiles(from))
-                File.Copy(file, Path.Combine(to, Path.GetFileName(file)));
-            foreach (string dir in Directory.GetDirectories(from))
-                Copy(dir, Path.Combine(to, Path.GetFileName(dir)));
         }
 
         private string Local(string devicePath)
@@ -152,49 +135,6 @@ namespace UnitTests
             }
         }
 
-        private static T Find<T>(Control parent, string name) where T : Control
-        {
-            return (T)parent.Controls.Find(name, true)[0];
-        }
-
-        /// <summary>
-        /// Runs action while a timer answers each modal window once it has been up for a tick: a
-        /// message box gets its first button (OK or Yes) and its text goes to messages; any other
-        /// window goes to answer.
-        /// </summary>
-        private void Answering(Action<Form> answer, Action action)
-        {
-            Dictionary<Form, int> seen = new Dictionary<Form, int>();
-            using (System.Windows.Forms.Timer timer = new System.Windows.Forms.Timer())
-            {
-                timer.Interval = 100;
-                timer.Tick += delegate
-                {
-                    foreach (Form form in Application.OpenForms.Cast<Form>().ToArray())
-                    {
-                        int ticks;
-                        seen.TryGetValue(form, out ticks);
-                        seen[form] = ++ticks;
-                        if (!form.Modal || ticks != 2)
-                            continue;
-                        FieldInfo text = form.GetType().GetField("msgbox_text", BindingFlags.NonPublic | BindingFlags.Instance);
-                        if (text != null)
-                        {
-                            messages.Add((string)text.GetValue(form));
-                            Button[] buttons = (Button[])form.GetType().GetField("buttons", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form);
-                            buttons[0].PerformClick();
-                        }
-                        else
-                        {
-                            answer(form);
-                        }
-                    }
-                };
-                timer.Start();
-                action();
-            }
-        }
-
         [Fact]
         public void BrowsingListsTheFolderAndKeepsTheTreeInStep()
         {
@@ -242,13 +182,13 @@ namespace UnitTests
             File.WriteAllText(editor, "#!/bin/sh\nsleep 1\necho 'and milk' >> \"$1\"\n");
             System.Diagnostics.Process.Start("chmod", "+x \"" + editor + "\"").WaitForExit();
             string path = Environment.GetEnvironmentVariable("PATH");
-            Environment.SetEnvironmentVariable("PATH", Path.Combine(root, "stubs", "notepad") + ":" + path);
+            Environment.SetEnvironmentVariable("PATH", Path.Combine(StubsFolder(), "notepad") + ":" + path);
             Environment.SetEnvironmentVariable("VISUAL", editor);
             try
             {
                 TestView view = Explorer(@"\My Documents");
                 Select(view, "Notes.txt");
-                Answering(null, () => view.DoubleClickRow());
+                Answering(messages, null, () => view.DoubleClickRow());
             }
             finally
             {
@@ -274,15 +214,14 @@ namespace UnitTests
         {
             TestView view = Explorer(@"\My Documents");
             Select(view, "Notes.txt", "My Pictures");
-            Answering(form => { ((FolderBrowserDialog)form.GetType().GetField("owner", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form)).SelectedPath = pc; form.DialogResult = DialogResult.OK; },
-                () => Menu(view, "copyfromdevice"));
+            Answering(messages, PickFolder(pc), () => Menu(view, "copyfromdevice"));
             Until(() => File.Exists(Path.Combine(pc, "My Pictures", "Beach.png")) && File.Exists(Path.Combine(pc, "Notes.txt")));
 
             string a = Path.Combine(pc, "a.txt"), b = Path.Combine(pc, "b.txt");
             File.WriteAllText(a, "A");
             File.WriteAllText(b, "B");
             Select(view);
-            Answering(form =>
+            Answering(messages, form =>
             {
                 Label label = form.Controls.OfType<Label>().First(l => l.Text == "File name:");
                 form.Controls.OfType<ComboBox>().OrderBy(c => Math.Abs(c.Top - label.Top)).First().Text = "\"" + a + "\" \"" + b + "\"";
@@ -336,7 +275,7 @@ namespace UnitTests
             Select(view, "Notes.txt", "News.lnk");
             // The shortcut goes behind the list's back, so the phone can't delete it any more.
             File.Delete(Local(@"My Documents\News.lnk"));
-            Answering(null, () => view.Key(Keys.Delete));
+            Answering(messages, null, () => view.Key(Keys.Delete));
             Assert.Equal(Text("FilesForm.Message.IsDeletingSelect"), messages[0]);
             Assert.Equal(Text("FileManage.Message.DeleteFail") + "\r\n" + @"\my documents\News.lnk", messages[1]);
             Assert.False(File.Exists(Local(@"My Documents\Notes.txt")));
@@ -387,13 +326,13 @@ namespace UnitTests
             TestView view = Explorer(@"\My Documents");
             Select(view, "91Mobile");
             string include = null, type = null, location = null;
-            Answering(form => { include = Find<Label>(form, "labelInclude").Text; type = Find<Label>(form, "labelType").Text; form.Close(); },
+            Answering(messages, form => { include = Find<Label>(form, "labelInclude").Text; type = Find<Label>(form, "labelType").Text; form.Close(); },
                 () => Menu(view, "property"));
             Assert.Equal(string.Format(Text("Attribute.Label.NumInclude"), "3", "3"), include);
             Assert.Equal(Text("FileManage.FolderSubItem.Folder"), type);
 
             Select(view, "91Mobile", "Notes.txt");
-            Answering(form => { include = Find<Label>(form, "labelInclude").Text; location = Find<Label>(form, "labelLocation").Text; form.Close(); },
+            Answering(messages, form => { include = Find<Label>(form, "labelInclude").Text; location = Find<Label>(form, "labelLocation").Text; form.Close(); },
                 () => Menu(view, "property"));
             Assert.Equal(string.Format(Text("Attribute.Label.NumInclude"), "1", "1"), include);
             Assert.Equal(Text("MultiAttribute.Label.AllLocation") + @" \my documents", location.Replace('/', '\\'));
@@ -524,7 +463,7 @@ namespace UnitTests
             Config.DisplayInstallMode = true;
             try
             {
-                Answering(form =>
+                Answering(messages, form =>
                 {
                     Find<RadioButton>(form, "radioManual").Checked = true;
                     Find<Button>(form, "btnOK").PerformClick();
@@ -564,9 +503,10 @@ namespace UnitTests
         public void StorePackageIsDownloadedAndReplacesTheOldVersion()
         {
             byte[] body = Convert.FromBase64String(NotesCab);
+            int port = FreePort();
             using (HttpListener listener = new HttpListener())
             {
-                listener.Prefixes.Add("http://127.0.0.1:18742/");
+                listener.Prefixes.Add("http://127.0.0.1:" + port + "/");
                 listener.Start();
                 Thread server = new Thread(() =>
                 {
@@ -576,14 +516,14 @@ namespace UnitTests
                     context.Response.Close();
                 });
                 server.Start();
-                AppFileItem item = new AppFileItem("http://127.0.0.1:18742/down.aspx?f_id=2089&f_name=Weather&f_identifier=com.contoso.weather&f_version=1.1&f_psys=ppc&f_infoupt_time=1267401600&ext=cab");
+                AppFileItem item = new AppFileItem("http://127.0.0.1:" + port + "/down.aspx?f_id=2089&f_name=Weather&f_identifier=com.contoso.weather&f_version=1.1&f_psys=ppc&f_infoupt_time=1267401600&ext=cab");
                 File.Delete(item.FilePath);
                 SaveConfig();
                 Config.DisplayInstallMode = false;
                 Config.AutoInstall = true;
                 try
                 {
-                    Answering(null, () =>
+                    Answering(messages, null, () =>
                     {
                         Assert.True(AppInstall.Install(item, false));
                         InstallForm installer = Installer();
@@ -622,7 +562,7 @@ namespace UnitTests
             File.WriteAllText(Path.Combine(src, "read me.txt"), "Maps");
             File.WriteAllText(Path.Combine(src, "City", "north.map"), "N");
             new FastZip().CreateZip(zip, src, true, null);
-            Answering(form =>
+            Answering(messages, form =>
             {
                 TreeView folders = Find<TreeView>(form, "treeView");
                 folders.SelectedNode = folders.Nodes[0].Nodes[@"\my documents\"];

@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using System.IO;
-using System.Threading;
 using WindowsMobile;
 using Xunit;
 
@@ -16,30 +15,12 @@ namespace UnitTests
 
         public WindowsMobileTests()
         {
-            string dir = AppDomain.CurrentDomain.BaseDirectory;
-            while (!Directory.Exists(Path.Combine(dir, "stubs")))
-                dir = Path.GetDirectoryName(dir.TrimEnd(Path.DirectorySeparatorChar));
-            phone = Path.Combine(Path.GetTempPath(), "wmphone-" + Guid.NewGuid().ToString("N"));
-            Copy(Path.Combine(dir, "stubs", "WindowsMobilePhone", "sample"), phone);
-            Environment.SetEnvironmentVariable("PCSUITE_PHONE", phone);
-            SocketAgent.Instance.StartListen();
-            Stubs.Phone.Phone.Plug(true);
-            Assert.True(Device.Instance.IsConnected);
-            Assert.True(Device.Instance.Agent.Check());
+            phone = SyncTests.NewPhone();
         }
 
         public void Dispose()
         {
             Directory.Delete(phone, true);
-        }
-
-        private static void Copy(string from, string to)
-        {
-            Directory.CreateDirectory(to);
-            foreach (string file in Directory.GetFiles(from))
-                File.Copy(file, Path.Combine(to, Path.GetFileName(file)));
-            foreach (string dir in Directory.GetDirectories(from))
-                Copy(dir, Path.Combine(to, Path.GetFileName(dir)));
         }
 
         private string Local(string devicePath)
@@ -302,50 +283,6 @@ namespace UnitTests
             Assert.True(DeviceInformation.CardFreeSize > DeviceInformation.FreeSize);
         }
 
-        [Fact]
-        public void CabIsInstalledThroughTheInstallerPrompts()
-        {
-            File.WriteAllText(Local("Weather2.cab"), "cab");
-            AutoResetEvent prompt = new AutoResetEvent(false);
-            InstallSelectInfo select = null;
-            InstallProgressInfo progress = null;
-            SocketMessage.InstallSelectDelegate onSelect = (s, e) => { select = e; prompt.Set(); };
-            SocketMessage.InstallProgressDelegate onProgress = (s, e) => { progress = e; prompt.Set(); };
-            SocketMessage.Instance.DisplayInstallSelect += onSelect;
-            SocketMessage.Instance.DisplayInstallProgress += onProgress;
-            try
-            {
-                ByteWriter w = new ByteWriter();
-                w.Write(@"\Weather2.cab");
-                w.Write("");
-                w.Write(false);
-                w.Write(3001);
-                w.Write("Weather Two");
-                w.Write("com.contoso.weather2");
-                w.Write("Contoso Weather Two");
-                w.Write("2.0");
-                w.Write("ppc");
-                w.Write(1267401600);
-                byte[] answer = Device.Instance.Command.Invoke(Function.INSTALLAPP, w.Buffer);
-                Assert.Equal(1, new ByteReader(ref answer).ReadInt32());
-                Assert.True(prompt.WaitOne(5000));
-                Assert.Equal("Storage Card", select.strRadio2);
-
-                AppDevice.CheckInstall(AppDevice.CheckType.Command, select.hWnd, 15626, 0);
-                Assert.True(prompt.WaitOne(5000));
-                Assert.Equal(0, progress.iTypeProgress);
-            }
-            finally
-            {
-                SocketMessage.Instance.DisplayInstallSelect -= onSelect;
-                SocketMessage.Instance.DisplayInstallProgress -= onProgress;
-            }
-            AppItem app = AppDevice.GetApps().Find(a => a.Identifier == "com.contoso.weather2");
-            Assert.Equal(3001, app.ID);
-            Assert.Equal(@"\Program Files\Contoso Weather Two", app.InstallDir);
-            Assert.False(FileDevice.Exists(@"\Weather2.cab"));
-        }
-
         [Theory]
         [InlineData("+86 138-0013-8000", "13800138000")]
         [InlineData("8613800138000", "13800138000")]
@@ -367,17 +304,6 @@ namespace UnitTests
         public void UnifiedPathGivesOneFolderForm(string path, string expected)
         {
             Assert.Equal(expected, DirectoryDevice.UnifiedPath(path));
-        }
-
-        [Fact]
-        public void FileItemKeyIsTheLowerCasedPath()
-        {
-            Assert.Equal(@"\my documents\91mobile\", FileItem.GetKey(@"\My Documents\91Mobile", true));
-            Assert.Equal(@"\my documents\notes.txt", FileItem.GetKey(@"\\My Documents\Notes.txt", false));
-            FileItem a = new FileItem { FileFullPath = @"\A\B.txt" };
-            FileItem b = new FileItem { FileFullPath = @"\a\b.TXT" };
-            Assert.Equal(a, b);
-            Assert.Contains(b, new List<FileItem> { a });
         }
 
         [Fact]

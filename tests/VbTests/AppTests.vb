@@ -26,14 +26,6 @@ Friend Module AppKit
         Return folder
     End Function
 
-    Function StubsFolder(ByVal name As String) As String
-        Dim dir As String = AppDomain.CurrentDomain.BaseDirectory
-        Do Until Directory.Exists(Path.Combine(dir, "stubs"))
-            dir = Path.GetDirectoryName(dir.TrimEnd(Path.DirectorySeparatorChar))
-        Loop
-        Return Path.Combine(dir, "stubs", name)
-    End Function
-
     ''' <summary>
     ''' Opens the Applications window with its downloads kept in folder; the phone's messages
     ''' (installer windows) are listened to, as the main window does on start.

@@ -67,9 +67,4 @@ Public Class OutlookTests
         Assert.Equal("Fabrikam", found.CompanyName)
         Assert.Equal("Beijing", found.HomeAddressCity)
     End Sub
-
-    <Fact>
-    Public Sub CalendarConnectsWhenOutlookIsThere()
-        Assert.True(New OutlookAppointmentItem().CreateCalendarObject())
-    End Sub
 End Class

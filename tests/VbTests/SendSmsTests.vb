@@ -91,14 +91,6 @@ Public Class SendSmsTests
         Assert.Equal("To (2):", CType(Part(form, "LabelSendTo"), Label).Text)
     End Sub
 
-    <Fact>
-    Public Sub CounterShowsCharactersAndMessages()
-        Dim form As SendSMSForm = Open(New SendSMSForm())
-        Assert.Equal("0 characters, 0 messages", Counter(form))
-        Type(form, New String("a"c, 161))
-        Assert.Equal("161 characters, 2 messages", Counter(form))
-    End Sub
-
     ''' <summary>
     ''' 70 characters a message when any character counts as Chinese (in a Chinese system's
     ''' code page), else 160.

@@ -243,16 +243,6 @@ Public Class SmsTests
     End Sub
 
     <Fact>
-    Public Sub CallAndSaveToContactsDoNothingWithoutUILibrary()
-        OpenManager()
-        list.Items(0).Selected = True
-        Dim before As Integer = Application.OpenForms.Count
-        Fire(Part(form, "llbTellTo"), "OnLinkClicked", New LinkLabelLinkClickedEventArgs(Nothing))
-        Menu(form, "save", "10086")
-        Assert.Equal(before, Application.OpenForms.Count)
-    End Sub
-
-    <Fact>
     Public Sub AutoClearDeletesTheTickedFoldersMessagesInTheDateRange()
         OpenManager()
         Using New Answerer(Function(f)

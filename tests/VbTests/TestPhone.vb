@@ -2,9 +2,9 @@ Imports System.IO
 Imports System.Reflection
 
 ''' <summary>
-''' What 008's tests share: a fresh copy of the sample phone (stubs/WindowsMobilePhone/sample) as
-''' the connected phone, the forms' own members and handlers, and answers to the modal windows a
-''' job opens.
+''' What the tests share: a fresh copy of the sample phone (stubs/WindowsMobilePhone/sample) as
+''' the connected phone, the stubs folder, the forms' own members and handlers, and answers to the
+''' modal windows a job opens.
 ''' </summary>
 Friend Module TestPhone
     Private Const Flags As BindingFlags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
@@ -14,12 +14,8 @@ Friend Module TestPhone
     ''' was read from an earlier phone is dropped. Returns the phone's folder.
     ''' </summary>
     Function Connect() As String
-        Dim dir As String = AppDomain.CurrentDomain.BaseDirectory
-        Do Until Directory.Exists(Path.Combine(dir, "stubs"))
-            dir = Path.GetDirectoryName(dir.TrimEnd(Path.DirectorySeparatorChar))
-        Loop
         Dim phone As String = Path.Combine(Path.GetTempPath(), "vbphone-" & Guid.NewGuid().ToString("N"))
-        Copy(Path.Combine(dir, "stubs", "WindowsMobilePhone", "sample"), phone)
+        Copy(StubsFolder(Path.Combine("WindowsMobilePhone", "sample")), phone)
         Environment.SetEnvironmentVariable("PCSUITE_PHONE", phone)
         ' The stand-in takes the new phone as plugged in, so that the cable can go out and in.
         Assert.True(Stubs.Phone.Phone.IsConnected)
@@ -47,10 +43,24 @@ Friend Module TestPhone
         Directory.Delete(phone, True)
     End Sub
 
-    Private Sub Copy(ByVal source As String, ByVal target As String)
+    ''' <summary>
+    ''' A folder of the repository's stubs folder, looked for upwards from the test's build folder.
+    ''' </summary>
+    Function StubsFolder(ByVal name As String) As String
+        Dim dir As String = AppDomain.CurrentDomain.BaseDirectory
+        Do Until Directory.Exists(Path.Combine(dir, "stubs"))
+            dir = Path.GetDirectoryName(dir.TrimEnd(Path.DirectorySeparatorChar))
+        Loop
+        Return Path.Combine(dir, "stubs", name)
+    End Function
+
+    ''' <summary>
+    ''' Copies a folder with its subfolders, over files of the same name.
+    ''' </summary>
+    Sub Copy(ByVal source As String, ByVal target As String)
         Directory.CreateDirectory(target)
         For Each file As String In Directory.GetFiles(source)
-            IO.File.Copy(file, Path.Combine(target, Path.GetFileName(file)))
+            IO.File.Copy(file, Path.Combine(target, Path.GetFileName(file)), True)
         Next
         For Each folder As String In Directory.GetDirectories(source)
             Copy(folder, Path.Combine(target, Path.GetFileName(folder)))

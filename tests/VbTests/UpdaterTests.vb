@@ -37,13 +37,8 @@ Public Class UpdaterTests
     End Sub
 
     Public Sub New()
-        Dim stubs As String = app
-        Do Until Directory.Exists(Path.Combine(stubs, "stubs"))
-            stubs = Path.GetDirectoryName(stubs.TrimEnd("/"c))
-        Loop
-        stubs = Path.Combine(stubs, "stubs")
-        Copy(Path.Combine(stubs, "web"), Path.Combine(scratch, "web"))
-        Copy(Path.Combine(stubs, "install"), app)
+        Copy(StubsFolder("web"), Path.Combine(scratch, "web"))
+        Copy(StubsFolder("install"), app)
 
         server = New WebServer(Path.Combine(scratch, "web"))
         server.Start(0)
@@ -367,12 +362,4 @@ Public Class UpdaterTests
         serve.Start()
         Return listener
     End Function
-
-    Private Shared Sub Copy(ByVal source As String, ByVal target As String)
-        For Each file As String In Directory.GetFiles(source, "*", SearchOption.AllDirectories)
-            Dim copy As String = Path.Combine(target, file.Substring(source.Length + 1))
-            Directory.CreateDirectory(Path.GetDirectoryName(copy))
-            IO.File.Copy(file, copy, True)
-        Next
-    End Sub
 End Class

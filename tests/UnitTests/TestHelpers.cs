@@ -1,0 +1,141 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Net;
+using System.Net.Sockets;
+using System.Reflection;
+using System.Windows.Forms;
+
+namespace UnitTests
+{
+    /// <summary>
+    /// What the test classes share; they take it in with <c>using static UnitTests.TestHelpers</c>.
+    /// </summary>
+    internal static class TestHelpers
+    {
+        private const BindingFlags Private = BindingFlags.NonPublic | BindingFlags.Instance;
+
+        /// <summary>The repository's stubs folder, looked for upwards from the test's build folder.</summary>
+        public static string StubsFolder()
+        {
+            string dir = AppDomain.CurrentDomain.BaseDirectory;
+            while (!Directory.Exists(Path.Combine(dir, "stubs")))
+                dir = Path.GetDirectoryName(dir.TrimEnd(Path.DirectorySeparatorChar));
+            return Path.Combine(dir, "stubs");
+        }
+
+        public static void Copy(string from, string to)
+        {
+            Directory.CreateDirectory(to);
+            foreach (string file in Directory.GetFiles(from))
+                File.Copy(file, Path.Combine(to, Path.GetFileName(file)));
+            foreach (string dir in Directory.GetDirectories(from))
+                Copy(dir, Path.Combine(to, Path.GetFileName(dir)));
+        }
+
+        public static T Find<T>(Control parent, string name) where T : Control
+        {
+            return (T)parent.Controls.Find(name, true)[0];
+        }
+
+        public static void Click(Control control)
+        {
+            typeof(Control).GetMethod("OnClick", Private).Invoke(control, new object[] { EventArgs.Empty });
+            Application.DoEvents();
+        }
+
+        public static object Field(object target, string name)
+        {
+            return target.GetType().GetField(name, Private).GetValue(target);
+        }
+
+        public static bool Pump(Func<bool> done, int seconds)
+        {
+            DateTime end = DateTime.Now.AddSeconds(seconds);
+            while (!done() && DateTime.Now < end)
+            {
+                Application.DoEvents();
+                System.Threading.Thread.Sleep(20);
+            }
+            return done();
+        }
+
+        /// <summary>A device event (an SMS, a call ...) for the connected phone stand-in (PCSUITE_PHONE).</summary>
+        public static void PhoneEvent(string name, string lines)
+        {
+            string events = Path.Combine(Environment.GetEnvironmentVariable("PCSUITE_PHONE"), "events");
+            Directory.CreateDirectory(events);
+            File.WriteAllText(Path.Combine(events, name + ".txt"), lines);
+        }
+
+        /// <summary>A local port that nothing listens on now.</summary>
+        public static int FreePort()
+        {
+            TcpListener listener = new TcpListener(IPAddress.Loopback, 0);
+            listener.Start();
+            int port = ((IPEndPoint)listener.LocalEndpoint).Port;
+            listener.Stop();
+            return port;
+        }
+
+        /// <summary>
+        /// Runs action while a timer answers each modal window once it has been up for a tick: a
+        /// message box gets its first button (OK or Yes) and its text goes to messages; any other
+        /// window goes to answer, run from the window's message loop (so that it may open the next).
+        /// </summary>
+        public static void Answering(List<string> messages, Action<Form> answer, Action action)
+        {
+            Dictionary<Form, int> seen = new Dictionary<Form, int>();
+            using (Timer timer = new Timer())
+            {
+                timer.Interval = 100;
+                timer.Tick += delegate
+                {
+                    foreach (Form form in Application.OpenForms.Cast<Form>().Where(f => f.Modal && f.Visible).ToArray())
+                    {
+                        int ticks;
+                        seen.TryGetValue(form, out ticks);
+                        seen[form] = ++ticks;
+                        if (ticks != 2)
+                            continue;
+                        FieldInfo text = form.GetType().GetField("msgbox_text", Private);
+                        if (text != null)
+                        {
+                            messages.Add((string)text.GetValue(form));
+                            ((Button[])form.GetType().GetField("buttons", Private).GetValue(form))[0].PerformClick();
+                        }
+                        else
+                        {
+                            Form modal = form;
+                            modal.BeginInvoke((Action)(() => answer(modal)));
+                        }
+                    }
+                };
+                timer.Start();
+                action();
+            }
+        }
+
+        /// <summary>Answers a folder dialog with the folder.</summary>
+        public static Action<Form> PickFolder(string folder)
+        {
+            return form =>
+            {
+                ((FolderBrowserDialog)form.GetType().GetField("owner", Private).GetValue(form)).SelectedPath = folder;
+                form.DialogResult = DialogResult.OK;
+            };
+        }
+
+        /// <summary>Answers an open-file dialog with the files.</summary>
+        public static Action<Form> PickFiles(params string[] files)
+        {
+            return form =>
+            {
+                Label label = form.Controls.OfType<Label>().First(l => l.Text == "File name:");
+                form.Controls.OfType<ComboBox>().OrderBy(c => Math.Abs(c.Top - label.Top)).First().Text = string.Join(" ", files.Select(f => "\"" + f + "\""));
+                form.Controls.OfType<Button>().First(x => x.Text == "Open").PerformClick();
+            };
+        }
+    }
+}
