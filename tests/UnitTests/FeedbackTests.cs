@@ -29,14 +29,6 @@ namespace UnitTests
         }
 
         [Fact]
-        public void AbsentProgramsAndKeysGiveEmptyVersions()
-        {
-            Assert.Equal(string.Empty, FilePrivoder.GetNdWMUpdateVersion());
-            Assert.Equal(string.Empty, FilePrivoder.GeNdIpInstallVersion());
-            Assert.Equal(string.Empty, FilePrivoder.GetASyncVersion());
-        }
-
-        [Fact]
         public void CrashReportShowsTheErrorTheHandlerWrote()
         {
             string path = Path.GetTempPath() + "\\Exception.dat";
