@@ -61,10 +61,7 @@ namespace Feedback
             // 
             // btn_exit
             // 
-            this.btn_exit.Location = new Point(410, 400);
-            this.btn_exit.Name = "btn_exit";
-            this.btn_exit.ndGuiPositionData = "20,9,20,9";
-            this.btn_exit.Size = new Size(73, 26);
+            InitButton(this.btn_exit, "btn_exit", new Point(410, 400), new Size(73, 26));
             this.btn_exit.Click += delegate { this.Close(); };
             // 
             // FeedbackForm
@@ -103,11 +100,7 @@ namespace Feedback
         protected override void SetSkinInterface()
         {
             base.SetSkinInterface();
-            this.ndGuiBackground = MyResourceDLL.GetImage("bgr_white");
-            this.btn_exit.MouseDownImage = MyResourceDLL.GetImage("button_d");
-            this.btn_exit.MouseHoverImage = MyResourceDLL.GetImage("button_h");
-            this.btn_exit.MouseLeaveImage = MyResourceDLL.GetImage("button");
-            SetTitleButtonImages(false);
+            SetListSkin(false, this.btn_exit);
         }
 
         /// <summary>
