@@ -11,7 +11,7 @@ namespace SolvaVel.UILibrary.UIForm
     /// 新建手机联系人：移动电话预先填入给定的号码，确定时写入手机。
     /// 008 SMSForm 的“保存到联系人”按类名从 UILibrary.dll 创建它（参数为号码）并 Show，ContactForm 的新建也用它。
     /// </summary>
-    public class ContactEditForm : Form
+    public class ContactEditForm : GuiBaseForm
     {
         private readonly TextBox txtFirstName = new TextBox();
         private readonly TextBox txtLastName = new TextBox();
@@ -26,11 +26,11 @@ namespace SolvaVel.UILibrary.UIForm
         {
             Resource res = Resource.GetInstance();
             this.Text = res.GetString("Contact.Edit.Text");
-            this.FormBorderStyle = FormBorderStyle.FixedDialog;
             this.MaximizeBox = false;
             this.MinimizeBox = false;
             this.StartPosition = FormStartPosition.CenterScreen;
-            this.ClientSize = new Size(340, 300);
+            this.ClientSize = new Size(360, 340);
+            this.ndGuiPositionData = "180,60,20,55";
 
             TextBox[] boxes = { txtFirstName, txtLastName, txtFileAs, txtMobile, txtHome, txtWork, txtEmail, txtCompany };
             string[] names = { "txtFirstName", "txtLastName", "txtFileAs", "txtMobile", "txtHome", "txtWork", "txtEmail", "txtCompany" };
@@ -39,10 +39,10 @@ namespace SolvaVel.UILibrary.UIForm
             {
                 Label label = new Label();
                 label.Text = res.GetString(keys[i]);
-                label.Location = new Point(15, 18 + i * 30);
+                label.Location = new Point(25, 50 + i * 30);
                 label.Size = new Size(100, 20);
                 boxes[i].Name = names[i];
-                boxes[i].Location = new Point(120, 15 + i * 30);
+                boxes[i].Location = new Point(130, 47 + i * 30);
                 boxes[i].Width = 200;
                 this.Controls.Add(label);
                 this.Controls.Add(boxes[i]);
@@ -52,18 +52,24 @@ namespace SolvaVel.UILibrary.UIForm
             Button ok = new Button();
             ok.Name = "btnOK";
             ok.Text = res.GetString("Common.Button.OK");
-            ok.Location = new Point(150, 260);
+            ok.Location = new Point(160, 292);
             ok.Click += delegate { SaveContact(); };
             Button cancel = new Button();
             cancel.Name = "btnCancel";
             cancel.Text = res.GetString("Common.Button.Cancel");
             cancel.DialogResult = DialogResult.Cancel;
-            cancel.Location = new Point(245, 260);
+            cancel.Location = new Point(255, 292);
             cancel.Click += delegate { this.Close(); };
             this.Controls.Add(ok);
             this.Controls.Add(cancel);
             this.AcceptButton = ok;
             this.CancelButton = cancel;
+        }
+
+        protected override void SetSkinInterface()
+        {
+            base.SetSkinInterface();
+            SetDialogSkin();
         }
 
         /// <summary>

@@ -14,7 +14,7 @@ namespace SolvaVel.UILibrary.UIForm
     /// 联系人：手机上的联系人列表；新建（ContactEditForm），vCard 文件导入导出（ContactSync），
     /// 与 Outlook 联系人互相导入导出（OutlookContact）
     /// </summary>
-    public class ContactForm : Form
+    public class ContactForm : GuiBaseForm
     {
         private readonly ListView lvwContact = new ListView();
         private readonly FlowLayoutPanel pnlButtons = new FlowLayoutPanel();
@@ -24,7 +24,10 @@ namespace SolvaVel.UILibrary.UIForm
             Resource res = Resource.GetInstance();
             this.Text = res.GetString("Main.Button.Contact");
             this.StartPosition = FormStartPosition.CenterScreen;
-            this.ClientSize = new Size(680, 420);
+            this.ClientSize = new Size(714, 497);
+            this.Padding = new Padding(17, 60, 17, 17);
+            this.ndGuiPositionData = "185,70,39,73";
+            this.Resizeable = true;
 
             lvwContact.Name = "lvwContact";
             lvwContact.Dock = DockStyle.Fill;
@@ -49,6 +52,12 @@ namespace SolvaVel.UILibrary.UIForm
             this.Controls.Add(lvwContact);
             this.Controls.Add(pnlButtons);
             this.Load += delegate { LoadContacts(); };
+        }
+
+        protected override void SetSkinInterface()
+        {
+            base.SetSkinInterface();
+            SetListSkin(true);
         }
 
         private void AddButton(string name, string key, EventHandler click)

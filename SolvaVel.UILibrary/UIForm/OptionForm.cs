@@ -9,7 +9,7 @@ namespace SolvaVel.UILibrary.UIForm
     /// <summary>
     /// 选项：程序设置（Config）的开关，确定时保存
     /// </summary>
-    public class OptionForm : Form
+    public class OptionForm : GuiBaseForm
     {
         private readonly CheckBox chkDisplayCall = new CheckBox();
         private readonly CheckBox chkDisplayNewSMS = new CheckBox();
@@ -21,17 +21,17 @@ namespace SolvaVel.UILibrary.UIForm
         {
             Resource res = Resource.GetInstance();
             this.Text = res.GetString("OptionForm.Text");
-            this.FormBorderStyle = FormBorderStyle.FixedDialog;
             this.MaximizeBox = false;
             this.MinimizeBox = false;
             this.StartPosition = FormStartPosition.CenterParent;
-            this.ClientSize = new Size(320, 210);
+            this.ClientSize = new Size(340, 250);
+            this.ndGuiPositionData = "180,60,20,55";
             CheckBox[] boxes = { chkDisplayCall, chkDisplayNewSMS, chkActiveRun, chkDisplayInstallMode, chkAutoInstall };
             string[] keys = { "OptionForm.DisplayCall", "OptionForm.DisplayNewSMS", "OptionForm.ActiveRun", "OptionForm.DisplayInstallMode", "OptionForm.AutoInstall" };
             for (int i = 0; i < boxes.Length; i++)
             {
                 boxes[i].Text = res.GetString(keys[i]);
-                boxes[i].Location = new Point(20, 15 + i * 28);
+                boxes[i].Location = new Point(30, 47 + i * 28);
                 boxes[i].AutoSize = true;
                 this.Controls.Add(boxes[i]);
             }
@@ -41,14 +41,20 @@ namespace SolvaVel.UILibrary.UIForm
             chkDisplayInstallMode.Checked = Config.DisplayInstallMode;
             chkAutoInstall.Checked = Config.AutoInstall;
 
-            Button ok = new Button { Text = res.GetString("Common.Button.OK"), DialogResult = DialogResult.OK, Location = new Point(140, 170) };
-            Button cancel = new Button { Text = res.GetString("Common.Button.Cancel"), DialogResult = DialogResult.Cancel, Location = new Point(230, 170) };
+            Button ok = new Button { Text = res.GetString("Common.Button.OK"), DialogResult = DialogResult.OK, Location = new Point(150, 202) };
+            Button cancel = new Button { Text = res.GetString("Common.Button.Cancel"), DialogResult = DialogResult.Cancel, Location = new Point(240, 202) };
             ok.Click += delegate { Save(); Close(); };
             cancel.Click += delegate { Close(); };
             this.Controls.Add(ok);
             this.Controls.Add(cancel);
             this.AcceptButton = ok;
             this.CancelButton = cancel;
+        }
+
+        protected override void SetSkinInterface()
+        {
+            base.SetSkinInterface();
+            SetDialogSkin();
         }
 
         private void Save()
