@@ -178,6 +178,7 @@ namespace selmevio.iPhone.PcSuite
 			}
 			CheckUpdater(false);
 			CheckWebCmdReg();
+			StartWatch();
 			ShowAdvertisment();
 			SetInterface();//实现公司界面
 			LoadIcon();//加载图标
@@ -803,6 +804,7 @@ namespace selmevio.iPhone.PcSuite
 		#endregion
 		private void MainForm_FormClosed(object sender, FormClosedEventArgs e)
 		{
+			StopWatch();
 			if (Directory.Exists(ComputerFolder.Temp))
 			{
 				try

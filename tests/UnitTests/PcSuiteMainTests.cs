@@ -199,5 +199,19 @@ namespace UnitTests
             DialForm dial = null;
             Assert.True(Pump(() => (dial = Application.OpenForms.OfType<DialForm>().FirstOrDefault()) != null && dial.dialupPanel.ThisHandle != 0, 10));
         }
+
+        [Fact]
+        public void TheMainWindowTakesWebCommandsUntilItCloses()
+        {
+            // 009's WebCmdHandler reads (and deletes) the command files in %TEMP%\91Share\.
+            string open = Path.Combine(Path.GetTempPath(), "91Share", "open.w"), closed = Path.ChangeExtension(open, ".i");
+            File.WriteAllText(open, "91mobile://x/");
+            Assert.True(Pump(() => !File.Exists(open), 5));
+            main.Close();
+            File.WriteAllText(closed, "91mobile://x/");
+            Pump(() => false, 2);
+            Assert.True(File.Exists(closed));
+            File.Delete(closed);
+        }
     }
 }
