@@ -24,7 +24,7 @@ namespace SolvaVel.UILibrary.RingTone
         private ndPictureButton btnAdd;
         private ndPictureButton btnDelete;
         private ndPictureButton btn_exit;
-        private FileHelper fileHelper = new FileHelper();
+        private static FileHelper fileHelper = new FileHelper();
 
         public RingsForm()
         {
@@ -191,7 +191,7 @@ namespace SolvaVel.UILibrary.RingTone
         /// <summary>
         /// 把电脑上的铃声传到手机，返回手机上的路径；空间不足或复制失败时提示并返回 null
         /// </summary>
-        private string AddRing(string localFile)
+        public static string AddRing(string localFile)
         {
             DeviceFolder folder = new DeviceFolder();
             string path = folder.DocumentsFlashCard;
