@@ -351,7 +351,7 @@ namespace PriviZo.Functions.NetCommunity
                 if (Download(mp3url, tempSavePath))
                 {
                     tempSavePath = Rename(tempSavePath);
-                    AddToiPod(tempSavePath);
+                    SaveToLocal(tempSavePath, Singer, Album, Title);
                 }
                 else
                 {
@@ -360,7 +360,7 @@ namespace PriviZo.Functions.NetCommunity
             }
             else
             {
-                AddToiPod(tempSavePath);
+                SaveToLocal(tempSavePath, Singer, Album, Title);
             }
         }
 

@@ -759,6 +759,10 @@ namespace PriviZo.Functions.NetCommunity
 
                 DownloadManagerForm.GetInstance().NewDownload(src, tempSavePath, delegate(DownloadStates state, string srcPath, string savePath, long useTime)
                 {
+                    if (state == DownloadStates.Successful)
+                    {
+                        SaveToLocal(savePath, singer, album, title);
+                    }
                 });
             }
         }

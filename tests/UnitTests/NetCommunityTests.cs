@@ -384,17 +384,19 @@ namespace UnitTests
             OnUiThread(() =>
             {
                 string[] before = DownloadedFiles();
+                using (SaveInto(work))
                 using (Form main = new Form())
                 {
                     WebCmdHandler handler = StartWatcher(main);
                     try
                     {
+                        // The downloaded song is moved to the file chosen in the save dialog, named singer-title.
                         DropCommand("at=03&i=Singer@Album@Title&u=m?tn=baidump3&word={NE}&s=tok");
-                        Assert.True(Until(() => DownloadedFiles().Except(before).Any(f => f.EndsWith(".mp3"))));
+                        string saved = Path.Combine(work, "Singer-Title.mp3");
+                        Assert.True(Until(() => File.Exists(saved)));
                         Assert.True(Until(() => Find<FlowLayoutPanel>(DownloadManagerForm.GetInstance(), "flpTaskContainer").Controls.Count == 0));
-                        string saved = DownloadedFiles().Except(before).Single();
                         Assert.Equal(song, File.ReadAllBytes(saved));
-                        File.Delete(saved);
+                        Assert.Empty(DownloadedFiles().Except(before));
                         DataRow history = service.MusicHistory.Rows.Cast<DataRow>().Single();
                         Assert.Equal(new object[] { "Title", "Singer", "Album" }, history.ItemArray);
                     }
@@ -572,8 +574,12 @@ namespace UnitTests
                         // Mono's WebBrowser has no engine, so the page's #song_url link, which
                         // DocumentCompleted reads, is given here.
                         box.GetType().GetField("mp3url", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(box, "http://music.example/songs/sea77.mp3");
-                        Click(Find<Control>(box, "ndBtnDownload"));
-                        Assert.Equal(song, File.ReadAllBytes(saved));
+                        using (SaveInto(work))
+                        {
+                            Click(Find<Control>(box, "ndBtnDownload"));
+                        }
+                        Assert.Equal(song, File.ReadAllBytes(Path.Combine(work, "刘德华-忘情水.mp3")));
+                        Assert.True(File.Exists(saved));
                         Assert.Equal(new object[] { "忘情水", "刘德华", "Best" }, service.MusicHistory.Rows[0].ItemArray);
                     }
                     finally
@@ -587,6 +593,79 @@ namespace UnitTests
                     }
                 }
             });
+        }
+
+        /// <summary>
+        /// Answers the next save dialog with the name it proposes, in the folder given.
+        /// </summary>
+        private static System.Windows.Forms.Timer SaveInto(string folder)
+        {
+            System.Windows.Forms.Timer timer = new System.Windows.Forms.Timer { Interval = 100 };
+            timer.Tick += delegate
+            {
+                Form dialog = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.Visible && f.GetType().Name == "DialogForm");
+                if (dialog != null)
+                {
+                    timer.Stop();
+                    object owner = Field(dialog, "owner");
+                    ComboBox name = (ComboBox)typeof(FileDialog).GetField("fileNameComboBox", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(owner);
+                    name.Text = Path.Combine(folder, name.Text);
+                    ((Button)typeof(FileDialog).GetField("openSaveButton", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(owner)).PerformClick();
+                }
+            };
+            timer.Start();
+            return timer;
+        }
+
+        [Fact]
+        public void TheUrlTakerHandsTheBrowsersAddressToTheRunningProgram()
+        {
+            OnUiThread(() =>
+            {
+                using (Form main = new Form())
+                {
+                    WebCmdHandler handler = StartWatcher(main);
+                    try
+                    {
+                        // As a browser starts the receiver that WebCmdReg registers for 91mobile://.
+                        string address = "91mobile://" + EncodeCommand("at=02&i=Singer@Album@Dawn&u=m?word={NE}&s=tok") + "/";
+                        System.Diagnostics.Process.Start(new System.Diagnostics.ProcessStartInfo("mono", "\"" + Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "MobileSpaceUrlTaker.exe") + "\" \"" + address + "\"") { UseShellExecute = false }).WaitForExit();
+                        MusicBox box = null;
+                        Assert.True(Until(() => (box = Application.OpenForms.OfType<MusicBox>().FirstOrDefault()) != null, 5000));
+                        Assert.Equal(NetUtility.BDUrl + "m?word=Dawn", Field(box, "Url"));
+                        box.Close();
+                    }
+                    finally
+                    {
+                        handler.StopWatch();
+                    }
+                }
+            });
+        }
+
+        [Fact]
+        public void SetAsRingPutsTheSongOnThePhoneThroughThePlugIn()
+        {
+            byte[] song = Publish("music.example", "songs/bells.mp3", Encoding.ASCII.GetBytes("ID3 bells"));
+            string phone = PlugPhone();
+            // MusicBox loads RingtoneMaker_Entry from Dlls\RingtoneMaker.dll, where the program's build puts it.
+            Directory.CreateDirectory(Folder.DllsFolder);
+            File.Copy(Folder.AppFolder + "RingtoneMaker.dll", Folder.DllsFolder + "RingtoneMaker.dll", true);
+            OnUiThread(() =>
+            {
+                using (Dialogs dialogs = new Dialogs())
+                using (MusicBox box = new MusicBox(new ServiceHelper(), "http://music.example/", "Bells", "Best", "Evening"))
+                {
+                    box.Show();
+                    // No WebBrowser engine under Mono: the page's song link is given here.
+                    box.GetType().GetField("mp3url", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(box, "http://music.example/songs/bells.mp3");
+                    Click(Find<Control>(box, "ndBtnSetRing"));
+                    Assert.Equal(song, File.ReadAllBytes(Path.Combine(phone, "files", "Storage Card", "My Documents", "Bells_Evening.mp3")));
+                    Assert.Equal(string.Format(resource.GetString("RingtoneMaker.Message.Success"), @"\Storage Card\My Documents\Bells_Evening.mp3"), dialogs.Messages.Single());
+                }
+            });
+            File.Delete(Folder.DllsFolder + "RingtoneMaker.dll");
+            File.Delete(Folder.TempFolder + "Bells_Evening.mp3");
         }
     }
 }
