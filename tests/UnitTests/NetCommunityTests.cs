@@ -126,21 +126,6 @@ namespace UnitTests
         /// <summary>
         /// Pumps the UI thread until the condition holds; false after the time-out.
         /// </summary>
-        private static bool Until(Func<bool> condition, int milliseconds = 15000)
-        {
-            DateTime end = DateTime.Now.AddMilliseconds(milliseconds);
-            while (!condition())
-            {
-                if (DateTime.Now > end)
-                {
-                    return false;
-                }
-                Application.DoEvents();
-                Thread.Sleep(20);
-            }
-            return true;
-        }
-
         /// <summary>
         /// Answers the modal dialogs as a user would: each message box takes the next queued answer
         /// (OK when none is queued) and its text is kept; the new-album dialog gets AlbumName and
@@ -308,39 +293,39 @@ namespace UnitTests
                     {
                         // Wallpaper: src arrives URL-encoded inside the command.
                         string file = DropCommand("at=05&src=" + Uri.EscapeDataString("http://pics.example/wall/sea.jpg") + "&s=tok");
-                        Assert.True(Until(() => DownloadedFiles().Except(before).Any(f => f.EndsWith(".jpg"))));
+                        Until(() => DownloadedFiles().Except(before).Any(f => f.EndsWith(".jpg")));
                         Assert.True(DownloadManagerForm.GetInstance().Visible);
                         // The task's bar goes when the download is done.
-                        Assert.True(Until(() => bars.Controls.Count == 0));
+                        Until(() => bars.Controls.Count == 0);
                         string saved = DownloadedFiles().Except(before).Single();
                         Assert.Equal(picture, File.ReadAllBytes(saved));
                         Assert.False(File.Exists(file));
                         // Then it is the phone's wallpaper.
-                        Assert.True(Until(() => File.Exists(Path.Combine(phone, "files", "Windows", "tdywater.001")) && dialogs.Messages.Count == 1));
+                        Until(() => File.Exists(Path.Combine(phone, "files", "Windows", "tdywater.001")) && dialogs.Messages.Count == 1);
                         Assert.Equal(resource.GetString("Wallpaper.Message.Success"), dialogs.Messages[0]);
 
                         // Save to album: into the phone's My Pictures, through the photo window.
                         DropCommand("at=06&src=" + Uri.EscapeDataString("http://pics.example/album/beach.png") + "&s=tok");
                         string album = Path.Combine(phone, "files", "My Documents", "My Pictures");
-                        Assert.True(Until(() => Directory.GetFiles(album).Length == 2 && dialogs.Messages.Count == 2));
+                        Until(() => Directory.GetFiles(album).Length == 2 && dialogs.Messages.Count == 2);
                         Assert.Equal(photo, File.ReadAllBytes(Directory.GetFiles(album).Single(f => Path.GetFileName(f) != "Beach.png")));
                         Assert.Equal(string.Format(resource.GetString("Photos.Message.SavePhotoSuccess"), 1), dialogs.Messages[1]);
 
                         // Ringtone: onto the phone's storage card, which has room.
                         DropCommand("at=22&src=bell.mp3&fullsrc=http://rings.example/r/bell.mp3&s=tok");
                         string ringOnPhone = Path.Combine(phone, "files", "Storage Card", "My Documents", "bell.mp3");
-                        Assert.True(Until(() => File.Exists(ringOnPhone) && dialogs.Messages.Count == 3));
+                        Until(() => File.Exists(ringOnPhone) && dialogs.Messages.Count == 3);
                         Assert.Equal(ring, File.ReadAllBytes(ringOnPhone));
 
                         // Book: asked, then copied as <bookname>.ndz into the folder picked on the phone.
                         dialogs.Answers.Enqueue(DialogResult.Yes);
                         DropCommand("at=01&url=" + Uri.EscapeDataString("http://books.example/b/tale.zip") + "&bookname=Tale&bookid=7&s=tok");
                         string bookOnPhone = Path.Combine(phone, "files", "My Documents", "91Mobile", "Book", "Tale.ndz");
-                        Assert.True(Until(() => File.Exists(bookOnPhone) && dialogs.Messages.Count == 5));
+                        Until(() => File.Exists(bookOnPhone) && dialogs.Messages.Count == 5);
                         Assert.Equal(book, File.ReadAllBytes(bookOnPhone));
                         Assert.Equal(string.Format(resource.GetString("WebSite.Message.IsUpload"), "Tale"), dialogs.Messages[3]);
                         Assert.Equal(7L, service.NovelHistory.Rows[0]["bookid"]);
-                        Assert.True(Until(() => bars.Controls.Count == 0));
+                        Until(() => bars.Controls.Count == 0);
                     }
                     finally
                     {
@@ -380,8 +365,8 @@ namespace UnitTests
                         // The downloaded song is moved to the file chosen in the save dialog, named singer-title.
                         DropCommand("at=03&i=Singer@Album@Title&u=m?tn=baidump3&word={NE}&s=tok");
                         string saved = Path.Combine(work, "Singer-Title.mp3");
-                        Assert.True(Until(() => File.Exists(saved)));
-                        Assert.True(Until(() => Find<FlowLayoutPanel>(DownloadManagerForm.GetInstance(), "flpTaskContainer").Controls.Count == 0));
+                        Until(() => File.Exists(saved));
+                        Until(() => Find<FlowLayoutPanel>(DownloadManagerForm.GetInstance(), "flpTaskContainer").Controls.Count == 0);
                         Assert.Equal(song, File.ReadAllBytes(saved));
                         Assert.Empty(DownloadedFiles().Except(before));
                         DataRow history = service.MusicHistory.Rows.Cast<DataRow>().Single();
@@ -424,7 +409,7 @@ namespace UnitTests
                         manager.NewDownload(a, Path.Combine(work, "a.bin"), callback);
                         manager.NewDownload(b, Path.Combine(work, "b.bin"), callback);
                         manager.NewDownload(c, Path.Combine(work, "c.bin"), callback);
-                        Assert.True(Until(() => status.Text == string.Format(resource.GetString("WebSite.Message.DownLoadAndWait"), 1, 2)));
+                        Until(() => status.Text == string.Format(resource.GetString("WebSite.Message.DownLoadAndWait"), 1, 2));
                         Assert.Equal(new[] { a, b, c }, bars.Controls.Cast<Control>().Select(x => x.Name));
 
                         // A source already in the list only gets a message.
@@ -445,7 +430,7 @@ namespace UnitTests
                         Assert.Equal(new[] { a }, bars.Controls.Cast<Control>().Select(x => x.Name));
 
                         gate.Set();
-                        Assert.True(Until(() => completed.Count == 1 && bars.Controls.Count == 0));
+                        Until(() => completed.Count == 1 && bars.Controls.Count == 0);
                         Assert.Equal("Successful " + a + " " + Path.Combine(work, "a.bin"), completed[0]);
                         Assert.Equal(content, File.ReadAllBytes(Path.Combine(work, "a.bin")));
                         Assert.Equal(string.Empty, status.Text);
@@ -455,13 +440,13 @@ namespace UnitTests
                         // Yes stops the running download too.
                         gate.Reset();
                         manager.NewDownload(c, Path.Combine(work, "c.bin"), callback);
-                        Assert.True(Until(() => status.Text == string.Format(resource.GetString("WebSite.Message.DownLoad"), 1)));
+                        Until(() => status.Text == string.Format(resource.GetString("WebSite.Message.DownLoad"), 1));
                         dialogs.Answers.Enqueue(DialogResult.Yes);
                         Click(Find<Control>(manager, "btn_Clear"));
                         Assert.Empty(bars.Controls);
                         gate.Set();
                         Thread.Sleep(500);
-                        Until(() => false, 500);
+                        Pump(() => false, 1);
                         Assert.Single(completed);
                         Assert.False(File.Exists(Path.Combine(work, "c.bin")));
                     }
@@ -554,7 +539,7 @@ namespace UnitTests
                     try
                     {
                         DropCommand("at=02&i=刘德华@Best@忘情水&u=m?tn=baidump3&word={NE}+{SE}&s=tok");
-                        Assert.True(Until(() => (box = Application.OpenForms.OfType<MusicBox>().FirstOrDefault()) != null));
+                        Until(() => (box = Application.OpenForms.OfType<MusicBox>().FirstOrDefault()) != null);
                         // {NE} and {SE}: title and singer URL-encoded in GB2312.
                         Assert.Equal(NetUtility.BDUrl + "m?tn=baidump3&word=%cd%fc%c7%e9%cb%ae+%c1%f5%b5%c2%bb%aa", Field(box, "Url"));
 
@@ -618,7 +603,7 @@ namespace UnitTests
                         string address = "91mobile://" + EncodeCommand("at=02&i=Singer@Album@Dawn&u=m?word={NE}&s=tok") + "/";
                         System.Diagnostics.Process.Start(new System.Diagnostics.ProcessStartInfo("mono", "\"" + Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "MobileSpaceUrlTaker.exe") + "\" \"" + address + "\"") { UseShellExecute = false }).WaitForExit();
                         MusicBox box = null;
-                        Assert.True(Until(() => (box = Application.OpenForms.OfType<MusicBox>().FirstOrDefault()) != null, 5000));
+                        Assert.True(Pump(() => (box = Application.OpenForms.OfType<MusicBox>().FirstOrDefault()) != null, 5));
                         Assert.Equal(NetUtility.BDUrl + "m?word=Dawn", Field(box, "Url"));
                         box.Close();
                     }

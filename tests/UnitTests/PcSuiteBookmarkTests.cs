@@ -84,17 +84,6 @@ namespace UnitTests
                 item.Selected = rows.Contains(item.Text);
         }
 
-        private static void Until(Func<bool> done)
-        {
-            DateTime end = DateTime.Now.AddSeconds(15);
-            while (!done())
-            {
-                Assert.True(DateTime.Now < end, "timed out");
-                Application.DoEvents();
-                Thread.Sleep(20);
-            }
-        }
-
         private static string Url(string file)
         {
             return File.ReadAllLines(file).Single(l => l.StartsWith("URL=")).Substring(4);

@@ -198,6 +198,7 @@ namespace UnitTests
             Assert.True(done);
         }
 
+        [Fact]
         public void AnIncomingMessageShowsTheToast()
         {
             PhoneEvent("sms", "event=sms\nfrom=13800138000\nbody=Dinner at eight?\n");

@@ -6,6 +6,8 @@ using System.Net;
 using System.Net.Sockets;
 using System.Reflection;
 using System.Windows.Forms;
+using WebBackup;
+using Xunit;
 
 namespace UnitTests
 {
@@ -45,6 +47,12 @@ namespace UnitTests
             Application.DoEvents();
         }
 
+        /// <summary>Runs a form's private event handler, as its button would.</summary>
+        public static void Click(Form form, string handler)
+        {
+            form.GetType().GetMethod(handler, Private).Invoke(form, new object[] { form, EventArgs.Empty });
+        }
+
         public static object Field(object target, string name)
         {
             return target.GetType().GetField(name, Private).GetValue(target);
@@ -59,6 +67,12 @@ namespace UnitTests
                 System.Threading.Thread.Sleep(20);
             }
             return done();
+        }
+
+        /// <summary>Pumps the UI thread until done; fails the test after 15 seconds.</summary>
+        public static void Until(Func<bool> done)
+        {
+            Assert.True(Pump(done, 15), "timed out");
         }
 
         /// <summary>A device event (an SMS, a call ...) for the connected phone stand-in (PCSUITE_PHONE).</summary>
@@ -136,6 +150,85 @@ namespace UnitTests
                 form.Controls.OfType<ComboBox>().OrderBy(c => Math.Abs(c.Top - label.Top)).First().Text = string.Join(" ", files.Select(f => "\"" + f + "\""));
                 form.Controls.OfType<Button>().First(x => x.Text == "Open").PerformClick();
             };
+        }
+
+        /// <summary>
+        /// Answers the modal dialogs while a test runs the forms: types the password into PwdInputForm, picks
+        /// My Documents in SelectFileForm, presses Next on WebRestoreForm, and closes message boxes, keeping the
+        /// language keys of their texts.
+        /// </summary>
+        public sealed class DialogAnswerer : IDisposable
+        {
+            private readonly Timer timer = new Timer();
+            private readonly List<string> messages = new List<string>();
+            private readonly string password;
+
+            public DialogAnswerer(string password = null)
+            {
+                this.password = password;
+                timer.Interval = 100;
+                timer.Tick += Tick;
+                timer.Start();
+            }
+
+            public string[] Messages(int count)
+            {
+                Pump(() => messages.Count >= count, 5);
+                return messages.ToArray();
+            }
+
+            private void Tick(object sender, EventArgs e)
+            {
+                foreach (Form form in new List<Form>(Application.OpenForms.Cast<Form>()))
+                {
+                    if (!form.Visible)
+                        continue;
+                    if (form is PwdInputForm)
+                    {
+                        Field(form, "txtPassword").Text = password;
+                        Click(form, "btnOK_Click");
+                    }
+                    else if (form is SelectFileForm)
+                    {
+                        TreeView tree = (TreeView)Field(form, "tvwTree");
+                        tree.SelectedNode = tree.Nodes[0].Nodes["My Documents"];
+                        ((Button)Field(form, "btnConfirm")).PerformClick();
+                    }
+                    else if (form is WebRestoreForm && form.Tag == null)
+                    {
+                        form.Tag = "started";
+                        Form restore = form;
+                        form.BeginInvoke((MethodInvoker)(() => Click(restore, "btnNext_Click")));
+                    }
+                    else if (form.GetType().Name == "MessageBoxForm")
+                    {
+                        string text = (string)form.GetType().GetField("msgbox_text", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(form);
+                        messages.Add(Key(text));
+                        form.Close();
+                    }
+                }
+            }
+
+            private static Control Field(Form form, string name)
+            {
+                return (Control)form.GetType().GetField(name, BindingFlags.Instance | BindingFlags.NonPublic).GetValue(form);
+            }
+
+            private static string Key(string text)
+            {
+                foreach (string key in new[] { "WebBackup.CannotBackup", "WebBackup.NoBackup", "WebBackup.BackupFailed", "WebBackup.WrongPassword", "InterOp.Success", "InterOp.NoConnected", "WebBackup.NoService" })
+                {
+                    if (text == selmevio.ndWin32.Resource.GetInstance().GetString(key))
+                        return key;
+                }
+                string success = selmevio.ndWin32.Resource.GetInstance().GetString("WebBackup.BackupSuccess");
+                return text.StartsWith(success.Substring(0, success.IndexOf('{'))) ? "WebBackup.BackupSuccess" : text;
+            }
+
+            public void Dispose()
+            {
+                timer.Dispose();
+            }
         }
     }
 }

@@ -9,6 +9,7 @@ using SolvaVel.UILibrary.UIForm;
 using WebBackup;
 using WindowsMobile;
 using Xunit;
+using static UnitTests.TestHelpers;
 
 namespace UnitTests
 {
@@ -61,7 +62,7 @@ namespace UnitTests
                 Field(restore, "m_BackupFolder", root);
                 restore.Show();
                 Click(restore, "btnRestore_Click");
-                Assert.Equal(Text("InterOp.Success"), answerer.Messages(2)[1]);
+                Assert.Equal("InterOp.Success", answerer.Messages(2)[1]);
                 Assert.Contains(Contact.GetContact(), c => c.FileAs == "Wang, Li");
                 Assert.Contains("body=Lunch at 12?", File.ReadAllText(Path.Combine(phone, "messages.txt")));
                 Assert.Contains("number=96106", File.ReadAllText(Path.Combine(phone, "calllog.txt")));
@@ -84,63 +85,6 @@ namespace UnitTests
                 field.SetValue(form, value);
             }
             return field.GetValue(form);
-        }
-
-        private static void Click(Form form, string handler)
-        {
-            form.GetType().GetMethod(handler, BindingFlags.Instance | BindingFlags.NonPublic).Invoke(form, new object[] { form, EventArgs.Empty });
-        }
-
-        /// <summary>
-        /// Presses Next on WebRestoreForm and closes message boxes, keeping their texts.
-        /// </summary>
-        private sealed class DialogAnswerer : IDisposable
-        {
-            private readonly Timer timer = new Timer();
-            private readonly List<string> messages = new List<string>();
-
-            public DialogAnswerer()
-            {
-                timer.Interval = 100;
-                timer.Tick += Tick;
-                timer.Start();
-            }
-
-            public string[] Messages(int count)
-            {
-                DateTime end = DateTime.Now.AddSeconds(5);
-                while (messages.Count < count && DateTime.Now < end)
-                {
-                    Application.DoEvents();
-                    System.Threading.Thread.Sleep(20);
-                }
-                return messages.ToArray();
-            }
-
-            private void Tick(object sender, EventArgs e)
-            {
-                foreach (Form form in Application.OpenForms.Cast<Form>().ToList())
-                {
-                    if (!form.Visible)
-                        continue;
-                    if (form is WebRestoreForm && form.Tag == null)
-                    {
-                        form.Tag = "started";
-                        Form restore = form;
-                        form.BeginInvoke((MethodInvoker)(() => Click(restore, "btnNext_Click")));
-                    }
-                    else if (form.GetType().Name == "MessageBoxForm")
-                    {
-                        messages.Add((string)Field(form, "msgbox_text"));
-                        form.Close();
-                    }
-                }
-            }
-
-            public void Dispose()
-            {
-                timer.Dispose();
-            }
         }
     }
 }

@@ -192,11 +192,6 @@ namespace UnitTests
             }
         }
 
-        private static void Click(Form form, string handler)
-        {
-            form.GetType().GetMethod(handler, BindingFlags.Instance | BindingFlags.NonPublic).Invoke(form, new object[] { form, EventArgs.Empty });
-        }
-
         /// <summary>
         /// The web stand-in with the backup service, the service URL pointed at it, and this phone's account folder.
         /// </summary>
@@ -221,85 +216,6 @@ namespace UnitTests
             {
                 WebBackup.Properties.Settings.Default.WebBackup_WebReference_ResBackupService = url;
                 server.Stop();
-            }
-        }
-
-        /// <summary>
-        /// Answers the modal dialogs while a test runs the forms: types the password into PwdInputForm, picks
-        /// My Documents in SelectFileForm, presses Next on WebRestoreForm, and closes message boxes, keeping the
-        /// language keys of their texts.
-        /// </summary>
-        private sealed class DialogAnswerer : IDisposable
-        {
-            private readonly Timer timer = new Timer();
-            private readonly List<string> messages = new List<string>();
-            private readonly string password;
-
-            public DialogAnswerer(string password)
-            {
-                this.password = password;
-                timer.Interval = 100;
-                timer.Tick += Tick;
-                timer.Start();
-            }
-
-            public string[] Messages(int count)
-            {
-                Pump(() => messages.Count >= count, 5);
-                return messages.ToArray();
-            }
-
-            private void Tick(object sender, EventArgs e)
-            {
-                foreach (Form form in new List<Form>(Application.OpenForms.Cast<Form>()))
-                {
-                    if (!form.Visible)
-                        continue;
-                    if (form is PwdInputForm)
-                    {
-                        Field(form, "txtPassword").Text = password;
-                        Click(form, "btnOK_Click");
-                    }
-                    else if (form is SelectFileForm)
-                    {
-                        TreeView tree = (TreeView)Field(form, "tvwTree");
-                        tree.SelectedNode = tree.Nodes[0].Nodes["My Documents"];
-                        ((Button)Field(form, "btnConfirm")).PerformClick();
-                    }
-                    else if (form is WebRestoreForm && form.Tag == null)
-                    {
-                        form.Tag = "started";
-                        Form restore = form;
-                        form.BeginInvoke((MethodInvoker)(() => Click(restore, "btnNext_Click")));
-                    }
-                    else if (form.GetType().Name == "MessageBoxForm")
-                    {
-                        string text = (string)form.GetType().GetField("msgbox_text", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(form);
-                        messages.Add(Key(text));
-                        form.Close();
-                    }
-                }
-            }
-
-            private static Control Field(Form form, string name)
-            {
-                return (Control)form.GetType().GetField(name, BindingFlags.Instance | BindingFlags.NonPublic).GetValue(form);
-            }
-
-            private static string Key(string text)
-            {
-                foreach (string key in new[] { "WebBackup.CannotBackup", "WebBackup.NoBackup", "WebBackup.BackupFailed", "WebBackup.WrongPassword", "InterOp.Success", "InterOp.NoConnected", "WebBackup.NoService" })
-                {
-                    if (text == selmevio.ndWin32.Resource.GetInstance().GetString(key))
-                        return key;
-                }
-                string success = selmevio.ndWin32.Resource.GetInstance().GetString("WebBackup.BackupSuccess");
-                return text.StartsWith(success.Substring(0, success.IndexOf('{'))) ? "WebBackup.BackupSuccess" : text;
-            }
-
-            public void Dispose()
-            {
-                timer.Dispose();
             }
         }
     }
