@@ -41,11 +41,11 @@ namespace SolvaVel.UILibrary
 
             pnlButtons.Dock = DockStyle.Top;
             pnlButtons.Height = 34;
-            AddButton("btnAdd", "Common.Button.Add", delegate { AddTask(); });
-            AddButton("btnEdit", "Common.Button.Edit", delegate { EditTask(); });
-            AddButton("btnRefresh", "Common.Button.Refresh", delegate { LoadTasks(); });
-            AddButton("btnImport", "Common.Button.Import", delegate { ImportTasks(); });
-            AddButton("btnExport", "Common.Button.Export", delegate { ExportTasks(); });
+            AddButton(pnlButtons, "btnAdd", "Common.Button.Add", delegate { AddTask(); });
+            AddButton(pnlButtons, "btnEdit", "Common.Button.Edit", delegate { EditTask(); });
+            AddButton(pnlButtons, "btnRefresh", "Common.Button.Refresh", delegate { LoadTasks(); });
+            AddButton(pnlButtons, "btnImport", "Common.Button.Import", delegate { ImportTasks(); });
+            AddButton(pnlButtons, "btnExport", "Common.Button.Export", delegate { ExportTasks(); });
 
             this.Controls.Add(lvwTask);
             this.Controls.Add(pnlButtons);
@@ -56,16 +56,6 @@ namespace SolvaVel.UILibrary
         {
             base.SetSkinInterface();
             SetListSkin(true);
-        }
-
-        private void AddButton(string name, string key, EventHandler click)
-        {
-            Button button = new Button();
-            button.Name = name;
-            button.Text = Resource.GetInstance().GetString(key);
-            button.AutoSize = true;
-            button.Click += click;
-            pnlButtons.Controls.Add(button);
         }
 
         private static string DateText(DateTime? date)

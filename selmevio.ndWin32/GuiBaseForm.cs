@@ -94,6 +94,19 @@ namespace selmevio.ndWin32
         }
 
         /// <summary>
+        /// 列表窗体按钮栏上的按钮：文字取自语言包的 key
+        /// </summary>
+        protected void AddButton(Control panel, string name, string key, EventHandler click)
+        {
+            Button button = new Button();
+            button.Name = name;
+            button.Text = Resource.GetInstance().GetString(key);
+            button.AutoSize = true;
+            button.Click += click;
+            panel.Controls.Add(button);
+        }
+
+        /// <summary>
         /// 白色小窗体上的文字按钮
         /// </summary>
         protected void InitButton(ndButton button, string name, Point location, Size size)

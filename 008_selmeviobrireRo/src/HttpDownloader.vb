@@ -369,16 +369,9 @@ Public Class HttpDownloader
         Return FindCategory(name) IsNot Nothing
     End Function
 
-    Private Function FindCategory(ByVal name As String) As DataRow
+    Private Function FindCategory(ByVal value As String, Optional ByVal column As String = "name") As DataRow
         For Each row As DataRow In m_Store.Tables("Category").Rows
-            If CStr(row("name")) = (name & "").Trim Then Return row
-        Next
-        Return Nothing
-    End Function
-
-    Private Function FindCategoryByID(ByVal id As String) As DataRow
-        For Each row As DataRow In m_Store.Tables("Category").Rows
-            If CStr(row("id")) = (id & "").Trim Then Return row
+            If CStr(row(column)) = (value & "").Trim Then Return row
         Next
         Return Nothing
     End Function
@@ -457,7 +450,7 @@ Public Class HttpDownloader
     ''' </summary>
     Public Function DeleteCategoryByID(ByVal categoryId As String) As String
         SyncLock m_Sync
-            Dim category As DataRow = FindCategoryByID(categoryId)
+            Dim category As DataRow = FindCategory(categoryId, "id")
             If category Is Nothing Then Return String.Empty
             Dim name As String = CStr(category("name"))
             For Each row As DataRow In m_Store.Tables("CategoryTask").Select("categoryid = " & CInt(category("id")))
@@ -474,7 +467,7 @@ Public Class HttpDownloader
     ''' </summary>
     Public Function DeleteTaskFromCategoryByID(ByVal categoryId As String, ByVal taskId As String) As String
         SyncLock m_Sync
-            Dim category As DataRow = FindCategoryByID(categoryId)
+            Dim category As DataRow = FindCategory(categoryId, "id")
             If category Is Nothing Then Return String.Empty
             Dim found As Boolean = False
             For Each row As DataRow In m_Store.Tables("CategoryTask").Select("categoryid = " & CInt(category("id")))

@@ -42,12 +42,12 @@ namespace SolvaVel.UILibrary.UIForm
 
             pnlButtons.Dock = DockStyle.Top;
             pnlButtons.Height = 34;
-            AddButton("btnAdd", "Common.Button.Add", delegate { AddContact(); });
-            AddButton("btnRefresh", "Common.Button.Refresh", delegate { LoadContacts(); });
-            AddButton("btnImportVCard", "Contact.Button.ImportVCard", delegate { ImportVCard(); });
-            AddButton("btnExportVCard", "Contact.Button.ExportVCard", delegate { ExportVCard(); });
-            AddButton("btnImportOutlook", "Contact.Button.ImportOutlook", delegate { ImportOutlook(); });
-            AddButton("btnExportOutlook", "Contact.Button.ExportOutlook", delegate { ExportOutlook(); });
+            AddButton(pnlButtons, "btnAdd", "Common.Button.Add", delegate { AddContact(); });
+            AddButton(pnlButtons, "btnRefresh", "Common.Button.Refresh", delegate { LoadContacts(); });
+            AddButton(pnlButtons, "btnImportVCard", "Contact.Button.ImportVCard", delegate { ImportVCard(); });
+            AddButton(pnlButtons, "btnExportVCard", "Contact.Button.ExportVCard", delegate { ExportVCard(); });
+            AddButton(pnlButtons, "btnImportOutlook", "Contact.Button.ImportOutlook", delegate { ImportOutlook(); });
+            AddButton(pnlButtons, "btnExportOutlook", "Contact.Button.ExportOutlook", delegate { ExportOutlook(); });
 
             this.Controls.Add(lvwContact);
             this.Controls.Add(pnlButtons);
@@ -58,16 +58,6 @@ namespace SolvaVel.UILibrary.UIForm
         {
             base.SetSkinInterface();
             SetListSkin(true);
-        }
-
-        private void AddButton(string name, string key, EventHandler click)
-        {
-            Button button = new Button();
-            button.Name = name;
-            button.Text = Resource.GetInstance().GetString(key);
-            button.AutoSize = true;
-            button.Click += click;
-            pnlButtons.Controls.Add(button);
         }
 
         /// <summary>
