@@ -3,7 +3,6 @@ using System.Collections;
 using System.Collections.Generic;
 using System.Data;
 using System.Drawing;
-using System.Drawing.Imaging;
 using System.IO;
 using System.Linq;
 using System.Net;
@@ -202,20 +201,6 @@ namespace UnitTests
             Directory.CreateDirectory(Path.GetDirectoryName(file));
             File.WriteAllBytes(file, content);
             return content;
-        }
-
-        private static byte[] Picture(Color color)
-        {
-            using (Bitmap bitmap = new Bitmap(40, 30))
-            using (MemoryStream stream = new MemoryStream())
-            {
-                using (Graphics g = Graphics.FromImage(bitmap))
-                {
-                    g.Clear(color);
-                }
-                bitmap.Save(stream, ImageFormat.Png);
-                return stream.ToArray();
-            }
         }
 
         private string[] DownloadedFiles()

@@ -1,5 +1,7 @@
 using System;
 using System.Collections.Generic;
+using System.Drawing;
+using System.Drawing.Imaging;
 using System.IO;
 using System.Linq;
 using System.Net;
@@ -67,6 +69,21 @@ namespace UnitTests
                 System.Threading.Thread.Sleep(20);
             }
             return done();
+        }
+
+        /// <summary>A small PNG picture of one colour.</summary>
+        public static byte[] Picture(Color color)
+        {
+            using (Bitmap bitmap = new Bitmap(40, 30))
+            using (MemoryStream stream = new MemoryStream())
+            {
+                using (Graphics g = Graphics.FromImage(bitmap))
+                {
+                    g.Clear(color);
+                }
+                bitmap.Save(stream, ImageFormat.Png);
+                return stream.ToArray();
+            }
         }
 
         /// <summary>Pumps the UI thread until done; fails the test after 15 seconds.</summary>

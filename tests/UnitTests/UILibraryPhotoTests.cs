@@ -2,7 +2,6 @@ using System;
 using System.Collections;
 using System.Collections.Generic;
 using System.Drawing;
-using System.Drawing.Imaging;
 using System.IO;
 using System.Linq;
 using System.Reflection;
@@ -203,20 +202,6 @@ namespace UnitTests
             public void Dispose()
             {
                 timer.Dispose();
-            }
-        }
-
-        private static byte[] Picture(Color color)
-        {
-            using (Bitmap bitmap = new Bitmap(40, 30))
-            using (MemoryStream stream = new MemoryStream())
-            {
-                using (Graphics g = Graphics.FromImage(bitmap))
-                {
-                    g.Clear(color);
-                }
-                bitmap.Save(stream, ImageFormat.Png);
-                return stream.ToArray();
             }
         }
 
