@@ -5,8 +5,7 @@
 # through http_proxy, the [NetServices] addresses in the program's Settings.ini directly), starts
 # the FTP stand-in on port 8621 and runs the program (the Release build, whose crash handlers start
 # Feedback.exe) with the phone connected. The program writes Settings.ini with a UTF-8 byte-order
-# mark, which the [NetServices] check allows. MONO_PATH lets the updater that the program starts by
-# a path with a \ find its assemblies.
+# mark, which the [NetServices] check allows.
 # From the repo root, with a display: sh stubs/run-pcsuite.sh
 set -e
 cd "$(dirname "$0")/.."
@@ -30,4 +29,4 @@ ftp=$!
 trap 'kill $web $ftp' EXIT
 sleep 1
 cd "$app"
-MONO_PATH="$app" PCSUITE_PHONE=$run/phone http_proxy=http://127.0.0.1:8614 PATH="$repo/stubs/notepad:$repo/stubs/expand:$repo/stubs/explorer:$PATH" MONO_IOMAP=all mono "iPhone PC Suite.exe" "$@"
+PCSUITE_PHONE=$run/phone http_proxy=http://127.0.0.1:8614 PATH="$repo/stubs/notepad:$repo/stubs/expand:$repo/stubs/explorer:$PATH" MONO_IOMAP=all mono "iPhone PC Suite.exe" "$@"

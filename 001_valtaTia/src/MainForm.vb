@@ -267,7 +267,7 @@ Public Class MainForm
             Me.SetRunAsAdmin(Me.GetMainApp)
         End If
 
-        If My.Computer.FileSystem.FileExists(Folder.AppFolder & "PkgInstaller.exe") Then Process.Start(Folder.AppFolder & "PkgInstaller.exe", "/register")
+        If My.Computer.FileSystem.FileExists(Folder.AppFolder & "PkgInstaller.exe") Then Process.Start(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PkgInstaller.exe"), "/register")
 
         Me.Hide()
 
@@ -280,9 +280,9 @@ Public Class MainForm
         ClearUpgrade()
 
         If My.Computer.FileSystem.FileExists(m_Launcher) Then
-            Process.Start(m_Launcher)
+            Process.Start(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, IO.Path.GetFileName(m_Launcher)))
         ElseIf My.Computer.FileSystem.FileExists(Me.GetMainApp) Then
-            Process.Start(Me.GetMainApp)
+            Process.Start(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, IO.Path.GetFileName(Me.GetMainApp)))
         End If
 
         Me.Close()

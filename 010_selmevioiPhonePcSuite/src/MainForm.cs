@@ -1016,12 +1016,12 @@ namespace selmevio.iPhone.PcSuite
 			{
 				if (!isShow)
 				{
-					Process.Start(selmevio.brireRo.PublicModule.gstrUpdater, "check");
+					Process.Start(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, Path.GetFileName(selmevio.brireRo.PublicModule.gstrUpdater)), "check");
 				}
 				else
 				{
 					if (isNew)
-						Process.Start(selmevio.brireRo.PublicModule.gstrUpdater);
+						Process.Start(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, Path.GetFileName(selmevio.brireRo.PublicModule.gstrUpdater)));
 					else
 						MessageBox.Show(Resource.GetInstance().GetString("valtaTia.IsNew"),
 						Resource.GetInstance().GetString("valtaTia.Message.Prompt"),

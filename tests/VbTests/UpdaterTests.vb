@@ -193,7 +193,8 @@ Public Class UpdaterTests
             Assert.Equal(Folder.AppFolder & "iPhone PC Suite.exe /start", run.GetValue("iPhone PC Suite"))
             run.DeleteValue("iPhone PC Suite")
         End Using
-        Assert.True(WaitUntil(Function() IO.File.Exists(started), 30))
+        ' Started in the installation folder, not the one above.
+        Assert.True(WaitUntil(Function() IO.File.Exists(started) AndAlso IO.File.ReadAllText(started).TrimEnd("/"c) = app.TrimEnd("/"c), 30))
     End Sub
 
     <Fact>
@@ -351,7 +352,8 @@ Public Class UpdaterTests
         Dim main As MethodBuilder = type.DefineMethod("Main", MethodAttributes.Public Or MethodAttributes.Static, Nothing, {GetType(String())})
         Dim il As ILGenerator = main.GetILGenerator()
         il.Emit(OpCodes.Ldstr, started)
-        il.Emit(OpCodes.Ldstr, "")
+        il.Emit(OpCodes.Call, GetType(AppDomain).GetProperty("CurrentDomain").GetGetMethod())
+        il.Emit(OpCodes.Callvirt, GetType(AppDomain).GetProperty("BaseDirectory").GetGetMethod())
         il.Emit(OpCodes.Call, GetType(IO.File).GetMethod("WriteAllText", {GetType(String), GetType(String)}))
         il.Emit(OpCodes.Ret)
         type.CreateType()
