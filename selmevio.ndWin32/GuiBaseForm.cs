@@ -216,7 +216,7 @@ namespace selmevio.ndWin32
         }
 
         /// <summary>
-        /// 标题按钮已在构造时接好；这里按 CloseBox、MaximizeBox、MinimizeBox 显示并排列
+        /// 标题按钮已在构造时接好；这里按 CloseBox、MaximizeBox、MinimizeBox 显示，按窗体的实际宽度从右上角起排列
         /// </summary>
         protected override void SetTitleButtons()
         {
@@ -227,6 +227,7 @@ namespace selmevio.ndWin32
             btn_close.Visible = m_CloseBox;
             btn_maximize.Visible = this.MaximizeBox;
             btn_minimize.Visible = this.MinimizeBox;
+            btn_close.Left = this.ClientSize.Width - btn_close.Width - 10;
             int right = btn_close.Visible ? btn_close.Left : btn_close.Right;
             if (btn_maximize.Visible)
             {

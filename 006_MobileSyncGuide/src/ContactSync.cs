@@ -331,7 +331,7 @@ namespace MobileSyncGuide
 
                         if (vcard.NoteText != null)
                         {
-                            contact.BodyText=vcard.NoteText;
+                            contact.BodyText=vcard.NoteText + contact.BodyText;
                         }
                         if (vcard.Photo != null)
                         {

@@ -529,6 +529,7 @@ namespace WebBackup {
                 // Import blocks here until done; the success message below is skipped when the
                 // user cancelled.
                 syncManager.Import();
+                WindowsComputer.ContactCache.Instance.Clear();
                 if (!isCancel) {
                     MessageBox.Show(Resource.GetInstance().GetString("InterOp.Success"),
                         Resource.GetInstance().GetString("InterOp.ContactSyncGuide.Alert"), MessageBoxButtons.OK,

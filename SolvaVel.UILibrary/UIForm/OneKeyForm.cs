@@ -143,6 +143,7 @@ namespace SolvaVel.UILibrary.UIForm
             ContactSync sync = new ContactSync(Device.Instance, workFolder);
             sync.SyncProgress += new EventHandler<SyncProgressEventArgs>(sync_SyncProgress);
             bool success = sync.Import();
+            WindowsComputer.ContactCache.Instance.Clear();
             this.btnStart.Enabled = true;
             Directory.Delete(workFolder, true);
 

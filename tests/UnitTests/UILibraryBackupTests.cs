@@ -7,6 +7,7 @@ using System.Windows.Forms;
 using selmevio.ndWin32;
 using SolvaVel.UILibrary.UIForm;
 using WebBackup;
+using WindowsComputer;
 using WindowsMobile;
 using Xunit;
 using static UnitTests.TestHelpers;
@@ -44,6 +45,7 @@ namespace UnitTests
                 OneClickBackup backup = new OneClickBackup();
                 Field(backup, "m_BackupFolder", root);
                 backup.Show();
+                Assert.Same(Find<Control>(backup, "btn_close"), backup.GetChildAtPoint(new System.Drawing.Point(backup.ClientSize.Width - 15, 10)));
                 Click(backup, "btnStart_Click");
                 string folder = Directory.GetDirectories(root).Single();
                 Assert.Equal(new[] { string.Format(Text("Backup.Success"), folder) }, answerer.Messages(1));
@@ -58,12 +60,16 @@ namespace UnitTests
                 {
                     File.WriteAllText(Path.Combine(phone, store), string.Empty);
                 }
+                // The caller lookup has read the emptied phone; after the restore it knows the number again.
+                ContactCache.Instance.Clear();
+                Assert.Null(ContactCache.Instance.GetItemByAddress("13912345678"));
                 RestoreForm restore = new RestoreForm();
                 Field(restore, "m_BackupFolder", root);
                 restore.Show();
                 Click(restore, "btnRestore_Click");
                 Assert.Equal("InterOp.Success", answerer.Messages(2)[1]);
                 Assert.Contains(Contact.GetContact(), c => c.FileAs == "Wang, Li");
+                Assert.Equal("Wang, Li", ContactCache.Instance.GetItemByAddress("13912345678")?.FileAs);
                 Assert.Contains("body=Lunch at 12?", File.ReadAllText(Path.Combine(phone, "messages.txt")));
                 Assert.Contains("number=96106", File.ReadAllText(Path.Combine(phone, "calllog.txt")));
                 Assert.Contains(TaskCollection.GetInstantiated().GetAllTask(), t => t.Subject == "Renew passport");

@@ -141,9 +141,15 @@ namespace UnitTests
             Assert.Empty(Rows(form, "lvwContact"));
             ContactCache.Instance.Clear();
             Assert.Empty(ContactCache.Instance.Contacts);
+            // Four more numbers without a type: the last finds no free phone field and goes to the note.
+            File.WriteAllText(files[3], File.ReadAllText(files[3]).Replace("END:VCARD", "TEL:010-1111\r\nTEL:010-2222\r\nTEL:010-3333\r\nTEL:010-4444\r\nEND:VCARD"));
             Answering(messages, PickFiles(files[2], files[3]), () => Find<Button>(form, "btnImportVCard").PerformClick());
             Assert.Equal(new[] { "Wang, Li", "Zhang, Wei" }, Rows(form, "lvwContact"));
             Assert.Equal("13912345678", Contact.GetContact().Single(c => c.FileAs == "Wang, Li").MobileTelephoneNumber);
+            ContactItem wei = Contact.GetContact().Single(c => c.FileAs == "Zhang, Wei");
+            Assert.Equal(new[] { "010-1111", "010-2222", "010-3333" }, new[] { wei.HomeTelephoneNumber, wei.CarTelephoneNumber, wei.RadioTelephoneNumber });
+            Assert.Contains("Prefers e-mail.", wei.BodyText);
+            Assert.EndsWith(" OtherPhone:010-4444;", wei.BodyText);
             Assert.Equal(2, ContactCache.Instance.Contacts.Count);
             Assert.Equal(string.Format(Text("Contact.Message.Imported"), 2), messages.Last());
         }

@@ -61,6 +61,8 @@ namespace UnitTests
             Assert.Equal(new[] { "My Documents", "Program Files", "Storage Card", "Windows" }, Rows(view));
             Assert.Equal(Text("MobileFolderBrowserDialog.Mobile"), tree.Nodes[0].Text);
             Assert.Equal(Text("FileManage.Menu.Open"), view.BindingMenuStrip.Items.Cast<ToolStripItem>().First(i => (string)i.Tag == "open").Text);
+            // The title close button sits in the top-right corner of the form as sized.
+            Assert.Same(Find<Control>(form, "btn_close"), form.GetChildAtPoint(new System.Drawing.Point(form.ClientSize.Width - 15, 10)));
 
             // Choosing a folder in the tree shows it in the list.
             tree.SelectedNode = tree.Nodes[0].Nodes[@"\my documents\"];

@@ -138,6 +138,8 @@ namespace UnitTests
                     };
                     form.Show();
                     Application.DoEvents();
+                    // The caller lookup has read the phone before the transfer; afterwards it knows the moved numbers.
+                    Assert.Null(WindowsComputer.ContactCache.Instance.GetItemByAddress("13800000001"));
                     Click(Find<Control>(form, "btnStart"));
 
                     Assert.Equal(new[] { string.Format(res.GetString("OneKey.Message.Success"), 5) }, messages);
@@ -148,6 +150,7 @@ namespace UnitTests
                     Assert.Equal(new[] { "13800000001", "400-800-0001" }, new[] { zhang.MobileTelephoneNumber, zhang.CarTelephoneNumber });
                     Assert.Equal("+15550101", smith.BusinessFaxNumber);
                     Assert.Contains("+15550102", new[] { smith.HomeTelephoneNumber, smith.BusinessTelephoneNumber, smith.MobileTelephoneNumber });
+                    Assert.Equal("张 三", WindowsComputer.ContactCache.Instance.GetItemByAddress("13800000001")?.FileAs);
                     ProgressBar progress = Find<ProgressBar>(form, "pgbImport");
                     Assert.Equal(progress.Maximum, progress.Value);
                 }
