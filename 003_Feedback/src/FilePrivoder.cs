@@ -58,7 +58,7 @@ namespace Feedback
         }
         public static string GetNdIpUpdateVersion()
         {
-            string fynme = Path.Combine(Folder.AppFolder, "iPhone Pc Suite.exe");
+            string fynme = Path.Combine(Folder.AppFolder, "iPhone PC Suite.exe");
             if (File.Exists(fynme))
             {
                 return FileVersionInfo.GetVersionInfo(fynme).FileVersion;

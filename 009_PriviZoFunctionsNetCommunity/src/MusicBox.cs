@@ -203,9 +203,7 @@ namespace PriviZo.Functions.NetCommunity
                 sd.FileName = saveName;
                 if (DialogResult.OK == sd.ShowDialog())
                 {
-                    // File.Copy without overwrite throws if the chosen file exists, and the catch
-                    // below swallows that.
-                    File.Copy(tempSavePath, sd.FileName);
+                    File.Copy(tempSavePath, sd.FileName, true);
                 }
             }
             catch

@@ -782,6 +782,7 @@ namespace PriviZo.Functions.NetCommunity
             sfd.FileName = filename;
             if (DialogResult.OK == sfd.ShowDialog())
             {
+                File.Delete(sfd.FileName);
                 File.Move(tempSavePath, sfd.FileName);
             }
         }

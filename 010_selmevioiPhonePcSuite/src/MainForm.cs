@@ -2173,6 +2173,8 @@ namespace selmevio.iPhone.PcSuite
 			if (disposing && (components != null))
 			{
 				components.Dispose();
+				// Mono's NotifyIcon isn't added to the container; left to its finalizer after exit, it raised a crash report.
+				m_traySmsIcon.Dispose();
 			}
 			base.Dispose(disposing);
 		}

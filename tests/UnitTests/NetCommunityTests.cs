@@ -182,14 +182,13 @@ namespace UnitTests
         }
 
         /// <summary>
-        /// Drops a command file as the 91mobile:// protocol handler does.
+        /// Hands a command's 91mobile:// address to the running program as a browser does: it starts
+        /// the receiver that WebCmdReg registers, the built MobileSpaceUrlTaker.exe.
         /// </summary>
-        private string DropCommand(string command)
+        private static void DropCommand(string command)
         {
-            Directory.CreateDirectory(shareFolder);
-            string file = Path.Combine(shareFolder, Guid.NewGuid().ToString("N") + ".i");
-            File.WriteAllText(file, "91mobile://" + EncodeCommand(command) + "/");
-            return file;
+            string address = "91mobile://" + EncodeCommand(command) + "/";
+            System.Diagnostics.Process.Start(new System.Diagnostics.ProcessStartInfo("mono", "\"" + Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "MobileSpaceUrlTaker.exe") + "\" \"" + address + "\"") { UseShellExecute = false }).WaitForExit();
         }
 
         /// <summary>
@@ -277,14 +276,14 @@ namespace UnitTests
                     try
                     {
                         // Wallpaper: src arrives URL-encoded inside the command.
-                        string file = DropCommand("at=05&src=" + Uri.EscapeDataString("http://pics.example/wall/sea.jpg") + "&s=tok");
+                        DropCommand("at=05&src=" + Uri.EscapeDataString("http://pics.example/wall/sea.jpg") + "&s=tok");
                         Until(() => DownloadedFiles().Except(before).Any(f => f.EndsWith(".jpg")));
                         Assert.True(DownloadManagerForm.GetInstance().Visible);
                         // The task's bar goes when the download is done.
                         Until(() => bars.Controls.Count == 0);
                         string saved = DownloadedFiles().Except(before).Single();
                         Assert.Equal(picture, File.ReadAllBytes(saved));
-                        Assert.False(File.Exists(file));
+                        Assert.Empty(Directory.GetFiles(shareFolder, "*.i"));
                         // Then it is the phone's wallpaper.
                         Until(() => File.Exists(Path.Combine(phone, "files", "Windows", "tdywater.001")) && dialogs.Messages.Count == 1);
                         Assert.Equal(resource.GetString("Wallpaper.Message.Success"), dialogs.Messages[0]);
@@ -341,18 +340,20 @@ namespace UnitTests
             OnUiThread(() =>
             {
                 string[] before = DownloadedFiles();
+                string saved = Path.Combine(work, "Singer-Title.mp3");
+                File.WriteAllText(saved, "older song");
+                using (new Dialogs())
                 using (SaveInto(work))
                 using (Form main = new Form())
                 {
                     WebCmdHandler handler = StartWatcher(main);
                     try
                     {
-                        // The downloaded song is moved to the file chosen in the save dialog, named singer-title.
+                        // The downloaded song replaces the file chosen in the save dialog, named
+                        // singer-title, once the overwrite is confirmed (OK).
                         DropCommand("at=03&i=Singer@Album@Title&u=m?tn=baidump3&word={NE}&s=tok");
-                        string saved = Path.Combine(work, "Singer-Title.mp3");
-                        Until(() => File.Exists(saved));
+                        Until(() => File.ReadAllBytes(saved).SequenceEqual(song));
                         Until(() => Find<FlowLayoutPanel>(DownloadManagerForm.GetInstance(), "flpTaskContainer").Controls.Count == 0);
-                        Assert.Equal(song, File.ReadAllBytes(saved));
                         Assert.Empty(DownloadedFiles().Except(before));
                         DataRow history = service.MusicHistory.Rows.Cast<DataRow>().Single();
                         Assert.Equal(new object[] { "Title", "Singer", "Album" }, history.ItemArray);
@@ -531,6 +532,8 @@ namespace UnitTests
                         // Mono's WebBrowser has no engine, so the page's #song_url link, which
                         // DocumentCompleted reads, is given here.
                         box.GetType().GetField("mp3url", BindingFlags.NonPublic | BindingFlags.Instance).SetValue(box, "http://music.example/songs/sea77.mp3");
+                        File.WriteAllText(Path.Combine(work, "刘德华-忘情水.mp3"), "older song");
+                        using (new Dialogs())
                         using (SaveInto(work))
                         {
                             Click(Find<Control>(box, "ndBtnDownload"));
@@ -572,32 +575,6 @@ namespace UnitTests
             };
             timer.Start();
             return timer;
-        }
-
-        [Fact]
-        public void TheUrlTakerHandsTheBrowsersAddressToTheRunningProgram()
-        {
-            OnUiThread(() =>
-            {
-                using (Form main = new Form())
-                {
-                    WebCmdHandler handler = StartWatcher(main);
-                    try
-                    {
-                        // As a browser starts the receiver that WebCmdReg registers for 91mobile://.
-                        string address = "91mobile://" + EncodeCommand("at=02&i=Singer@Album@Dawn&u=m?word={NE}&s=tok") + "/";
-                        System.Diagnostics.Process.Start(new System.Diagnostics.ProcessStartInfo("mono", "\"" + Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "MobileSpaceUrlTaker.exe") + "\" \"" + address + "\"") { UseShellExecute = false }).WaitForExit();
-                        MusicBox box = null;
-                        Assert.True(Pump(() => (box = Application.OpenForms.OfType<MusicBox>().FirstOrDefault()) != null, 5));
-                        Assert.Equal(NetUtility.BDUrl + "m?word=Dawn", Field(box, "Url"));
-                        box.Close();
-                    }
-                    finally
-                    {
-                        handler.StopWatch();
-                    }
-                }
-            });
         }
 
         [Fact]
