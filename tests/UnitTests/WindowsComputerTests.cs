@@ -24,6 +24,8 @@ namespace UnitTests
         public void ContactIsFoundByAnyOfItsNumbers()
         {
             string phone = SyncTests.NewPhone();
+            // Another phone without a reconnect: clear what an earlier test's phone left, as a reconnect does.
+            ContactCache.Instance.Clear();
             try
             {
                 Assert.Equal("Wang, Li", ContactCache.Instance.GetItemByAddress("+86 139-1234-5678").FileAs);
