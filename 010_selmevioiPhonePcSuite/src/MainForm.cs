@@ -127,6 +127,8 @@ namespace selmevio.iPhone.PcSuite
 			m_traySmsIcon.ShowBalloonTip(1500, Resource.GetInstance().GetString("Main.Label.91PCSuite"), string.Format(MyPCSuite.MyResource.GetString("Main.Text"), PublicClass.GetVersion(Application.ExecutablePath)), ToolTipIcon.Info);
 			this.labelDevice.Text = Resource.GetInstance().GetString("Main.NoLoginNotification");
 
+			//手机和代理的事件来自别的线程：先建窗口句柄，处理函数的 InvokeRequired 才能把它们转到界面线程
+			this.CreateHandle();
 			WindowsMobile.SocketMessage.Instance.AgentConnect += new SocketMessage.AgentConnectDelegate(this.Instance_AgentConnect);
 			WindowsMobile.SocketMessage.Instance.SmsCreated += new EventHandler(Instance_SmsCreated);
 			WindowsMobile.SocketMessage.Instance.TapiEvent +=new SocketMessage.TapiDelegate(Instance_TapiEvent);

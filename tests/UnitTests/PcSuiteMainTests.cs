@@ -56,19 +56,7 @@ namespace UnitTests
         public void Dispose()
         {
             answerer.Dispose();
-            // The window's handlers of the phone's events go with it.
-            SocketMessage.Instance.AgentConnect -= (SocketMessage.AgentConnectDelegate)Delegate.CreateDelegate(typeof(SocketMessage.AgentConnectDelegate), main, "Instance_AgentConnect");
-            SocketMessage.Instance.SmsCreated -= (EventHandler)Delegate.CreateDelegate(typeof(EventHandler), main, "Instance_SmsCreated");
-            SocketMessage.Instance.TapiEvent -= (SocketMessage.TapiDelegate)Delegate.CreateDelegate(typeof(SocketMessage.TapiDelegate), main, "Instance_TapiEvent");
-            Device.Instance.Connected -= (ActiveHandler)Delegate.CreateDelegate(typeof(ActiveHandler), main, "Instance_Connected");
-            Device.Instance.Disconnect -= (InactiveHandler)Delegate.CreateDelegate(typeof(InactiveHandler), main, "Instance_Disconnect");
-            foreach (Form form in new ArrayList(Application.OpenForms))
-            {
-                form.Close();
-                form.Dispose();
-            }
-            Application.DoEvents();
-            Stubs.Phone.Phone.Plug(true);
+            CloseMainWindow(main);
             Directory.Delete(phone, true);
         }
 

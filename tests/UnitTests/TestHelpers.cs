@@ -1,4 +1,5 @@
 using System;
+using System.Collections;
 using System.Collections.Generic;
 using System.Drawing;
 using System.Drawing.Imaging;
@@ -8,7 +9,9 @@ using System.Net;
 using System.Net.Sockets;
 using System.Reflection;
 using System.Windows.Forms;
+using selmevio.iPhone.PcSuite;
 using WebBackup;
+using WindowsMobile;
 using Xunit;
 
 namespace UnitTests
@@ -98,6 +101,23 @@ namespace UnitTests
             string events = Path.Combine(Environment.GetEnvironmentVariable("PCSUITE_PHONE"), "events");
             Directory.CreateDirectory(events);
             File.WriteAllText(Path.Combine(events, name + ".txt"), lines);
+        }
+
+        /// <summary>Closes the main window and every other form; the window's handlers of the phone's events go with it.</summary>
+        public static void CloseMainWindow(MainForm main)
+        {
+            SocketMessage.Instance.AgentConnect -= (SocketMessage.AgentConnectDelegate)Delegate.CreateDelegate(typeof(SocketMessage.AgentConnectDelegate), main, "Instance_AgentConnect");
+            SocketMessage.Instance.SmsCreated -= (EventHandler)Delegate.CreateDelegate(typeof(EventHandler), main, "Instance_SmsCreated");
+            SocketMessage.Instance.TapiEvent -= (SocketMessage.TapiDelegate)Delegate.CreateDelegate(typeof(SocketMessage.TapiDelegate), main, "Instance_TapiEvent");
+            Device.Instance.Connected -= (ActiveHandler)Delegate.CreateDelegate(typeof(ActiveHandler), main, "Instance_Connected");
+            Device.Instance.Disconnect -= (InactiveHandler)Delegate.CreateDelegate(typeof(InactiveHandler), main, "Instance_Disconnect");
+            foreach (Form form in new ArrayList(Application.OpenForms))
+            {
+                form.Close();
+                form.Dispose();
+            }
+            Application.DoEvents();
+            Stubs.Phone.Phone.Plug(true);
         }
 
         /// <summary>A local port that nothing listens on now.</summary>

@@ -5,6 +5,7 @@ using System.Linq;
 using System.Reflection;
 using System.Windows.Forms;
 using ICSharpCode.SharpZipLib.Zip;
+using selmevio.iPhone.PcSuite;
 using Stubs.Web;
 using WebBackup;
 using WindowsMobile;
@@ -139,6 +140,37 @@ namespace UnitTests
                 Assert.Contains(Contact.GetContact(), c => c.FileAs == "Wang, Li");
                 Assert.Contains("number=96106", File.ReadAllText(Path.Combine(phone, "calllog.txt")));
                 Assert.False(Directory.Exists(Path.Combine(Path.GetTempPath(), "WebRestore", DeviceInformation.Serial)));
+            }
+        }
+
+        [Fact]
+        public void WebBackupsInARowDoNotWaitWhenThePhoneCameWhileTheMainWindowWasMade()
+        {
+            using (Service service = new Service(tmp))
+            using (DialogAnswerer answerer = new DialogAnswerer("secret"))
+            {
+                Directory.CreateDirectory(service.Account);
+                // The phone comes while the main window is made: the stand-in's timer, a thread-pool thread, announces
+                // it before the window has a handle.
+                Stubs.Phone.Phone.Plug(false);
+                PhoneEvent("connect", "event=connect");
+                MainForm main = new MainForm(new string[0]);
+                Until(() => Device.Instance.IsConnected);
+                main.Show();
+                try
+                {
+                    for (int i = 1; i <= 10; i++)
+                    {
+                        WebBackupForm backup = new WebBackupForm(false);
+                        backup.Show();
+                        Click(backup, "btnStart_Click");
+                        Assert.Equal("WebBackup.BackupSuccess", answerer.Messages(i).Last());
+                    }
+                }
+                finally
+                {
+                    CloseMainWindow(main);
+                }
             }
         }
 
