@@ -1016,14 +1016,15 @@ namespace selmevio.iPhone.PcSuite
 			}
 			if (File.Exists(selmevio.brireRo.PublicModule.gstrUpdater))
 			{
+				string updater = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, Path.GetFileName(selmevio.brireRo.PublicModule.gstrUpdater));
 				if (!isShow)
 				{
-					Process.Start(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, Path.GetFileName(selmevio.brireRo.PublicModule.gstrUpdater)), "check");
+					Process.Start(updater, "check");
 				}
 				else
 				{
 					if (isNew)
-						Process.Start(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, Path.GetFileName(selmevio.brireRo.PublicModule.gstrUpdater)));
+						Process.Start(updater);
 					else
 						MessageBox.Show(Resource.GetInstance().GetString("valtaTia.IsNew"),
 						Resource.GetInstance().GetString("valtaTia.Message.Prompt"),
