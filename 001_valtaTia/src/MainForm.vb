@@ -113,10 +113,14 @@ Public Class MainForm
         pgbSingle.Maximum = FileCount
 
         For Each p As Process In Process.GetProcesses
-            If p.ProcessName.ToLower = IO.Path.GetFileNameWithoutExtension(GetMainApp).ToLower OrElse p.ProcessName.ToLower = "phonedaemon" Then
-                p.Kill()
-                p.WaitForExit(10000)
-            End If
+            Try
+                If p.ProcessName.ToLower = IO.Path.GetFileNameWithoutExtension(GetMainApp).ToLower OrElse p.ProcessName.ToLower = "phonedaemon" Then
+                    p.Kill()
+                    p.WaitForExit(10000)
+                End If
+            Catch ex As InvalidOperationException
+                '进程已经退出
+            End Try
         Next
 
         Dim IPhone1x As String = Folder.AppFolder & "iPhone Pc Suite.exe"

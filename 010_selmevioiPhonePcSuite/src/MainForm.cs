@@ -1750,6 +1750,8 @@ namespace selmevio.iPhone.PcSuite
 				case "menuexit":
 					try
 					{
+						// Closed first, as Exit closes it on Windows: under Mono Exit raises no FormClosed, and a window sent to the tray has left OpenForms.
+						this.Close();
 						Application.Exit();
 					}
 					catch

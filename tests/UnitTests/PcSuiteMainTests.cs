@@ -254,5 +254,44 @@ namespace UnitTests
             Assert.True(File.Exists(closed));
             File.Delete(closed);
         }
+
+        [Fact]
+        public void ExitAfterTheCloseButtonSentTheWindowToTheTrayEndsTheProgramAndRemovesItsTempFolder()
+        {
+            // Exit ends the program's loop, so the window runs in a child (Mono's C# shell) on this phone,
+            // in a domain based in the program's folder as the program's own is, with its own temp folder.
+            string temp = Path.Combine(Path.GetTempPath(), "exit-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(temp);
+            string folder = AppDomain.CurrentDomain.BaseDirectory;
+            string run = "System.AppDomain.CreateDomain(\"program\", null, new System.AppDomainSetup { ApplicationBase = \"" + folder
+                + "\" }).DoCallBack(UnitTests.PcSuiteMainTests.CloseToTheTrayThenExit);";
+            System.Diagnostics.ProcessStartInfo start = new System.Diagnostics.ProcessStartInfo("csharp", "'-r:" + Path.Combine(folder, "UnitTests.dll") + "' -e '" + run + "'") { UseShellExecute = false };
+            start.EnvironmentVariables["TMPDIR"] = temp;
+            try
+            {
+                using (System.Diagnostics.Process child = System.Diagnostics.Process.Start(start))
+                {
+                    Assert.True(child.WaitForExit(60000));
+                    Assert.Equal(0, child.ExitCode);
+                }
+                Assert.False(Directory.Exists(Path.Combine(temp, "Panda PC Suite")));
+                Assert.False(File.Exists(Path.Combine(temp, "Exception.dat")));
+            }
+            finally
+            {
+                Directory.Delete(temp, true);
+            }
+        }
+
+        public static void CloseToTheTrayThenExit()
+        {
+            MainForm main = new MainForm(new string[0]);
+            main.Shown += delegate
+            {
+                Click((Control)Field(main, "btn_close"));
+                ((ToolStripMenuItem)Field(main, "MenuExit")).PerformClick();
+            };
+            Application.Run(main);
+        }
     }
 }

@@ -155,7 +155,15 @@ Public Class UpdaterTests
 
         Using form As MainForm = StartUpdater()
             AnswerDialogs(DialogResult.OK)
-            CType(Member(form, "btn_UpdateNow"), Button).PerformClick()
+            ' Processes start and end beside it while it looks for the running program among them.
+            Using others As Diagnostics.Process = Diagnostics.Process.Start("sh", "-c ""while :; do /bin/true & /bin/true & /bin/true & /bin/true; wait; done""")
+                Try
+                    Threading.Thread.Sleep(500)
+                    CType(Member(form, "btn_UpdateNow"), Button).PerformClick()
+                Finally
+                    others.Kill()
+                End Try
+            End Using
             Assert.True(form.IsDisposed)
         End Using
 
