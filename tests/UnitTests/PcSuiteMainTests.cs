@@ -283,6 +283,8 @@ namespace UnitTests
             }
         }
 
+        // The child's domain runs it (public for the shell), so it is no test itself.
+#pragma warning disable xUnit1013
         public static void CloseToTheTrayThenExit()
         {
             MainForm main = new MainForm(new string[0]);
