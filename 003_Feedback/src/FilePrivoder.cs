@@ -14,9 +14,14 @@ namespace Feedback
         {
             Microsoft.Win32.RegistryKey rk = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(@"Software\Apple Inc.\Apple Mobile Device Support");
 
-            // GetValue returns null when InstallDir is missing, so ToString throws here rather
-            // than yielding empty text.
-            string iTunesDir = rk.GetValue("InstallDir").ToString();
+            // GetValue returns null when InstallDir is missing; empty text is returned then, as
+            // when the key itself is absent.
+            object installDir = rk == null ? null : rk.GetValue("InstallDir");
+            if (installDir == null)
+            {
+                return String.Empty;
+            }
+            string iTunesDir = installDir.ToString();
             return Path.Combine(iTunesDir, @"bin\iTunesMobileDevice.dll");
         }
 
