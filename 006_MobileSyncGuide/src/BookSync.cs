@@ -180,6 +180,7 @@ namespace MobileSyncGuide
                             string fullPath = Path.Combine(bookFolder, path.TrimStart('\\'));
                             newItem.FileFullPath = fullPath;
                             newItem.Comment = Convert.ToString(item["contentsnap"]);
+                            newItem.Offset = Convert.ToInt32(item["pos"]);
                             newItem.DateTime = Convert.ToDateTime(item["lastreadtimer"]);
                             newItems.Add(newItem);
 

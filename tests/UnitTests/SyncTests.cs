@@ -186,6 +186,7 @@ namespace UnitTests
             List<ReaderHistoryItem> history = PandaReader.GetHistory();
             Assert.Single(history);
             Assert.Equal("It was a quiet morning", history[0].Comment);
+            Assert.Equal(12, history[0].Offset);
             Assert.Equal(new DateTime(2010, 3, 2, 22, 10, 0), history[0].DateTime);
             Assert.Equal(@"\my documents\91mobile\book\harbour town.txt", history[0].FileFullPath.Replace('/', '\\').ToLower());
         }
