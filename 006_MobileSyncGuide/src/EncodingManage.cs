@@ -37,8 +37,16 @@ namespace MobileSyncGuide
                         //读三个字符合成二进制一起解码  since 2005-8-18 fixed.
                         //三星是=CA=D2,十分符合规则
                         //黑莓是=CB=D5!
-                        dest = dest + Encoding.Default.GetString(new byte[] { Convert.ToByte(source.Substring(i + 1, 2), 16), Convert.ToByte(source.Substring(i + 4, 2), 16) });
-                        i = i + 6;
+                        if (i + 6 <= srclen && source[i + 3] == '=')
+                        {
+                            dest = dest + Encoding.Default.GetString(new byte[] { Convert.ToByte(source.Substring(i + 1, 2), 16), Convert.ToByte(source.Substring(i + 4, 2), 16) });
+                            i = i + 6;
+                        }
+                        else
+                        {
+                            dest = dest + Encoding.Default.GetString(new byte[] { Convert.ToByte(source.Substring(i + 1, 2), 16) });
+                            i = i + 3;
+                        }
                     }
                 }
                 else
