@@ -74,10 +74,10 @@ namespace MobileSyncGuide
                                 dr["content"] = Text2Html(item.Body);
                             }
 
-                            // StartDate and DueDate are read through Value, so a task without
-                            // these dates throws here.
-                            dr["creationdate"] = item.StartDate.Value;
-                            dr["duedate"] = item.DueDate.Value;
+                            // StartDate and DueDate are written only when set; a missing date
+                            // stays DBNull.
+                            if (item.StartDate.HasValue) dr["creationdate"] = item.StartDate.Value;
+                            if (item.DueDate.HasValue) dr["duedate"] = item.DueDate.Value;
                             dr["isrecurring"] = Convert.ToInt32(item.IsRecurring);
                             dr["recurrencetype"] = Convert.ToInt32(item.RecurrencePattern.RecurrenceType);
                             dr["reminderset"] = Convert.ToInt32(item.ReminderSet);
