@@ -46,8 +46,8 @@ namespace MobileSyncGuide
         /// <returns>文件的编码类型</returns>
         public static System.Text.Encoding GetEncoding(string fileName, System.Text.Encoding defaultEncoding)
         {
-            // This FileStream overload opens for read and write, so a read-only file throws here.
-            FileStream fs = new FileStream(fileName, FileMode.Open);
+            // The file is opened for reading only and shared, so read-only or open files can be inspected.
+            FileStream fs = new FileStream(fileName, FileMode.Open, FileAccess.Read, FileShare.ReadWrite);
             System.Text.Encoding targetEncoding = GetEncoding(fs, defaultEncoding);
             fs.Close();
             return targetEncoding;
