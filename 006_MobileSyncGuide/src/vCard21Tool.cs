@@ -109,15 +109,18 @@ namespace MobileSyncGuide
                             }
                             break;
                         case "TEL":
-                            // Each TEL line sets all four numbers, and the ones it does not match
-                            // become empty, so a later TEL line clears numbers set by an earlier
-                            // one.
-                            cp.MobileTelephoneNumber = GetPhoneNumber(ref node, new string[] { "CELL" });
+                            // Each TEL line sets only the numbers it matches, so a later TEL line
+                            // keeps numbers set by an earlier one.
+                            string tel = GetPhoneNumber(ref node, new string[] { "CELL" });
+                            if (tel.Length > 0) cp.MobileTelephoneNumber = tel;
                             // A WORK;FAX line also matches the plain WORK check below, so it fills
                             // both the fax and the business telephone number.
-                            cp.BusinessFaxNumber = GetPhoneNumber(ref node, new string[] { "WORK", "FAX" });
-                            cp.BusinessTelephoneNumber = GetPhoneNumber(ref node, new string[] { "WORK" });
-                            cp.HomeTelephoneNumber = GetPhoneNumber(ref node, new string[] { "HOME" });
+                            tel = GetPhoneNumber(ref node, new string[] { "WORK", "FAX" });
+                            if (tel.Length > 0) cp.BusinessFaxNumber = tel;
+                            tel = GetPhoneNumber(ref node, new string[] { "WORK" });
+                            if (tel.Length > 0) cp.BusinessTelephoneNumber = tel;
+                            tel = GetPhoneNumber(ref node, new string[] { "HOME" });
+                            if (tel.Length > 0) cp.HomeTelephoneNumber = tel;
                             break;
                         case "ADR":
                             string temp;
@@ -126,18 +129,18 @@ namespace MobileSyncGuide
                             {
                                 if (temp.Length > 0)
                                 {
-                                    // Empty entries are removed before indexing, so a blank
-                                    // post-office-box or extended-address field shifts street and
-                                    // city to lower indexes.
-                                    string[] addr = temp.Split(";".ToCharArray(), StringSplitOptions.RemoveEmptyEntries);
+                                    // Empty entries are kept before indexing, so a blank
+                                    // post-office-box or extended-address field keeps street and
+                                    // city at their own indexes.
+                                    string[] addr = temp.Split(";".ToCharArray(), StringSplitOptions.None);
                                     if (addr.Length > 2) 
                                         cp.HomeAddressStreet = addr[2];
                                     if (addr.Length > 3)
                                         cp.HomeAddressCity = addr[3];
                                     if (addr.Length > 4)
-                                        cp.HomeAddressCode = addr[4];
+                                        cp.HomeAddressState = addr[4];
                                     if (addr.Length > 5)
-                                        cp.HomeAddressState = addr[5];
+                                        cp.HomeAddressCode = addr[5];
                                     if (addr.Length > 6)
                                         cp.HomeAddressCountry = addr[6];
                                     
@@ -150,15 +153,15 @@ namespace MobileSyncGuide
                             {
                                 if (temp.Length > 0)
                                 {
-                                    string[] addr = temp.Split(";".ToCharArray(), StringSplitOptions.RemoveEmptyEntries);
+                                    string[] addr = temp.Split(";".ToCharArray(), StringSplitOptions.None);
                                     if (addr.Length > 2)
                                         cp.HomeAddressStreet = addr[2];
                                     if (addr.Length > 3)
                                         cp.HomeAddressCity = addr[3];
                                     if (addr.Length > 4)
-                                        cp.HomeAddressCode = addr[4];
+                                        cp.HomeAddressState = addr[4];
                                     if (addr.Length > 5)
-                                        cp.HomeAddressState = addr[5];
+                                        cp.HomeAddressCode = addr[5];
                                     if (addr.Length > 6)
                                         cp.HomeAddressCountry = addr[6];
                                 }
@@ -187,7 +190,7 @@ namespace MobileSyncGuide
         /// </summary>
         private static string GetPhoneNumber(ref VNode vnode, string[] parms)
         {
-            if (vnode.NodeName.Trim().ToUpper() == "TEL" && vnode.Parameters != null && Str1IsContainStr2(parms, vnode.Parameters))
+            if (vnode.NodeName.Trim().ToUpper() == "TEL" && vnode.Parameters != null && Str1IsContainStr2(vnode.Parameters, parms))
             {
                 return vnode.NodeValue;
             }
@@ -196,7 +199,7 @@ namespace MobileSyncGuide
 
         private static string GetAddress(ref VNode vnode, string[] parms)
         {
-            if (vnode.NodeName.Trim().ToUpper() == "ADR" && vnode.Parameters != null && Str1IsContainStr2(parms, vnode.Parameters))
+            if (vnode.NodeName.Trim().ToUpper() == "ADR" && vnode.Parameters != null && Str1IsContainStr2(vnode.Parameters, parms))
             {
                 return vnode.NodeValue;
             }
