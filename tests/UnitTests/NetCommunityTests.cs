@@ -270,9 +270,10 @@ namespace UnitTests
                 {
                     WebCmdHandler handler = StartWatcher(main);
                     FlowLayoutPanel bars = Find<FlowLayoutPanel>(DownloadManagerForm.GetInstance(), "flpTaskContainer");
-                    // The wallpaper plug-in, where the build puts it beside the program.
+                    // The wallpaper and photo plug-ins, where the build puts them beside the program.
                     Directory.CreateDirectory(Folder.DllsFolder);
                     File.Copy(Path.Combine(Folder.AppFolder, "Wallpaper.dll"), Folder.DllsFolder + "Wallpaper.dll", true);
+                    File.Copy(Path.Combine(Folder.AppFolder, "Photos.dll"), Folder.DllsFolder + "Photos.dll", true);
                     try
                     {
                         // Wallpaper: src arrives URL-encoded inside the command.
@@ -319,6 +320,7 @@ namespace UnitTests
                             File.Delete(saved);
                         }
                         File.Delete(Folder.DllsFolder + "Wallpaper.dll");
+                        File.Delete(Folder.DllsFolder + "Photos.dll");
                         foreach (Form photos in Application.OpenForms.Cast<Form>().Where(f => f.GetType().Name == "PhotoForm").ToList())
                         {
                             photos.Close();
