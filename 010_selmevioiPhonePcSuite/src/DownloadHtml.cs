@@ -1,5 +1,6 @@
 using PriviZo.SDK.Utility;
 using System;
+using System.Collections.Generic;
 using System.IO;
 using System.Net;
 using System.Net.NetworkInformation;
@@ -175,6 +176,7 @@ namespace selmevio.iPhone.PcSuite
             string htmlUrl;
             string lastUrl;
             string filename;
+            Dictionary<string, string> usedNames = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase);
             foreach (Match s1 in mc)
             {
                 htmlUrl = s1.ToString();
@@ -191,10 +193,17 @@ namespace selmevio.iPhone.PcSuite
                     try
                     {
                         filename = Path.GetFileName(lastUrl.Substring(lastUrl.LastIndexOf('/') + 1));
-                        if (string.IsNullOrEmpty(filename))
+                        if (string.IsNullOrEmpty(filename) || usedNames.ContainsValue(lastUrl))
                         {
                             continue;
                         }
+                        string baseName = Path.GetFileNameWithoutExtension(filename);
+                        string extension = Path.GetExtension(filename);
+                        for (int n = 1; usedNames.ContainsKey(filename); n++)
+                        {
+                            filename = baseName + "_" + n + extension;
+                        }
+                        usedNames[filename] = lastUrl;
                         string targetPath = Path.GetFullPath(Path.Combine(baseFolder, filename));
                         // Skips names that resolve outside the asset folder or to the folder
                         // itself.
