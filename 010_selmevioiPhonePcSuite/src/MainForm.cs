@@ -162,7 +162,7 @@ namespace selmevio.iPhone.PcSuite
 						win64 = ComputerFolder.PCSuitePath + "System.Data.SQLite.X86.dll";
 						Config.UseSQLite64 = false;
 					}
-					File.Copy(win64, dll_path);
+					File.Copy(win64, dll_path, true);
 				}
 			}
 			catch
@@ -1050,6 +1050,11 @@ namespace selmevio.iPhone.PcSuite
 		#region get 型号
 		void imeiManage_getFinish(ImeiInfo obj)
 		{
+			if (this.InvokeRequired)
+			{
+				this.BeginInvoke(new ImeiManage.ImeiGetFinishedHandler(this.imeiManage_getFinish), new object[] { obj });
+				return;
+			}
 			if (obj != null)
 			{
 				if (Device.Instance.IsConnected && Agent.IsCorrect)
