@@ -178,7 +178,7 @@ namespace selmevio.iPhone.PcSuite
                 sb.Append("&resolution=" + DeviceInformation.CXScreen + "*" + DeviceInformation.CYScreen);
             }
             sb.Append("&91Ver=" + WindowsComputer.ComputerInformation.PCSuiteVersion);
-            if (!string.IsNullOrEmpty(sb.ToString()))
+            if (sb.ToString().StartsWith("http"))
             {
                 webBrowser.Url = new System.Uri(sb.ToString());
             }
@@ -1261,7 +1261,7 @@ namespace selmevio.iPhone.PcSuite
                 if (objPicture.IsOnFocus)
                 {
                     lastTheme = getCurrentTheme();
-                    if (WindowsMobile.Theme.SetTheme(lastTheme) == true)
+                    if (WindowsMobile.Theme.SetTheme(objPicture.MobilePath) == true)
                     {
                         btnCancelTheme.Enabled = true;
                         MessageBox.Show(this, MyResource.GetString("Theme.Info.SucessApply"), MyResource.GetString("Sucessed"), MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
