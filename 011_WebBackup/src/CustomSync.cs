@@ -173,6 +173,10 @@ namespace WebBackup
                 if (this.customItem.IsDirectory)
                 {
                     this.DownLoadFolder(this.customItem.PhonePath, tmpFolder, progress);
+                    if (progress.Interrupt)
+                    {
+                        return false;
+                    }
                 }
                 else
                 {
@@ -222,6 +226,10 @@ namespace WebBackup
                         DirectoryDevice.Create(targetPath);
                     }
                     UpLoadFolder(targetPath, tmpFolder, progress);
+                    if (progress.Interrupt)
+                    {
+                        return false;
+                    }
                 }
                 else
                 {
@@ -249,6 +257,10 @@ namespace WebBackup
                         Directory.CreateDirectory(local + "\\" + fi.FileName);
                     }
                     DownLoadFolder(fi.FileFullPath, local + "\\" + fi.FileName, args);
+                    if (args.Interrupt)
+                    {
+                        return;
+                    }
                 }
             }
             List<WindowsMobile.FileItem> files = DirectoryDevice.GetFiles(remote);
@@ -299,6 +311,10 @@ namespace WebBackup
                         DirectoryDevice.Create(currPath);
                     }
                     UpLoadFolder(currPath, dir, args);
+                    if (args.Interrupt)
+                    {
+                        return;
+                    }
                 }
             }
             string[] files = Directory.GetFiles(local);
