@@ -187,6 +187,7 @@ namespace WebBackup
                                                                             pevent.ClipRectangle.Height,
                                                                             GraphicsUnit.Pixel);
                 }
+                paintImage.Dispose();
             }
 
             if (titleText.Length > 0 || description.Length > 0)
@@ -268,6 +269,7 @@ namespace WebBackup
                 graphics.DrawImage(originallyImage, new Rectangle(this.Width - skinImageReserveRect.Right, this.Height - skinImageReserveRect.Bottom, skinImageReserveRect.Right, skinImageReserveRect.Bottom),
                                                                        new Rectangle(originallyImage.Width - skinImageReserveRect.Right, originallyImage.Height - skinImageReserveRect.Bottom, skinImageReserveRect.Right, skinImageReserveRect.Bottom), GraphicsUnit.Pixel);
             }
+            graphics.Dispose();
             return paintImage;
         }
 
@@ -318,12 +320,12 @@ namespace WebBackup
                 {
                     if (!isMouseDown)
                     {
-                        textRect = new Rectangle(imageRect.X + titleImage.Width + 6, this.ClientRectangle.Y + this.Padding.Top,
+                        textRect = new Rectangle(imageRect.X + imageRect.Width + 6, this.ClientRectangle.Y + this.Padding.Top,
                                                this.ClientRectangle.Width - imageRect.Width , (this.ClientRectangle.Height / 2) - (this.Padding.Top) - 1);
                     }
                     else
                     {
-                        textRect = new Rectangle(imageRect.X + titleImage.Width + 7, this.ClientRectangle.Y + this.Padding.Top+1,
+                        textRect = new Rectangle(imageRect.X + imageRect.Width + 7, this.ClientRectangle.Y + this.Padding.Top+1,
                                             this.ClientRectangle.Width - imageRect.Width + 1, (this.ClientRectangle.Height / 2) - (this.Padding.Top));
                     }
                 }
@@ -347,13 +349,13 @@ namespace WebBackup
             {
                 if (!isMouseDown)
                 {
-                    textNextRect = new Rectangle(imageRect.X + titleImage.Width + 6, this.ClientRectangle.Height - this.Padding.Top - textRect.Height + 1,
+                    textNextRect = new Rectangle(imageRect.X + imageRect.Width + 6, this.ClientRectangle.Height - this.Padding.Top - textRect.Height + 1,
                                                          this.ClientRectangle.Width - imageRect.Width + 2, this.ClientRectangle.Height - this.Padding.Top - this.Padding.Bottom - textRect.Height - 2);
 
                 }
                 else
                 {
-                    textNextRect = new Rectangle(imageRect.X + titleImage.Width + 7, this.ClientRectangle.Height - this.Padding.Top - textRect.Height + 2,
+                    textNextRect = new Rectangle(imageRect.X + imageRect.Width + 7, this.ClientRectangle.Height - this.Padding.Top - textRect.Height + 2,
                                                          this.ClientRectangle.Width - imageRect.Width + 3, this.ClientRectangle.Height - this.Padding.Top - this.Padding.Bottom - textRect.Height - 1);
 
                 }
