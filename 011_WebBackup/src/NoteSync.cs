@@ -62,8 +62,8 @@ namespace WebBackup
                         DataRow row = dtNoteInfo.NewRow();
                         row["title"] = tsk.Subject;
                         row["content"] = tsk.Body;
-                        row["creationdate"] = tsk.StartDate.Value;
-                        row["duedate"] = tsk.DueDate.Value;
+                        row["creationdate"] = tsk.StartDate.HasValue ? (object)tsk.StartDate.Value : DBNull.Value;
+                        row["duedate"] = tsk.DueDate.HasValue ? (object)tsk.DueDate.Value : DBNull.Value;
                         row["isrecurring"] = Convert.ToInt32(tsk.IsRecurring);
                         row["recurrencetype"] = Convert.ToInt32(tsk.RecurrencePattern.RecurrenceType);
                         row["reminderset"] = Convert.ToInt32(tsk.ReminderSet);

@@ -67,6 +67,9 @@ namespace UnitTests
         [Fact]
         public void TasksGoBackWithTheirDatesAndFlags()
         {
+            // A task without dates, as an ordinary task is.
+            string store = Path.Combine(phone, "tasks.txt");
+            File.WriteAllText(store, File.ReadAllText(store).Replace("StartDate=2010-03-01 00:00:00\nDueDate=2010-03-01 00:00:00", "StartDate=\nDueDate="));
             List<Task> before = TaskCollection.GetInstantiated().GetAllTask();
             NoteSync sync = new NoteSync(Device.Instance, tmp);
             Assert.True(sync.Export());
@@ -83,6 +86,7 @@ namespace UnitTests
             Task plants = after.Find(t => t.Subject == "Water the plants");
             Assert.True(plants.Complete);
             Assert.True(plants.IsRecurring);
+            Assert.Equal(plants.StartDate, plants.DueDate);
         }
 
         [Fact]
