@@ -436,6 +436,7 @@ namespace WebBackup {
             // button.
             if (!ndMobile.IsConnected) {
                 args.Cancel = true;
+                isCancel = true;
                 MessageBox.Show(Resource.GetInstance().GetString("InterOp.NoConnected"),
                     Resource.GetInstance().GetString("InterOp.ContactSyncGuide.Alert"), MessageBoxButtons.OK,
                     MessageBoxIcon.Information);
@@ -539,7 +540,9 @@ namespace WebBackup {
                 if (Directory.Exists(syncManager.TmpFolder)) {
                     Directory.Delete(syncManager.TmpFolder, true);
                 }
-                DialogResult = DialogResult.OK;
+                if (!isCancel) {
+                    DialogResult = DialogResult.OK;
+                }
             }
             else {
                 Close();

@@ -90,6 +90,21 @@ namespace UnitTests
         }
 
         [Fact]
+        public void ARestoreCancelledDuringTheImportEndsAsCancelled()
+        {
+            string folder = Path.Combine(tmp, "Restore");
+            Assert.True(new NoteSync(Device.Instance, Directory.CreateDirectory(Path.Combine(folder, "ItemNote")).FullName).Export());
+            using (DialogAnswerer answerer = new DialogAnswerer())
+            using (WebRestoreForm form = new WebRestoreForm(folder))
+            {
+                // Cancel is pressed while the first task is written back.
+                MobileSyncGuide.SyncManager manager = (MobileSyncGuide.SyncManager)typeof(WebRestoreForm).GetField("syncManager", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(form);
+                manager.SyncSubProgress += (s, e) => Click(form, "btnCancel_Click");
+                Assert.Equal(DialogResult.Cancel, form.ShowDialog());
+            }
+        }
+
+        [Fact]
         public void CallHistoryGoesBackToThePhone()
         {
             string log = Path.Combine(phone, "calllog.txt");
