@@ -2138,7 +2138,7 @@ namespace WindowsCommon
         private void MenuPaste()
         {
             string curremtPath = this.Tag as string;
-            if (pasteCache != null)
+            if (pasteCache != null && !(pasteCache.IsCut && pasteCache.IsPaste))
             {
                 //反向找到父级控件
                 Control ctrl = GetParentWindow();
