@@ -420,6 +420,8 @@ namespace WindowsCommon.Files
             {
                 string str = Path.GetFileNameWithoutExtension(this.bookFile);
                 waitForm.ShowAndSetText(string.Format(MyResource.GetString("Book.OpenNDZ.Wait"), str));
+                // Gives the hidden browser a document, so FormatHtml can open and write into it.
+                this.objWebBrowser.DocumentText = "";
                 this.ReadFile(this.bookFile);
                 this.ControlInit();
             }
