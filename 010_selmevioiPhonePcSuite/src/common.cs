@@ -53,7 +53,7 @@ namespace selmevio.iPhone.PcSuite
                 Encoding encoding = Encoding.Default;
                 try
                 {
-                    using (FileStream fs = new FileStream(file, FileMode.Open))
+                    using (FileStream fs = new FileStream(file, FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
                     {
                         byte[] bytes = new byte[2];
                         fs.Read(bytes, 0, 2);
