@@ -10,7 +10,7 @@
 set -e
 cd "$(dirname "$0")/.."
 repo=$(pwd)
-dotnet build -nologo -v q -c Release 010_selmevioiPhonePcSuite/src/selmevioiPhonePcSuite.csproj
+dotnet build -nologo -v q -c Release selmevio.iPhone.PcSuite/selmevioiPhonePcSuite.csproj
 dotnet build -nologo -v q stubs/WebServer/WebServer.csproj
 dotnet build -nologo -v q stubs/FtpServer/FtpServer.csproj
 run=${TMPDIR:-/tmp}/pcsuite
@@ -18,7 +18,7 @@ rm -rf "$run"
 mkdir -p "$run/ftp"
 cp -r stubs/WindowsMobilePhone/sample "$run/phone"
 cp -r stubs/web "$run/web"
-app=$repo/010_selmevioiPhonePcSuite/src/bin/Release/net48
+app=$repo/selmevio.iPhone.PcSuite/bin/Release/net48
 ini=$app/Settings.ini
 touch "$ini"
 grep -q "^\($(printf '\357\273\277')\)\?\[NetServices\]" "$ini" || printf '[NetServices]\r\nBaseUrl=http://127.0.0.1:8614/\r\nFtpServer=127.0.0.1:8621\r\nFtpName=photo\r\nFtpPws=photo\r\n' >> "$ini"

@@ -7,14 +7,14 @@
 # From the repo root, with a display: sh stubs/run-updater.sh [check]
 set -e
 cd "$(dirname "$0")/.."
-dotnet build -nologo -v q 001_valtaTia/src/valtaTia.vbproj
+dotnet build -nologo -v q valtaTia/valtaTia.vbproj
 dotnet build -nologo -v q stubs/WebServer/WebServer.csproj
 run=${TMPDIR:-/tmp}/pcsuite-updater
 rm -rf "$run"
 mkdir -p "$run"
 cp -r stubs/install "$run/install"
 cp -r stubs/web "$run/web"
-cp -r 001_valtaTia/src/bin/Debug/net48/* "$run/install/"
+cp -r valtaTia/bin/Debug/net48/* "$run/install/"
 hash=$(openssl md5 -binary "$run/install/AutoUpgrade.exe" | base64)
 sed -i "s|^Hash=\r|Hash=$hash\r|" "$run/web/localhost/update/FileList.list"
 mono stubs/WebServer/bin/Debug/net48/WebServer.exe "$run/web" 8613 &
