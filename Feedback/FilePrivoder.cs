@@ -27,10 +27,10 @@ namespace Feedback
 
         public static string GetiTunesVersion()
         {
-            string fynme = GetiTunesFileName();
-            if (File.Exists(fynme))
+            string fileName = GetiTunesFileName();
+            if (File.Exists(fileName))
             {
-                return FileVersionInfo.GetVersionInfo(fynme).ProductVersion;
+                return FileVersionInfo.GetVersionInfo(fileName).ProductVersion;
             }
             return String.Empty;
            
@@ -63,10 +63,10 @@ namespace Feedback
         }
         public static string GetNdIpUpdateVersion()
         {
-            string fynme = Path.Combine(Folder.AppFolder, "iPhone PC Suite.exe");
-            if (File.Exists(fynme))
+            string fileName = Path.Combine(Folder.AppFolder, "iPhone PC Suite.exe");
+            if (File.Exists(fileName))
             {
-                return FileVersionInfo.GetVersionInfo(fynme).FileVersion;
+                return FileVersionInfo.GetVersionInfo(fileName).FileVersion;
             }
             return String.Empty;
         }
@@ -75,10 +75,10 @@ namespace Feedback
             string startupPath = System.IO.Directory.GetCurrentDirectory();
             // Uses the current directory, not the application folder, so the result depends on
             // where the process was started.
-            string fynme = startupPath.Trim('\\')+"\\panda pc suite.exe";
-            if (File.Exists(fynme))
+            string fileName = startupPath.Trim('\\')+"\\panda pc suite.exe";
+            if (File.Exists(fileName))
             {
-                return FileVersionInfo.GetVersionInfo(fynme).FileVersion;
+                return FileVersionInfo.GetVersionInfo(fileName).FileVersion;
             }
             return String.Empty;
         }

@@ -19,7 +19,7 @@ namespace MobileSyncGuide
         /// Performs the per-file copies between the device and the PC.
         /// </summary>
         private FileHelper fileHelper=new FileHelper();
-        private DeviceFolder deviecFolder = new DeviceFolder();
+        private DeviceFolder deviceFolder = new DeviceFolder();
 
         public BookSync(Device mobile, string tmpFolder)
         {
@@ -78,9 +78,9 @@ namespace MobileSyncGuide
 
                 // Creates the book folder on the device when it is missing, so the folder walk
                 // below has a root to list.
-                if (!DirectoryDevice.Exists(deviecFolder.Book))
+                if (!DirectoryDevice.Exists(deviceFolder.Book))
                 {
-                    DirectoryDevice.Create(deviecFolder.Book);
+                    DirectoryDevice.Create(deviceFolder.Book);
                 }
 
                 using (DataTable dic = new DataTable())
@@ -102,12 +102,12 @@ namespace MobileSyncGuide
                     {
                         DataRow row = dic.NewRow();
                         //读取的路径
-                        row["path"] = item.FileFullPath.StartsWith("\\") ? item.FileFullPath.Replace(deviecFolder.Book.ToLower(), "") : item.FileFullPath.Replace(deviecFolder.Book.TrimStart('\\').ToLower(), "");
+                        row["path"] = item.FileFullPath.StartsWith("\\") ? item.FileFullPath.Replace(deviceFolder.Book.ToLower(), "") : item.FileFullPath.Replace(deviceFolder.Book.TrimStart('\\').ToLower(), "");
                         row["bookname"] = Path.GetFileName(item.FileFullPath);
                         row["contentsnap"] = item.Comment;
                         row["pos"] = item.Offset;
                         row["lastreadtimer"] = item.DateTime;
-                        row["bookfolder"] = deviecFolder.Book;
+                        row["bookfolder"] = deviceFolder.Book;
                         dic.Rows.Add(row);
                         // During history parsing Step stays 0, so every report shows the same
                         // starting progress text.
@@ -122,10 +122,10 @@ namespace MobileSyncGuide
                     }
 
                     //计算文件总数
-                    args.Total = GetPhoneFolderTotalFileCount(deviecFolder.Book);
+                    args.Total = GetPhoneFolderTotalFileCount(deviceFolder.Book);
 
                     //下载所有文件
-                    DownLoadBooks(deviecFolder.Book, tmpFolder, args);
+                    DownLoadBooks(deviceFolder.Book, tmpFolder, args);
 
                     //缓存阅读记录文件到PC临时文件夹 
                     if (!args.Cancel)
@@ -155,7 +155,7 @@ namespace MobileSyncGuide
                 //把阅读记录文件解析成DataTable
                 DataTable dic = Common.Deserialize<DataTable>(Path.Combine(tmpFolder,"history.dat"));
               
-                if (DirectoryDevice.Exists(deviecFolder.Book))
+                if (DirectoryDevice.Exists(deviceFolder.Book))
                 {
                     //阅读记录transfer到设备
                     DataTable history = dic;
@@ -168,7 +168,7 @@ namespace MobileSyncGuide
                         SyncProgressEventArgs args = new SyncProgressEventArgs(0, 0, msg);
 
                         //转换为通用格式
-                        string bookFolder = deviecFolder.Book;
+                        string bookFolder = deviceFolder.Book;
                         for (int i = 0; i < history.Rows.Count; i++)
                         {
                             DataRow item = history.Rows[i];

@@ -2137,7 +2137,7 @@ namespace WindowsCommon
 
         private void MenuPaste()
         {
-            string curremtPath = this.Tag as string;
+            string currentPath = this.Tag as string;
             if (pasteCache != null && !(pasteCache.IsCut && pasteCache.IsPaste))
             {
                 //反向找到父级控件
@@ -2150,7 +2150,7 @@ namespace WindowsCommon
                     if (pasteCache.IsCut)
                     {
                         // Cutting and pasting into the same folder only removes the faded look.
-                        if (fileitem.FileFullPath.TrimEnd('\\').ToLower() == (curremtPath + fileitem.FileName).ToLower())
+                        if (fileitem.FileFullPath.TrimEnd('\\').ToLower() == (currentPath + fileitem.FileName).ToLower())
                         {
                             ListViewItem listitem = FindItemWithText(fileitem.FileName);
                             if (listitem != null)
@@ -2160,17 +2160,17 @@ namespace WindowsCommon
                         }
                         else if (fileitem.IsFolder)
                         {
-                            DirectoryDevice.Move(fileitem.FileFullPath, curremtPath + fileitem.FileName);
+                            DirectoryDevice.Move(fileitem.FileFullPath, currentPath + fileitem.FileName);
                         }
                         else
                         {
-                            FileDevice.Move(fileitem.FileFullPath, curremtPath + fileitem.FileName);
+                            FileDevice.Move(fileitem.FileFullPath, currentPath + fileitem.FileName);
                         }
                     }
                     else
                     {
                         string orgPath = fileitem.FileFullPath.TrimEnd('\\');
-                        string destPath = curremtPath.TrimEnd('\\').ToLower();
+                        string destPath = currentPath.TrimEnd('\\').ToLower();
 
                         // Copying a folder into itself is refused.
                         if (destPath == orgPath.TrimEnd('\\').ToLower())
@@ -2181,7 +2181,7 @@ namespace WindowsCommon
                             return;
                         }
 
-                        string newfilepath = curremtPath + fileitem.FileName;
+                        string newfilepath = currentPath + fileitem.FileName;
                         string newfilename = "";
 
                         //目的文件位置与原文件位置相同,则生成一个新名字的文件
@@ -2198,14 +2198,14 @@ namespace WindowsCommon
                                 {
                                     newfilename = fileitem.FileName + Resource.GetInstance().GetString("FilesForm.Message.Duplicate") + "(" + i + ")";
 
-                                    if (!DirectoryDevice.Exists(curremtPath + newfilename))
+                                    if (!DirectoryDevice.Exists(currentPath + newfilename))
                                         break;
                                 }
                                 else
                                 {
                                     newfilename = System.IO.Path.GetFileNameWithoutExtension(fileitem.FileName) + Resource.GetInstance().GetString("FilesForm.Message.Duplicate") + "(" + i + ")" + System.IO.Path.GetExtension(fileitem.FileName);
 
-                                    if (!FileDevice.Exists(curremtPath + newfilename))
+                                    if (!FileDevice.Exists(currentPath + newfilename))
                                         break;
                                 }
 
@@ -2214,20 +2214,20 @@ namespace WindowsCommon
 
                             if (fileitem.IsFolder)
                             {
-                                DirectoryDevice.Copy(fileitem.FileFullPath, curremtPath + newfilename);
+                                DirectoryDevice.Copy(fileitem.FileFullPath, currentPath + newfilename);
                             }
                             else
                             {
-                                FileDevice.Copy(fileitem.FileFullPath, curremtPath + newfilename);
+                                FileDevice.Copy(fileitem.FileFullPath, currentPath + newfilename);
                             }
                         }
                         else if (fileitem.IsFolder)
                         {
-                            DirectoryDevice.Copy(fileitem.FileFullPath, curremtPath + fileitem.FileName);
+                            DirectoryDevice.Copy(fileitem.FileFullPath, currentPath + fileitem.FileName);
                         }
                         else
                         {
-                            FileDevice.Copy(fileitem.FileFullPath, curremtPath + fileitem.FileName);
+                            FileDevice.Copy(fileitem.FileFullPath, currentPath + fileitem.FileName);
                         }
                     }
                 }

@@ -40,7 +40,7 @@ namespace selmevio.iPhone.PcSuite
         /// </summary>
         bool isBindLv = true;
 
-        ContextMenuStrip rigthMenu = new ContextMenuStrip();
+        ContextMenuStrip rightMenu = new ContextMenuStrip();
 
         public BookMarkForm()
         {
@@ -98,12 +98,12 @@ namespace selmevio.iPhone.PcSuite
             fm.ShowAndSetText(MyResource.GetString("BookMark.Message.WaiteForConnect"));
             // Cleared first so a repeated InitControls does not add the items twice. The item
             // names are the keys SetInterface uses to localize them.
-            rigthMenu.Items.Clear();
-            rigthMenu.Items.Add(new ToolStripMenuItem("NewBookmark", null, this.tsmiCreateBookMarke_Click, "NewBookmark"));
-            rigthMenu.Items.Add(new ToolStripMenuItem("NewFolder", null, this.tsmiCreateFolder_Click, "NewFolder"));
-            rigthMenu.Items.Add(new ToolStripSeparator());
-            rigthMenu.Items.Add(new ToolStripMenuItem("Edit", null, this.btnEdit_Click, "Edit"));
-            rigthMenu.Items.Add(new ToolStripMenuItem("Delete", null, this.btnDelete_Click, "Delete"));
+            rightMenu.Items.Clear();
+            rightMenu.Items.Add(new ToolStripMenuItem("NewBookmark", null, this.tsmiCreateBookMarke_Click, "NewBookmark"));
+            rightMenu.Items.Add(new ToolStripMenuItem("NewFolder", null, this.tsmiCreateFolder_Click, "NewFolder"));
+            rightMenu.Items.Add(new ToolStripSeparator());
+            rightMenu.Items.Add(new ToolStripMenuItem("Edit", null, this.btnEdit_Click, "Edit"));
+            rightMenu.Items.Add(new ToolStripMenuItem("Delete", null, this.btnDelete_Click, "Delete"));
             tvBookMark.ImageList = imageFolders;
             lvBookmarks.SmallImageList = imageFolders;
             // The form stays hidden behind the wait form while the bookmarks load from the phone.
@@ -124,11 +124,11 @@ namespace selmevio.iPhone.PcSuite
         {
             if (lvBookmarks.SelectedItems.Count > 1)
             {
-                rigthMenu.Items["Edit"].Enabled = false;
+                rightMenu.Items["Edit"].Enabled = false;
             }
             else
             {
-                rigthMenu.Items["Edit"].Enabled = false;
+                rightMenu.Items["Edit"].Enabled = false;
             }
         }
 
@@ -186,10 +186,10 @@ namespace selmevio.iPhone.PcSuite
             cmScriptAdd.Items["tsmiCreateBookMarke"].Text = MyResource.GetString("BookMark.Button.CreateBookMark");
             cmScriptAdd.Items["tsmiCreateFolder"].Text = MyResource.GetString("BookMark.Button.CreateFolder");
 
-            rigthMenu.Items["NewBookmark"].Text = MyResource.GetString("BookMark.Button.CreateBookMark");
-            rigthMenu.Items["NewFolder"].Text = MyResource.GetString("Common.Button.NewFolder");
-            rigthMenu.Items["Edit"].Text = MyResource.GetString("Common.Button.Edit");
-            rigthMenu.Items["Delete"].Text = MyResource.GetString("Common.Button.Delete");
+            rightMenu.Items["NewBookmark"].Text = MyResource.GetString("BookMark.Button.CreateBookMark");
+            rightMenu.Items["NewFolder"].Text = MyResource.GetString("Common.Button.NewFolder");
+            rightMenu.Items["Edit"].Text = MyResource.GetString("Common.Button.Edit");
+            rightMenu.Items["Delete"].Text = MyResource.GetString("Common.Button.Delete");
         }
 
 
@@ -764,7 +764,7 @@ namespace selmevio.iPhone.PcSuite
                 if (this.lvBookmarks.SelectedItems.Count > 0)
                 {
 
-                    rigthMenu.Show(this.lvBookmarks, e.Location);
+                    rightMenu.Show(this.lvBookmarks, e.Location);
                 }
             }
         }
