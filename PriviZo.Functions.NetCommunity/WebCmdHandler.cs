@@ -313,7 +313,7 @@ namespace PriviZo.Functions.NetCommunity
 
             if (form == null)
             {
-                form = Common2.LoadClass(AppDomain.CurrentDomain.BaseDirectory + "Dlls\\Photos.dll", "PhotoForm", new object[] { ndResource });
+                form = Common2.LoadClass(Folder.DllsFolder + "Photos.dll", "PhotoForm", new object[] { ndResource });
                 Common2.ndCallByName(form, "Show", Common2.enmCallType.Method);
             }
 
