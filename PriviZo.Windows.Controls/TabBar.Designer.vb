@@ -9,6 +9,9 @@ Partial Class TabBar
 			If m_FontNormal IsNot Nothing Then
 				m_FontNormal.Dispose()
 			End If
+			If components IsNot Nothing Then
+				components.Dispose()
+			End If
 		End If
 		MyBase.Dispose(disposing)
 	End Sub
