@@ -364,7 +364,7 @@ Friend Class TabBar
 				m_pbLeft.Enabled = False
 			End If
 
-			If totalWidth + WidthClose > Me.Width Then
+			If totalWidth + WidthButtonsAll > Me.Width Then
 				m_pbRight.Enabled = True
 			Else
 				m_pbRight.Enabled = False
