@@ -148,11 +148,13 @@ Public Class TabPanel
                 If Not (TypeOf page.PageForm Is Form) Then
                 ElseIf page.PageForm.AutoScaleMode <> AutoScaleMode.None Then
                 End If
-                page.PageForm.Visible = True
-                page.PageForm.Focus()
+                If page.PageForm IsNot Nothing Then
+                    page.PageForm.Visible = True
+                    page.PageForm.Focus()
+                End If
                 page.Selected = True
             Else
-                page.PageForm.Visible = False
+                If page.PageForm IsNot Nothing Then page.PageForm.Visible = False
                 page.Selected = False
             End If
             Math.Min(System.Threading.Interlocked.Increment(i), i - 1)
@@ -196,6 +198,7 @@ Public Class TabPanel
         If Not (m_SelectedPageChanged Is Nothing) Then
             m_SelectedPageChanged.Invoke(Me, EventArgs.Empty)
         End If
+        RaiseEvent SelectedPageChanged(Me, EventArgs.Empty)
     End Sub
 
     Protected Overrides Sub OnSizeChanged(ByVal e As EventArgs)
