@@ -134,10 +134,12 @@ Public Class TabPanelPageCollection
             Return ret
         End Get
         Set(ByVal Value As TabPanelPage)
-            ' Unlike the getter, an index out of range throws here; only the list entry is
-            ' replaced.
+            ' Unlike the getter, an index out of range throws here; the list entry is replaced
+            ' and the TabPanel links of the old and new pages are updated.
             If m_List.Item(index) Is Nothing Then Return
+            CType(m_List.Item(index), TabPanelPage).TabPanel = Nothing
             m_List.Item(index) = Value
+            If Not (Value Is Nothing) Then Value.TabPanel = m_Parent
         End Set
     End Property
 
