@@ -414,7 +414,7 @@ Public Property ndToolTipFont() As Font
         ' stretches: Width1/Width2 are the left and right borders, Height1/Height2 the top and
         ' bottom borders, in image pixels.
         If Not m_imgBackImage Is Nothing Then
-            Dim img As Image = IIf(Me.Enabled, m_imgBackImage, GraphicSupport.GetDisabledImage(m_imgBackImage))
+            Dim img As Image = If(Me.Enabled, m_imgBackImage, GraphicSupport.GetDisabledImage(m_imgBackImage))
             ' The width test comes first, so a zero Width1 or Width2 ignores both widths and
             ' takes the three-band path even when the heights are nonzero.
             If m_Split.Width1 = 0 OrElse m_Split.Width2 = 0 Then
@@ -443,6 +443,7 @@ Public Property ndToolTipFont() As Font
                 g.DrawImage(img, New Rectangle(m_Split.Width1, Me.ClientRectangle.Height - m_Split.Height2, Me.ClientRectangle.Width - (m_Split.Width1 + m_Split.Width2), m_Split.Height2), New Rectangle(m_Split.Width1, img.Height - m_Split.Height2, img.Width - (m_Split.Width1 + m_Split.Width2), m_Split.Height2), GraphicsUnit.Pixel)
                 g.DrawImage(img, New Rectangle(Me.ClientRectangle.Width - m_Split.Width2, Me.ClientRectangle.Height - m_Split.Height2, m_Split.Width2, m_Split.Height2), New Rectangle(img.Width - m_Split.Width2, img.Height - m_Split.Height2, m_Split.Width2, m_Split.Height2), GraphicsUnit.Pixel)
             End If
+            If img IsNot m_imgBackImage Then img.Dispose()
         End If
 
         ' These insets shrink the text box so the caption does not run under a place-holding
@@ -459,7 +460,7 @@ Public Property ndToolTipFont() As Font
             ' The icon is aligned inside the client area with a 4-pixel margin on every side.
             p = GraphicSupport.GetPointAligned(ndIconImage.Size, p, New Size(Me.ClientRectangle.Width, Me.ClientRectangle.Height), 4, 4, 4, 4, Me.ndIconImageAlign)
 
-            Dim iconimg As Image = IIf(Me.Enabled, Me.ndIconImage, GraphicSupport.GetDisabledImage(Me.ndIconImage))
+            Dim iconimg As Image = If(Me.Enabled, Me.ndIconImage, GraphicSupport.GetDisabledImage(Me.ndIconImage))
 
             g.DrawImage(iconimg, p.X, p.Y, iconimg.Width, iconimg.Height)
 
@@ -479,6 +480,7 @@ Public Property ndToolTipFont() As Font
                         rightIconSpacce += iconimg.Width + 5
                 End Select
             End If
+            If iconimg IsNot Me.ndIconImage Then iconimg.Dispose()
         End If
 
         If Me.ndIconMore Then
@@ -487,6 +489,7 @@ Public Property ndToolTipFont() As Font
             ' The marker sits 7 pixels from the right edge and is centred vertically;
             ' rightIconSpacce is not changed for it.
             g.DrawImage(iconimg, Me.ClientRectangle.Width - iconimg.Width - 7, (Me.ClientRectangle.Height - iconimg.Height) \ 2)
+            If m_imgMore Is Nothing Then iconimg.Dispose()
 
         End If
         ' MeasureString returns a Single; assigning it to an Integer rounds to the nearest
@@ -495,8 +498,8 @@ Public Property ndToolTipFont() As Font
 
         Dim textheight2 As Integer = 0
         ' AndAlso keeps ndToolTip from being read when on-button display is off; when it is
-        ' on, ndToolTip must not be Nothing because Trim is called on it.
-        If ndShowToolTipOnButton AndAlso ndToolTip.Trim.Length > 0 Then
+        ' on, an unset ndToolTip is skipped before Trim is called on it.
+        If ndShowToolTipOnButton AndAlso Not String.IsNullOrEmpty(ndToolTip) AndAlso ndToolTip.Trim.Length > 0 Then
             textheight2 = g.MeasureString(ndToolTip, ndToolTipFont).Height
             ' The hint uses the caption's alignment, but its box is made taller by the caption
             ' height plus 1. Example: client height 40, insets 1 and 0, caption height 18: the
