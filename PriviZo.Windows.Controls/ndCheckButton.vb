@@ -106,11 +106,11 @@ Public Class ndCheckButton
         End Get
         Set(ByVal Value As Image)
             m_ImageUnChecked_MouseDown = Value
-            ' This setter does not go through ReSetSize. It resizes only while unchecked and only
-            ' when no plain unchecked image exists, whatever ndAutoSize is.
+            ' This setter does not go through ReSetSize. It resizes only while unchecked, only
+            ' when no plain unchecked image exists, and only when ndAutoSize is on.
             If Not Checked Then
                 If m_imgBackImage Is Nothing Then m_imgBackImage = Value
-                If ndImageUnChecked Is Nothing AndAlso Value IsNot Nothing Then Size = Value.Size
+                If ndAutoSize AndAlso ndImageUnChecked Is Nothing AndAlso Value IsNot Nothing Then Size = Value.Size
             End If
 
         End Set
