@@ -118,7 +118,7 @@ Public Class ndLabel
                     Case ContentAlignment.BottomRight, ContentAlignment.MiddleRight, ContentAlignment.TopRight
                         tw += iconImage.Width + 3
                         If TextAlign = ContentAlignment.BottomLeft Or TextAlign = ContentAlignment.MiddleLeft Or TextAlign = ContentAlignment.TopLeft Then
-                            destPoint.X = CInt(g.MeasureString(Text, Me.Font).Width + bw + iconImage.Width + 1)
+                            destPoint.X = CInt(g.MeasureString(Text, Me.Font).Width + bw + 1)
                         End If
                     Case ContentAlignment.TopCenter
                         bh += iconImage.Height
