@@ -33,9 +33,10 @@ Public Class ndLayoutContainer
     '初始化状态
     '----------------------------------------------
     Private Sub InitControls()
-        ' Row 1 is set to its open height here, but m_InfoPanelVisible is left unchanged.
+        ' Row 1 is set to its open height here, and m_InfoPanelVisible follows it.
         TableLayoutPanel1.RowStyles(1).SizeType = SizeType.Absolute
         TableLayoutPanel1.RowStyles(1).Height = 135
+        m_InfoPanelVisible = True
         ' Hiding button 3 also runs LayoutButtons, which sets m_MinWidth from the buttons still
         ' visible.
         Button3 = False
@@ -350,8 +351,10 @@ Public Class ndLayoutContainer
         Dim g As Graphics = e.Graphics
         ' Header and footer bands of the info pane, each 30 pixels high, in Panel1's colour. The
         ' footer spans rows 105 to 135 of the 135-pixel row.
-        g.FillRectangle(New SolidBrush(Panel1.BackColor), 0, 0, ndPanel3.ClientRectangle.Width, 30)
-        g.FillRectangle(New SolidBrush(Panel1.BackColor), 0, 105, ndPanel3.ClientRectangle.Width, 30)
+        Using br As New SolidBrush(Panel1.BackColor)
+            g.FillRectangle(br, 0, 0, ndPanel3.ClientRectangle.Width, 30)
+            g.FillRectangle(br, 0, 105, ndPanel3.ClientRectangle.Width, 30)
+        End Using
         '阴影
         GraphicSupport.WriteText(g, m_InfoText, ndPanel3.Font, True, ContentAlignment.MiddleCenter, Color.FromArgb(255, 255, 255), 0, 1, ndPanel3.ClientRectangle.Width, 31)
         ' The title is drawn twice: first in white one pixel lower as a shadow, then in grey on

@@ -35,13 +35,13 @@ Public Class LayoutTests
             Raise(Member(layout, "ndButton4"), "OnClick", EventArgs.Empty)
             Assert.Equal("14", clicked)
             Assert.False(layout.Button3)
-            Assert.False(layout.InfoPanelVisible)
+            Assert.True(layout.InfoPanelVisible)
             layout.Button3 = True
             Raise(Member(layout, "ndButton3"), "OnClick", EventArgs.Empty)
-            Assert.True(layout.InfoPanelVisible)
-            layout.InfoPanelVisible = False
             Assert.False(layout.InfoPanelVisible)
-            Assert.Equal(New Boolean() {False}, shown.ToArray())
+            layout.InfoPanelVisible = True
+            Assert.True(layout.InfoPanelVisible)
+            Assert.Equal(New Boolean() {True}, shown.ToArray())
         End Using
     End Sub
 
