@@ -173,6 +173,9 @@ Public Class ndPictureItem
             thumb = Image.FromFile(filepath)
         Catch : End Try
         If Not thumb Is Nothing Then
+            If Me.picImage.Image IsNot Nothing Then
+                Me.picImage.Image.Dispose()
+            End If
             Me.picImage.Image = GetMinPic(thumb, Me.picImage.ClientSize)
             ' The thumbnail is drawn into a new bitmap, so the loaded image can be disposed,
             ' which also releases the file.
@@ -197,27 +200,29 @@ Public Class ndPictureItem
         Dim intToHeight As Integer, intToWidth As Integer
 
         Dim intToHeight_b As Integer, intToWidth_b As Integer
+        Dim objThumb As Image = Nothing
         intToWidth_b = MaxSize.Width
         intToHeight_b = MaxSize.Height
         intToHeight = intToHeight_b
         intToWidth = intToWidth_b
-        If objImage.Height > MaxSize.Width Or objImage.Width > MaxSize.Height Then
+        If objImage.Height > MaxSize.Height Or objImage.Width > MaxSize.Width Then
 
             If objImage.Height < objImage.Width Then
 
                 ' Example: 200x100 into 70x70 gives 140x70, so the shorter side matches the
                 ' box. The "/" result is rounded to Integer on assignment.
-                intToWidth = objImage.Width / (CSng(objImage.Height) / MaxSize.Width)
+                intToWidth = objImage.Width / (CSng(objImage.Height) / MaxSize.Height)
                 intToHeight = MaxSize.Height
 
             Else
 
                 intToWidth = MaxSize.Width
-                intToHeight = objImage.Height / (CSng(objImage.Width) / MaxSize.Height)
+                intToHeight = objImage.Height / (CSng(objImage.Width) / MaxSize.Width)
 
 
             End If
-            objImage = objImage.GetThumbnailImage(intToWidth, intToHeight, Nothing, Nothing)
+            objThumb = objImage.GetThumbnailImage(intToWidth, intToHeight, Nothing, Nothing)
+            objImage = objThumb
         End If
 
         Dim intXpos As Integer, intYpos As Integer
@@ -239,10 +244,10 @@ Public Class ndPictureItem
 
 
         ' Both offsets being positive means the image is smaller than the box in both
-        ' directions, and it is then drawn over the whole box.
+        ' directions, and it is then drawn centred at its own size.
         If intXpos > 0 And intYpos > 0 Then
 
-            objGraphics.DrawImage(objImage, New Rectangle(0, 0, MaxSize.Width, MaxSize.Height), New Rectangle(0, 0, objImage.Width, objImage.Height), GraphicsUnit.Pixel)
+            objGraphics.DrawImage(objImage, New Rectangle(intXpos, intYpos, objImage.Width, objImage.Height), New Rectangle(0, 0, objImage.Width, objImage.Height), GraphicsUnit.Pixel)
 
         Else
             ' Otherwise the middle MaxSize part of the scaled image is copied. For 140x70 the
@@ -251,6 +256,9 @@ Public Class ndPictureItem
 
         End If
         objGraphics.Dispose()
+        If objThumb IsNot Nothing Then
+            objThumb.Dispose()
+        End If
 
         Return objBitmap
     End Function
