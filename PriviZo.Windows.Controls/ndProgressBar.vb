@@ -99,9 +99,13 @@ Imports System.Drawing.Drawing2D
             Return mMaxValue
         End Get
         Set(ByVal Value As Long)
-            ' Stored as given, with no check against Minimum, and the current Value is left as it
-            ' is.
+            ' Stored as given, with no check against Minimum; a current Value above it is lowered
+            ' to match.
             mMaxValue = Value
+            If mValue > mMaxValue Then
+                mValue = mMaxValue
+                RaiseEvent ValueChanged(Me, New EventArgs)
+            End If
             RaiseEvent MaxChanged(Me, New EventArgs)    '// 触发 MaxChanged 事件
 
             Invalidate()    '// 刷新界面
@@ -290,8 +294,9 @@ Imports System.Drawing.Drawing2D
         ' 264x32 the path spans 0..263 by 0..31.
         mRec.Width -= 1
         mRec.Height -= 1
-        Dim mPath As GraphicsPath = RoundRect(mRec, 2, 2, 2, 2)
-        g.FillPath(New SolidBrush(BackgroundColor), mPath)
+        Using mPath As GraphicsPath = RoundRect(mRec, 2, 2, 2, 2), mBrush As New SolidBrush(BackgroundColor)
+            g.FillPath(mBrush, mPath)
+        End Using
     End Sub
 
     ''' <summary>
@@ -309,6 +314,7 @@ Imports System.Drawing.Drawing2D
         mRec.X -= 1
 
         g.FillRectangle(mBrush, mRec)
+        mBrush.Dispose()
 
         '// 右侧
         Dim mRec2 As New Rectangle(Width - 12, 2, 10, Height - 5)
@@ -317,6 +323,7 @@ Imports System.Drawing.Drawing2D
         Dim mBrush2 As New LinearGradientBrush(mRec2, Color.Transparent, Color.FromArgb(20, 0, 0, 0), LinearGradientMode.Horizontal)
 
         g.FillRectangle(mBrush2, mRec2)
+        mBrush2.Dispose()
     End Sub
 
     ''' <summary>
@@ -335,13 +342,15 @@ Imports System.Drawing.Drawing2D
         '//最大值与最小值有效
         If mRange > 0 Then
             '// 当前进度
-            mRec.Width = CInt(CSng(Value * CSng(1) / mRange * Width))
+            mRec.Width = CInt(CSng((Value - Minimum) * CSng(1) / mRange * Width))
         Else
             ' A zero or negative range draws no bar and avoids dividing by zero.
             mRec.Width = 0
         End If
 
-        g.FillRectangle(New SolidBrush(ProgressColor), mRec)
+        Using mBrush As New SolidBrush(ProgressColor)
+            g.FillRectangle(mBrush, mRec)
+        End Using
 
     End Sub
 
@@ -365,6 +374,7 @@ Imports System.Drawing.Drawing2D
         mRec.X -= 1
 
         g.FillRectangle(mBrush, mRec)
+        mBrush.Dispose()
 
         '// 右侧
         '// 值为当前实际值与最大值的最小值之差
@@ -375,7 +385,7 @@ Imports System.Drawing.Drawing2D
         If mRange > 0 Then
             ' The band ends one pixel past the fill's end so the shade trails it: a 132-pixel fill
             ' puts it at 118..133.
-            mRec2.X = CInt(CSng(Value * CSng(1) / mRange * Width)) - 14
+            mRec2.X = CInt(CSng((Value - Minimum) * CSng(1) / mRange * Width)) - 14
         Else
             mRec2.X = 0
         End If
@@ -388,6 +398,7 @@ Imports System.Drawing.Drawing2D
         mBrush2.InterpolationColors = mBlend2
 
         g.FillRectangle(mBrush2, mRec2)
+        mBrush2.Dispose()
     End Sub
 
     ''' <summary>
@@ -409,6 +420,8 @@ Imports System.Drawing.Drawing2D
         Dim mBrush As New LinearGradientBrush(mRec, Color.White, Color.FromArgb(128, Color.White), LinearGradientMode.Vertical)
         g.FillPath(mBrush, mPath)
         g.ResetClip()
+        mBrush.Dispose()
+        mPath.Dispose()
 
         ' Bottom band, ending two pixels above the bottom edge and rounded only at the bottom
         ' corners.
@@ -421,6 +434,8 @@ Imports System.Drawing.Drawing2D
         g.FillPath(mBrush2, mPath)
 
         g.ResetClip()
+        mBrush2.Dispose()
+        mPath.Dispose()
     End Sub
 
     ''' <summary>
@@ -443,7 +458,10 @@ Imports System.Drawing.Drawing2D
         Dim mPath As GraphicsPath = RoundRect(mRec, 2, 2, 2, 2)
 
         '// (100, 255, 255, 255)
-        g.DrawPath(New Pen(Color.FromArgb(100, Color.White)), mPath)
+        Using mPen As New Pen(Color.FromArgb(100, Color.White))
+            g.DrawPath(mPen, mPath)
+        End Using
+        mPath.Dispose()
 
     End Sub
 
@@ -461,7 +479,10 @@ Imports System.Drawing.Drawing2D
 
         Dim mPath As GraphicsPath = RoundRect(mRec, 2, 2, 2, 2)
         '// (178, 178, 178)
-        g.DrawPath(New Pen(Color.FromArgb(178, 178, 178)), mPath)
+        Using mPen As New Pen(Color.FromArgb(178, 178, 178))
+            g.DrawPath(mPen, mPath)
+        End Using
+        mPath.Dispose()
     End Sub
 
     ''' <summary>
@@ -484,7 +505,7 @@ Imports System.Drawing.Drawing2D
             If Value > 0 Then
                 ' CInt rounds half to even: 1 of 3 shows 33 %, 50 of 100 shows 50 %. Without
                 ' AutoProgressText, StateText is drawn as set.
-                Text = CInt(CDbl(Me.Value / CDbl(Maximum - Minimum)) * 100) & " %"
+                Text = CInt(CDbl((Me.Value - Minimum) / CDbl(Maximum - Minimum)) * 100) & " %"
             Else
                 Text = "0 %"
             End If
@@ -513,7 +534,7 @@ Imports System.Drawing.Drawing2D
 
             If Value > 0 Then
                 ' The text box follows the fill width; at Width 264 and 25 of 100 it is 66 pixels.
-                wh = CSng(ClientRectangle.Width * (Me.Value / Value))
+                wh = CSng(ClientRectangle.Width * ((Me.Value - Minimum) / CDbl(Maximum - Minimum)))
             Else
                 wh = 0
             End If
