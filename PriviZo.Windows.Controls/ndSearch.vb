@@ -133,7 +133,7 @@
         End Set
     End Property
 
-    Private m_SearchTipText As String
+    Private m_SearchTipText As String = ""
 
     Public Property SearchTipText() As String
         Get
@@ -179,7 +179,7 @@
             Me.txtSearch.ForeColor = Color.Silver
             Me.txtSearch.Text = value
         Else
-            Me.ForeColor = Color.FromKnownColor(System.Drawing.KnownColor.WindowText)
+            Me.txtSearch.ForeColor = Color.FromKnownColor(System.Drawing.KnownColor.WindowText)
         End If
         Me.m_blnOnChangeTipText = False
     End Sub
@@ -249,7 +249,7 @@
         ' Fires once the pause exceeds TimerInterval seconds. With the stamp at 100.2 and an
         ' interval of 0.5, it fires on the first tick after 100.7. Nothing fires unless the Timer
         ' property has been enabled.
-        If m_dblLastKeyTime > 0 AndAlso DateAndTime.Timer - m_dblLastKeyTime > TimerInterval Then
+        If m_dblLastKeyTime > 0 AndAlso (DateAndTime.Timer - m_dblLastKeyTime + 86400) Mod 86400 > TimerInterval Then
             m_dblLastKeyTime = 0
             RaiseEvent TextChangedByTimer(Me.txtSearch, New System.EventArgs)
         End If
@@ -259,6 +259,7 @@
 #Region "清空文本框"
     Private Sub btn_clear_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_clear.Click
         Me.txtSearch.Text = ""
+        m_dblLastKeyTime = 0
         ' Clearing searches at once instead of waiting for the pause.
         RaiseEvent TextChangedByTimer(Me.txtSearch, New System.EventArgs)
     End Sub
