@@ -123,8 +123,8 @@ Public Class ndTabSelector
         If isChecked AndAlso Me.Parent IsNot Nothing AndAlso Me.Parent.Controls.Count > 1 Then
             For Each ctrl As Control In Me.Parent.Controls
                 ' Siblings must be of exactly this type, so subclasses are not cleared. A sibling
-                ' with the same Name as this control is also left as it is.
-                If (ctrl.GetType() Is Me.GetType()) AndAlso ctrl.Name <> Me.Name Then
+                ' This control itself is also left as it is.
+                If (ctrl.GetType() Is Me.GetType()) AndAlso ctrl IsNot Me Then
                     TryCast(ctrl, ndTabSelector).Checked = False
                 End If
             Next
@@ -155,10 +155,16 @@ Public Class ndTabSelector
     Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
         MyBase.OnMouseDown(e)
         isMouseDown = True
+        If SkinMouseDownImage IsNot Nothing Then
+            InvalidateEx()
+        End If
     End Sub
     Protected Overrides Sub OnMouseUp(ByVal e As MouseEventArgs)
         MyBase.OnMouseUp(e)
         isMouseDown = False
+        If SkinMouseDownImage IsNot Nothing Then
+            InvalidateEx()
+        End If
     End Sub
 
 #End Region
@@ -295,6 +301,7 @@ Public Class ndTabSelector
             g.DrawString(m_titleText, Me.Font, bs, New RectangleF(0, 0, Me.Width, Me.Height), sf)
             bs.Dispose()
             bs = Nothing
+            sf.Dispose()
         End If
 
     End Sub
