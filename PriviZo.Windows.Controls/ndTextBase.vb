@@ -91,7 +91,9 @@ Partial Public Class ndTextBase
         BW = BW - IIf(Int(BP) < BP, 0.5, 0)
         BP = Int(BP)
         '若边框长度是 1.5 1.75 2.25 2.75..时，TextBox会有一部份被遮蔽，所以要加亮处理
-        gTemp.DrawRectangle(New Pen(bColor, bWidth), BP, BP, objCtl.Width - BW, objCtl.Height - BW)
+        Using p As New Pen(bColor, bWidth)
+            gTemp.DrawRectangle(p, BP, BP, objCtl.Width - BW, objCtl.Height - BW)
+        End Using
 
     End Sub
 
@@ -277,7 +279,7 @@ Partial Public Class ndTextBase
         End Set
     End Property
 
-    <DefaultValue(2), Category("Appearance")> _
+    <DefaultValue(1), Category("Appearance")> _
     Public Shadows Property BorderStyle() As ndBorderStyle
         Get
             Return m_ndBorderStyle
@@ -628,12 +630,16 @@ Partial Public Class ndTextBase
         Dim szText As SizeF
         If m_ndButtonMore Then
             If Not m_ButtonMore.Visible Then
-                szText = m_TextBox.CreateGraphics.MeasureString(CStr(sender.Text), CType(sender.Font, Font))
+                Using g As Graphics = m_TextBox.CreateGraphics
+                    szText = g.MeasureString(CStr(sender.Text), CType(sender.Font, Font))
+                End Using
                 If szText.Width > sender.Width - m_ButtonMore.Width - m_SideWidth Then
                     m_ButtonMore.Visible = True
                 End If
             Else
-                szText = m_TextBox.CreateGraphics.MeasureString(CStr(sender.Text), CType(sender.Font, Font))
+                Using g As Graphics = m_TextBox.CreateGraphics
+                    szText = g.MeasureString(CStr(sender.Text), CType(sender.Font, Font))
+                End Using
                 If szText.Width < sender.Width Then
                     m_ButtonMore.Visible = False
                 End If
@@ -732,14 +738,24 @@ Partial Public Class ndTextBase
                 End If
             Case ndBorderStyle.Fixed3D
                 ' Fixed3D uses fixed grays and ignores ndBRColor1 and ndBRColor2.
-                m_Graphics.DrawLines(New Pen(Color.FromArgb(128, 128, 128)), New Point() {New Point(0, Me.ClientRectangle.Height - 1), New Point(0, 0), New Point(Me.ClientRectangle.Width - 1, 0)})
-                m_Graphics.DrawLines(New Pen(Color.FromArgb(64, 64, 64)), New Point() {New Point(1, Me.ClientRectangle.Height - 2), New Point(1, 1), New Point(Me.ClientRectangle.Width - 2, 1)})
-                m_Graphics.DrawLines(New Pen(Color.FromArgb(212, 208, 200)), New Point() {New Point(1, Me.ClientRectangle.Height - 1), New Point(Me.ClientRectangle.Width - 1, Me.ClientRectangle.Height - 1), New Point(Me.ClientRectangle.Width - 1, 1)})
+                Using p As New Pen(Color.FromArgb(128, 128, 128))
+                    m_Graphics.DrawLines(p, New Point() {New Point(0, Me.ClientRectangle.Height - 1), New Point(0, 0), New Point(Me.ClientRectangle.Width - 1, 0)})
+                End Using
+                Using p As New Pen(Color.FromArgb(64, 64, 64))
+                    m_Graphics.DrawLines(p, New Point() {New Point(1, Me.ClientRectangle.Height - 2), New Point(1, 1), New Point(Me.ClientRectangle.Width - 2, 1)})
+                End Using
+                Using p As New Pen(Color.FromArgb(212, 208, 200))
+                    m_Graphics.DrawLines(p, New Point() {New Point(1, Me.ClientRectangle.Height - 1), New Point(Me.ClientRectangle.Width - 1, Me.ClientRectangle.Height - 1), New Point(Me.ClientRectangle.Width - 1, 1)})
+                End Using
             Case ndBorderStyle.FixedLine
                 ' FixedLine draws only the bottom edge, thickened to 2 px when focused.
-                m_Graphics.DrawLine(New Pen(ndBRColor1), 0, Me.ClientRectangle.Height - 1, Me.ClientRectangle.Width - 1, Me.ClientRectangle.Height - 1)
+                Using p As New Pen(ndBRColor1)
+                    m_Graphics.DrawLine(p, 0, Me.ClientRectangle.Height - 1, Me.ClientRectangle.Width - 1, Me.ClientRectangle.Height - 1)
+                End Using
                 If Focused AndAlso Not Me.DesignMode Then
-                    m_Graphics.DrawLine(New Pen(ndBRColor2, 2), 0, Me.ClientRectangle.Height - 2, Me.ClientRectangle.Width, Me.ClientRectangle.Height - 2)
+                    Using p As New Pen(ndBRColor2, 2)
+                        m_Graphics.DrawLine(p, 0, Me.ClientRectangle.Height - 2, Me.ClientRectangle.Width, Me.ClientRectangle.Height - 2)
+                    End Using
                 End If
         End Select
     End Sub
