@@ -148,6 +148,11 @@ Public Class ndTreeNodeCollection
         ' An out-of-range index throws from List.RemoveAt before any rebuild.
         Me.owner.children.RemoveAt(index)
 
+        Dim i As Integer
+        For i = index To Me.owner.children.Count - 1
+            CType(Me.owner.children(i), ndTreeNode).m_index = i
+        Next i
+
         If Me.owner.TreeView IsNot Nothing Then
             Me.owner.TreeView.RefreshUI()
         End If
