@@ -16,8 +16,9 @@ Public Class AppCommon
                 ' never matches and values come back lowercase. For example "page?ID=5&x=1" with
                 ' "id" gives "5".
                 url = url.Substring(url.IndexOf("?") + 1).ToLower
-                If url.IndexOf(param) >= 0 Then
-                    url = url.Substring(url.IndexOf(param) + param.Length)
+                Dim idx As Integer = ("&" & url).IndexOf("&" & param)
+                If idx >= 0 Then
+                    url = url.Substring(idx + param.Length)
                     If url.IndexOf("&") >= 0 Then
                         result = url.Substring(0, url.IndexOf("&"))
                     Else

@@ -336,7 +336,7 @@ Public Class DownloadTests
     Public Sub RequestValueIsReadFromTheLowercasedQueryAndDecoded()
         Assert.Equal("chess deluxe", AppCommon.GetRequestValue("http://s/d.cab?f_id=1&f_name=Chess+Deluxe&ext=cab", "f_name"))
         Assert.Equal("1", AppCommon.GetRequestValue("http://s/d.cab?F_ID=1", "f_id="))
-        Assert.Equal("cab", AppCommon.GetRequestValue("http://s/d.cab?f_id=1&ext=cab", "ext"))
+        Assert.Equal("cab", AppCommon.GetRequestValue("http://s/d.cab?f_id=1&next=2&ext=cab", "ext"))
         Assert.Equal("", AppCommon.GetRequestValue("http://s/d.cab?f_id=1", "ext"))
         Assert.Equal("", AppCommon.GetRequestValue("?f_id=1", "f_id"))
         Assert.Equal("", AppCommon.GetRequestValue("http://s/d.cab?f_id=1", ""))
