@@ -46,7 +46,11 @@ Public Class AppForm
         Try
             ' The downloader is created for this folder before the folder is checked or made;
             ' creation errors are ignored.
-            m_httpDownloader = HttpDownloader.GetInstance(m_DownloadPkg)
+            Try
+                m_httpDownloader = HttpDownloader.GetInstance(m_DownloadPkg)
+            Catch ex As Exception
+
+            End Try
 
             Try
                 If Not System.IO.Directory.Exists(m_DownloadPkg) Then
@@ -75,12 +79,16 @@ Public Class AppForm
                 oParent.ChildNodes.Add("downloaded", "#下载完成", 8)
                 ' Column 0 of each row becomes the node key and column 1 its caption; the key is
                 ' later passed to LoadList as the category.
-                Dim dt As DataTable = m_httpDownloader.GetAllCategory
-                If Not dt Is Nothing AndAlso dt.Rows.Count > 0 Then
-                    For Each dr As DataRow In dt.Rows
-                        oParent.ChildNodes.Add(dr(0) & "", dr(1) & "", 9)
-                    Next
-                End If
+                Try
+                    Dim dt As DataTable = m_httpDownloader.GetAllCategory
+                    If Not dt Is Nothing AndAlso dt.Rows.Count > 0 Then
+                        For Each dr As DataRow In dt.Rows
+                            oParent.ChildNodes.Add(dr(0) & "", dr(1) & "", 9)
+                        Next
+                    End If
+                Catch ex As Exception
+
+                End Try
                 oParent = .Nodes.Add("label_Delivery", "#软件发布", True)
                 oParent.ChildNodes.Add("SoftwareDelivery", "#软件发布", 1)
             End With
@@ -182,11 +190,6 @@ Public Class AppForm
                     End If
                 End If
             Next
-            ' The base class may already have cancelled the close, in which case the running
-            ' downloads are left alone.
-            If pblnCancelClose = False Then
-                m_httpDownloader.CancelAll()
-            End If
             '检查是否正在安装
             If Not m_DownloadHistoryForm Is Nothing AndAlso m_DownloadHistoryForm.BlnCategoryOperation Then
                 MessageBox.Show(MyResource.GetString("CategoryManage.Message.NotCancel"), MyResource.GetString("Common.Message.Info"), MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -197,6 +200,11 @@ Public Class AppForm
                 MessageBox.Show(MyResource.GetString("Applications.Message.IsQuit"), MyResource.GetString("Common.Message.Info"), MessageBoxButtons.OK, MessageBoxIcon.Information)
                 pblnCancelClose = True
                 Exit Sub
+            End If
+            ' The base class may already have cancelled the close, in which case the running
+            ' downloads are left alone.
+            If pblnCancelClose = False Then
+                m_httpDownloader.CancelAll()
             End If
 
         End If
@@ -333,7 +341,6 @@ Public Class AppForm
             Case "store"
                 m_AppStoreForm.SearchSoft(ndSearch.SearchText)
         End Select
-        m_AppStoreForm.SearchSoft(ndSearch.SearchText)
     End Sub
     Private Sub ndSearch_TextChangedByTimer(ByVal sender As Object, ByVal e As System.EventArgs) Handles ndSearch.TextChangedByTimer
         Select Case Me.tvwList.SelectedNode.Name.ToLower
