@@ -290,8 +290,8 @@ Public Class AppListForm
             dt.Columns.Add("InstallTime", Type.GetType("System.DateTime"))
             dt.Columns.Add("InstallDir", Type.GetType("System.String"))
             dt.Columns.Add("Uninstall", Type.GetType("System.String"))
-            ' Any read or conversion error is swallowed. Rows converted before it are kept, and
-            ' PostRestore still runs with the empty or partial list.
+            ' Any read or conversion error is shown to the user, and the restore stops without
+            ' calling PostRestore.
             Try
                 If IO.File.Exists(dlg.FileName) Then
                     dt.ReadXml(dlg.FileName)
@@ -315,8 +315,9 @@ Public Class AppListForm
                         Next
                     End SyncLock
                 End If
-            Catch
-
+            Catch ex As Exception
+                MessageBox.Show(ex.Message, MyResource.GetString("Message.Title.Info"), MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Return
             End Try
         End Using
         ' This runs even when no file was chosen as valid or nothing was read.
