@@ -52,7 +52,7 @@ Public Class AppStoreForm
         Dim key2 As String = String.Empty
         szFormat = "src={0}&srcver={1}&phone={2}&psys={3}&psysver={4}&uniqueid={5}&resolution={6}&timestamp={7}"
         Dim info = String.Format(szFormat, "pandapcsuite", System.Diagnostics.FileVersionInfo.GetVersionInfo(Application.ExecutablePath).FileVersion, "wm", IIf(WindowsMobile.DeviceInformation.Param = 0, "sp", "ppc"), WindowsMobile.DeviceInformation.MajorVersion.ToString + "." + WindowsMobile.DeviceInformation.MinorVersion.ToString, WindowsMobile.DeviceInformation.Serial, WindowsMobile.DeviceInformation.CXScreen.ToString + "x" + WindowsMobile.DeviceInformation.CYScreen.ToString, HttpUtility.HtmlEncode(Date.Now.ToString))
-        Dim postData As String = UrlDecoder.EncodeInfo(info, -1) & "&lang=" & Resource.GetInstance.CurrentLang.ToLower().Trim() & "&keyword=" & key
+        Dim postData As String = UrlDecoder.EncodeInfo(info, -1) & "&lang=" & Resource.GetInstance.CurrentLang.ToLower().Trim() & "&keyword=" & HttpUtility.UrlEncode(key)
         Dim httpHeader As String = "Content-Type: application/x-www-form-urlencoded" & vbLf & vbCr
         Dim postDataBytes() As Byte = Encoding.UTF8.GetBytes(postData)
         wbWebSite.Navigate(m_SearchUrl, key2, postDataBytes, httpHeader)
@@ -326,8 +326,9 @@ Public Class AppStoreForm
                 fs.Close()
                 Return False
             End If
-            Dim b(fs.Length) As Byte
+            Dim b(fs.Length - 1) As Byte
             fs.Read(b, 0, b.Length)
+            fs.Close()
             Dim script As String = Encoding.UTF8.GetString(b)
             If String.IsNullOrEmpty(script) Then
                 Return False
