@@ -379,10 +379,10 @@ Partial Public Class CategoryManageForm
     End Sub
 
     Private Function DeleteSofewareByCategory(ByVal strList As List(Of String)) As Boolean
+        Dim waitingform As New WaitForm
         Try
             Dim strText As String = String.Empty
             Dim intNum As Integer = 0
-            Dim waitingform As New WaitForm
             Dim categoryID As String = String.Empty
             Dim increaseNum As Integer = 0
             ' The flag must be set before the first DoEvents, or a close request could run while
@@ -435,6 +435,10 @@ Partial Public Class CategoryManageForm
         Catch ex As Exception
             ' The flag is reset and the form re-enabled on failure too; otherwise the dialog would
             ' stay disabled and could never be closed.
+            If Not waitingform.IsDisposed Then
+                waitingform.Close()
+                waitingform.Dispose()
+            End If
             m_BlnCategoryOperation = False
             Me.Enabled = True
             Return False
