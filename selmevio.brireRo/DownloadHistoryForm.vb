@@ -452,12 +452,12 @@ Public Class DownloadHistoryForm
                             Dim node As PriviZo.Windows.Controls.ndTreeNode = m_AppForm.tvwList.Nodes("label_download").ChildNodes(categoryID.ToString)
                             Dim tempDownloadCount As Integer = 0
                             Dim tempStr As String = node.Text
-                            Dim strIndex As Integer = tempStr.IndexOf("(")
+                            Dim strIndex As Integer = tempStr.LastIndexOf("(")
                             If strIndex > -1 Then
                                 ' Node text carries the count as "Name(n)". For "Games(3)" this
                                 ' parses 3, and two successful inserts make the new label
                                 ' "Games(5)". Text with no "(" counts as 0.
-                                tempDownloadCount = CInt(tempStr.Substring(strIndex + 1).TrimEnd(")"c))
+                                Integer.TryParse(tempStr.Substring(strIndex + 1).TrimEnd(")"c), tempDownloadCount)
                             Else
                                 tempDownloadCount = 0
                             End If
@@ -718,7 +718,7 @@ Public Class DownloadHistoryForm
             ' Re-entry is ignored while an install runs. The form is disabled so no clicks reach
             ' it meanwhile.
             If Not Me.m_BlnInstall Then
-                Dim blnNeedRestart As Boolean = False
+                Dim blnNeedRestart As Boolean = blnRestart
                 Me.SetControlState(False)
                 Me.Enabled = False
                 m_BlnInstall = True
@@ -772,6 +772,8 @@ Public Class DownloadHistoryForm
                 m_BlnInstall = False
             End If
         Catch ex As Exception
+            Me.Enabled = True
+            Me.SetControlState(True)
             m_BlnInstall = False
         End Try
     End Sub
