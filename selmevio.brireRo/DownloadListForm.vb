@@ -661,8 +661,8 @@ Public Class DownloadListForm
                     Next
                     SetDownloadingCount(m_AppForm.m_httpDownloader.DownloadingTaskList.Count)
             End Select
-        Catch
-
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, MyResource.GetString("Common.Message.Info"), MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 #End Region
