@@ -39,6 +39,8 @@ Public Class ExcelTool
         ' CreateSheet must run first. With no application object this call throws and the function
         ' returns False.
         Try
+            ' The workbook CreateSheet made is closed unsaved, so Excel holds no stray workbook.
+            If Not xlBooks Is Nothing Then xlBooks.Close(False)
             xlBooks = xlApp.Workbooks.Open(fileName)
             xlSheet = xlBooks.Worksheets(1)
             Return True
