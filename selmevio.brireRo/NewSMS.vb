@@ -130,7 +130,11 @@ Public Class NewSMS
         End If
         lbl_Status.Text = mintIndex & "/" & smsList.Count
 
-        tag = smsList.Item(mintIndex - 1).PhoneAddress.Item(0)
+        Try
+            tag = smsList.Item(mintIndex - 1).PhoneAddress.Item(0)
+        Catch ex As Exception
+            tag = ""
+        End Try
 
 
         If smsList.Count > 0 Then
