@@ -152,7 +152,7 @@ Public Class OutlookContact
         With outlookContact
             SetValue(cContact.AssistantName, .AssistantName)
             SetValue(cContact.AssistantTelephoneNumber, .AssistantTelephoneNumber)
-            If Convert.ToDateTime(.Birthday.ToString).Year < 4501 Then
+            If Not String.IsNullOrEmpty(cContact.Birthday) Then
                 SetValue(cContact.Birthday, .Birthday)
             End If
 
@@ -192,7 +192,7 @@ Public Class OutlookContact
             SetValue(cContact.FirstName, .FirstName)
             SetValue(cContact.LastName, .LastName)
             SetValue(cContact.JobTitle, .JobTitle)
-            SetValue(cContact.HomeAddressState, .MailingAddressCity)
+            SetValue(cContact.HomeAddressState, .HomeAddressState)
 
             SetValue(cContact.MobileTelephoneNumber, .MobileTelephoneNumber)
 
@@ -295,7 +295,7 @@ Public Class OutlookContact
                     Using ms As New System.IO.MemoryStream
                         ' Re-encoded as JPEG whatever format the saved attachment had.
                         img.Save(ms, Drawing.Imaging.ImageFormat.Jpeg)
-                        cContact.Picture = ms.GetBuffer
+                        cContact.Picture = ms.ToArray
                     End Using
 
                 End Using
@@ -312,7 +312,7 @@ Public Class OutlookContact
 
         Dim contacts As New List(Of WindowsMobile.ContactItem)
         Dim contactsToIterator As Object = objContactFolders.Items
-        Dim contact As Object = contactsToIterator.Find(String.Format("[FileAs]=""{0}""", fileAs))
+        Dim contact As Object = contactsToIterator.Find(String.Format("[FileAs]=""{0}""", fileAs.Replace("""", """""")))
 
 
         ' Find and FindNext return Nothing when no more items match. TypeName is used to test for
@@ -360,7 +360,9 @@ Public Class OutlookContact
         Try
             Using ms As New System.IO.MemoryStream(bytImage)
                 Dim strPicturePath As String = System.Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData) + "\" + outlookContact.EntryID + ".jpg"
-                Drawing.Image.FromStream(ms).Save(strPicturePath)
+                Using img As Drawing.Image = Drawing.Image.FromStream(ms)
+                    img.Save(strPicturePath)
+                End Using
                 outlookContact.AddPicture(strPicturePath)
             End Using
         Catch ex As Exception

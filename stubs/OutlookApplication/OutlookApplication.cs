@@ -163,7 +163,8 @@ namespace Stubs.Outlook
     }
 
     /// <summary>
-    /// A collection indexed from 1, as Outlook's are; Find/FindNext take "[Field]=\"value\"".
+    /// A collection indexed from 1, as Outlook's are; Find/FindNext take "[Field]=\"value\"", a
+    /// quote in the value doubled.
     /// </summary>
     public class Items : IEnumerable
     {
@@ -200,7 +201,8 @@ namespace Stubs.Outlook
             int close = filter.IndexOf(']');
             int eq = filter.IndexOf('=', close);
             findField = filter.Substring(1, close - 1).Trim();
-            findValue = filter.Substring(eq + 1).Trim().Trim('"');
+            string quoted = filter.Substring(eq + 1).Trim();
+            findValue = quoted.Substring(1, quoted.Length - 2).Replace("\"\"", "\"");
             findNext = 0;
             return FindNext();
         }

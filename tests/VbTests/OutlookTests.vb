@@ -43,6 +43,7 @@ Public Class OutlookTests
         wang.FirstName = "Li"
         wang.MobileTelephoneNumber = "13912345678"
         wang.HomeAddressCity = "Beijing"
+        wang.Birthday = "1985-03-02"
         Assert.True(outlook.CreateContact(wang))
         Directory.CreateDirectory(Path.Combine(data, "Contacts", "Family"))
         File.WriteAllLines(Path.Combine(data, "Contacts", "Family", "F1.txt"), {"FileAs=Liu, Fang", "MobileTelephoneNumber=15800002222", "Birthday=1990-05-01"})
@@ -51,6 +52,7 @@ Public Class OutlookTests
         Assert.Equal({"Wang, Li", "Liu, Fang"}, all.Select(Function(c) c.FileAs).ToArray())
         Assert.Equal("Beijing", all(0).HomeAddressCity)
         Assert.Equal("13912345678", all(0).MobileTelephoneNumber)
+        Assert.Equal("1985-03-02 00:00:00", all(0).Birthday)
         Assert.Equal("1990-05-01 00:00:00", all(1).Birthday)
         Assert.Equal("F1", all(1).Tag)
         Assert.Equal(1, outlook.Count)
@@ -66,5 +68,7 @@ Public Class OutlookTests
         Assert.Equal("13800000000", found.MobileTelephoneNumber)
         Assert.Equal("Fabrikam", found.CompanyName)
         Assert.Equal("Beijing", found.HomeAddressCity)
+        Assert.True(outlook.CreateContact(New WindowsMobile.ContactItem() With {.FileAs = "Li ""Lee"" Na"}))
+        Assert.Equal("Li ""Lee"" Na", outlook.Find("Li ""Lee"" Na").Single().FileAs)
     End Sub
 End Class
