@@ -207,7 +207,7 @@ Public Class ProcessForm
                     Return True
                 Case "rnaapp.exe"
                     Return True
-                Case "rapiclnt"
+                Case "rapiclnt.exe"
                     Return True
                 Case "wmagent.exe"
                     Return True
