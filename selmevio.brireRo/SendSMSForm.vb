@@ -40,6 +40,7 @@ Public Class SendSMSForm
     Public Declare Function ImmSetOpenStatus Lib "imm32.dll" (ByVal himc As IntPtr, ByVal b As Boolean) As Boolean
     Public Declare Function ImmGetConversionStatus Lib "imm32.dll" (ByVal himc As IntPtr, ByRef lpdw As Int32, ByRef lpdw2 As Int32) As Boolean
     Public Declare Function ImmSimulateHotKey Lib "imm32.dll" (ByVal hwnd As IntPtr, ByVal lngHotkey As Int32) As Integer
+    Private Declare Function ImmReleaseContext Lib "imm32.dll" (ByVal hwnd As IntPtr, ByVal himc As IntPtr) As Boolean
     ''' <summary>
     ''' Values of the Win32 IMM constants of the same names.
     ''' </summary>
@@ -89,10 +90,10 @@ Public Class SendSMSForm
         Dim strNumber As String = WindowsMobile.SMS.GeneralNumber(strTel)
         If Not String.IsNullOrEmpty(strNumber) Then
             For Each lvi As ListViewItem In lvwList.Items
-                ' Tags hold digits only, so this is a substring match against the normalized
+                ' Tags hold digits only, so they are normalized the same way and must equal the
                 ' number. The first unchecked match is checked, and ItemChecked copies it into
                 ' lvwSelect.
-                Dim ret As Integer = lvi.Tag.ToString.IndexOf(strNumber)
+                Dim ret As Integer = If(WindowsMobile.SMS.GeneralNumber(lvi.Tag.ToString) = strNumber, 0, -1)
                 If ret <> -1 Then
                     If Not lvi.Checked Then
                         lvi.Checked = True
@@ -515,10 +516,10 @@ Public Class SendSMSForm
                     ' example "Local=>Ann,15550100 (14:02:31):".
                     strFirst = strFirst.TrimEnd(CChar(",")) + " " + Now.ToString("(HH:mm:ss)") + ":"
                     ' blFlag is replaced by the send result. An invalid number found in the loop
-                    ' only shows through blResult, unless this block throws, in which case blFlag
-                    ' keeps its value from the loop.
+                    ' only shows through blResult. If this block throws, blFlag is set to False.
                     blFlag = WindowsMobile.SMS.SendMessage(list, stContent)
                 Catch ex As Exception
+                    blFlag = False
                 End Try
                 If blFlag Then
                     AddText2History(strFirst, Color.Blue, True, True)
@@ -533,6 +534,7 @@ Public Class SendSMSForm
                 Else
                     AddText2History(strFirst, Color.Blue, True, True)
                     AddText2History(stContent + "(" + MyResource.GetString("SendSMS.SendFailure") + ")", Color.Black, False, True)
+                    blResult = False
                 End If
                 ' On success the text is cleared, which raises TextChanged and leaves btnSend
                 ' disabled. Otherwise the text stays for another try and btnSend is turned back
@@ -876,6 +878,9 @@ Public Class SendSMSForm
                 End If
             End If
         End If
+        If rt <> IntPtr.Zero Then
+            ImmReleaseContext(Me.Handle, rt)
+        End If
     End Sub
 
     Private Sub Form_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
@@ -969,13 +974,12 @@ Public Class SendSMSForm
             ' The group name is lowercased before the lookup.
             If contact.CategoriesList.Contains(contactType.ToLower) Then
                 For Each item As ListViewItem In lvwList.Items
-                    ' Tags hold digits only and are compared with the contact fields as stored, so
-                    ' only fields holding plain digits match. Other phone types are not compared
-                    ' here.
-                    If (item.Tag <> contact.MobileTelephoneNumber) _
-                    AndAlso (item.Tag <> contact.BusinessTelephoneNumber) _
-                    AndAlso (item.Tag <> contact.BusinessFaxNumber) _
-                    AndAlso (item.Tag <> contact.HomeTelephoneNumber) Then
+                    ' Tags hold digits only and are compared with the digits of the contact
+                    ' fields. Other phone types are not compared here.
+                    If (item.Tag <> GetMatchPhoneNumber(contact.MobileTelephoneNumber & "")) _
+                    AndAlso (item.Tag <> GetMatchPhoneNumber(contact.BusinessTelephoneNumber & "")) _
+                    AndAlso (item.Tag <> GetMatchPhoneNumber(contact.BusinessFaxNumber & "")) _
+                    AndAlso (item.Tag <> GetMatchPhoneNumber(contact.HomeTelephoneNumber & "")) Then
                         Continue For
                     End If
                     item.Checked = True

@@ -46,6 +46,8 @@ Public Class SendSmsTests
         Dim form As SendSMSForm = Open(New SendSMSForm())
         Dim combo As ComboBox = CType(Part(form, "CoboContactType"), ComboBox)
         Assert.Equal({"Business", "Family", "Friends"}, combo.Items.Cast(Of String)().ToArray())
+        combo.SelectedItem = "Business"
+        Assert.Equal({"Zhang, Wei +86 137 0000 1111", "Zhang, Wei 021-55501234", "Zhang, Wei 021-55501235"}, Rows(form.lvwSelect).OrderBy(Function(r) r, StringComparer.Ordinal).ToArray())
         combo.SelectedItem = "Family"
         Assert.Equal({"Liu, Fang 15800002222"}, Rows(form.lvwSelect))
 
@@ -99,10 +101,12 @@ Public Class SendSmsTests
         add.Text = "13500004444"
         Fire(add, "OnKeyPress", New KeyPressEventArgs(ChrW(13)))
         Assert.Equal("", add.Text)
-        add.Text = "13912345678"
-        Fire(add, "OnKeyPress", New KeyPressEventArgs(ChrW(13)))
-        Assert.Equal({"None 13500004444", "Wang, Li 13912345678"}, Rows(form.lvwSelect))
-        Assert.Equal("To (2):", CType(Part(form, "LabelSendTo"), Label).Text)
+        For Each number As String In {"13912345678", "1234", "13700001111"}
+            add.Text = number
+            Fire(add, "OnKeyPress", New KeyPressEventArgs(ChrW(13)))
+        Next
+        Assert.Equal({"None 13500004444", "Wang, Li 13912345678", "None 1234", "Zhang, Wei +86 137 0000 1111"}, Rows(form.lvwSelect))
+        Assert.Equal("To (4):", CType(Part(form, "LabelSendTo"), Label).Text)
     End Sub
 
     ''' <summary>
