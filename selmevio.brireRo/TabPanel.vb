@@ -110,6 +110,8 @@ Public Class TabPanel
             ElseIf Pages.Count <> 0 Then
                 SelectedIndex = 0
             End If
+        ElseIf index < m_nIndexSelected Then
+            m_nIndexSelected -= 1
         End If
         ' The removed page has already left Pages, so a count of zero means the last page is gone
         ' and the selection is cleared.
