@@ -136,7 +136,11 @@ Public Class TabPanelPageCollection
         End Get
         Set(ByVal Value As TabPanelPage)
             If Not m_List.Item(index) Is Nothing Then
+                CType(m_List.Item(index), TabPanelPage).TabPanel = Nothing
                 m_List.Item(index) = Value
+                If Not Value Is Nothing Then
+                    Value.TabPanel = m_Parent
+                End If
             End If
         End Set
     End Property
