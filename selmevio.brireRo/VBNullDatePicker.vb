@@ -46,7 +46,7 @@ Public Class VBNullDatePicker
 
     Public Sub New()
         ' The picker starts empty, in Custom format.
-        MyBase.Format = DateTimePickerFormat.Custom
+        SetValueToNullState()
     End Sub
 
     Protected Overrides Sub OnKeyUp(e As KeyEventArgs)
@@ -73,11 +73,14 @@ Public Class VBNullDatePicker
                 SetValueToNullState()
             Else
                 'VBNullDatePicker控件支持Null, 所有的赋值都必须通过VBNullDatePicker.Value作为中介(不支持DateTimePicker.Value的赋值)
-                MyBase.Value = CDate(value)
                 nullableValue = CDate(value)
                 MyBase.Format = Me.m_format
-                'VB.NET的DateTimePicker不会主动触发ValueChanged,有时候会遇到麻烦需要调用
-                OnValueChanged(New EventArgs)
+                If MyBase.Value <> CDate(value) Then
+                    MyBase.Value = CDate(value)
+                Else
+                    'VB.NET的DateTimePicker不会主动触发ValueChanged,有时候会遇到麻烦需要调用
+                    OnValueChanged(New EventArgs)
+                End If
             End If
         End Set
     End Property
@@ -106,7 +109,7 @@ Public Class VBNullDatePicker
     <StructLayout(LayoutKind.Sequential)> _
     Private Structure NMHDR
         Public HwndFrom As System.IntPtr
-        Public IdFrom As Integer
+        Public IdFrom As System.IntPtr
         Public Code As Integer
     End Structure
 
