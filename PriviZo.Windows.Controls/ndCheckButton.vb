@@ -192,7 +192,7 @@ Public Class ndCheckButton
             If (m_imgBackImage IsNot Nothing) Then
                 ' A disabled control paints a greyed copy from GetDisabledImage instead of the
                 ' state image.
-                Dim bkImg As Image = IIf(Enabled, m_imgBackImage, GraphicSupport.GetDisabledImage(m_imgBackImage))
+                Dim bkImg As Image = If(Enabled, m_imgBackImage, GraphicSupport.GetDisabledImage(m_imgBackImage))
                 ' Branch order matters. Any zero width selects horizontal bands, so columns are
                 ' used only when both widths are set and a height is zero, and nine slices only
                 ' when all four values are nonzero. Example for bands: a 20x30 image with Height1
@@ -233,6 +233,7 @@ Public Class ndCheckButton
                     '9
                     g.DrawImage(bkImg, New Rectangle((ClientRectangle.Width - m_Split.Width2), (ClientRectangle.Height - m_Split.Height2), m_Split.Width2, m_Split.Height2), New Rectangle(bkImg.Width - m_Split.Width2, bkImg.Height - m_Split.Height2, m_Split.Width2, m_Split.Height2), GraphicsUnit.Pixel)
                 End If
+                If bkImg IsNot m_imgBackImage Then bkImg.Dispose()
             Else '没有设置背景图片才使用透明背景
                 ' Without a state image the whole client area is filled with BackColor before the
                 ' icon and text are drawn, so nothing from a previous frame shows through.
@@ -247,8 +248,9 @@ Public Class ndCheckButton
                 ' fixed margins passed to GetPointAligned.
                 Dim p As Point = GraphicSupport.GetPointAligned(iconImageSize, New Point(0, 0), New Size(Size.Width, Size.Height), 5, 5, 5, 3, ndIconImageAlign)
                 ' The icon is greyed the same way as the background when the control is disabled.
-                Dim iconImage As Image = IIf(Enabled, ndIconImage, GraphicSupport.GetDisabledImage(ndIconImage))
+                Dim iconImage As Image = If(Enabled, ndIconImage, GraphicSupport.GetDisabledImage(ndIconImage))
                 g.DrawImage(iconImage, p.X, p.Y, iconImage.Width, iconImage.Height)
+                If iconImage IsNot ndIconImage Then iconImage.Dispose()
             End If
 
             'MyBase.OnPaint(e)画文字，建一个方法来画文字，参数e，画在某个位置，补充DrawImage方法参数如下图片img,左上角位置（点）,图片的长宽

@@ -98,9 +98,7 @@ Public Class ndLabel
                 Dim sourcePoint As System.Drawing.Point = New System.Drawing.Point(0, 0)
                 Dim targetSize As System.Drawing.Size = New System.Drawing.Size(Me.ClientRectangle.Width, Me.ClientRectangle.Height)
                 Dim destPoint As System.Drawing.Point = GraphicSupport.GetPointAligned(imgIconSize, sourcePoint, targetSize, bw, tw, bh, th, ndIconImageAlign)
-                ' IIf evaluates both arguments, so GetDisabledImage runs on every paint, even
-                ' when the label is enabled.
-                Dim iconImage As System.Drawing.Image = IIf(Enabled = True, ndIconImage, GraphicSupport.GetDisabledImage(ndIconImage))
+                Dim iconImage As System.Drawing.Image = If(Enabled = True, ndIconImage, GraphicSupport.GetDisabledImage(ndIconImage))
                 Select Case ndIconImageAlign
                     Case ContentAlignment.BottomCenter
                         ' Only TopCenter and BottomCenter reserve height. MiddleCenter
@@ -124,6 +122,7 @@ Public Class ndLabel
                         bh += iconImage.Height
                 End Select
                 g.DrawImage(iconImage, destPoint.X, destPoint.Y, iconImage.Width, iconImage.Height)
+                If iconImage IsNot ndIconImage Then iconImage.Dispose()
             End If
         End If
 

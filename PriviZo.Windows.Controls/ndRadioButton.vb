@@ -301,9 +301,7 @@ Imports PriviZo.SDK.Utility
             ' Clearing first makes transparent parts of the skin show BackColor rather than what
             ' was painted before.
             gBuffer.Clear(Me.BackColor)
-            ' IIf evaluates both arguments, so GetDisabledImage is called here even while the
-            ' control is enabled.
-            Dim curImg As Drawing.Image = IIf(Me.Enabled, Me.m_imgBackImage, GraphicSupport.GetDisabledImage(Me.m_imgBackImage))
+            Dim curImg As Drawing.Image = If(Me.Enabled, Me.m_imgBackImage, GraphicSupport.GetDisabledImage(Me.m_imgBackImage))
             ' The split has three modes. If Width1 or Width2 is 0, the image is cut into top,
             ' middle and bottom bands, each stretched to the full client width. For example, with
             ' a 100x30 image, Height1=8, Height2=8 and a 200x40 control, source rows 8..22 (14
@@ -328,6 +326,7 @@ Imports PriviZo.SDK.Utility
                 gBuffer.DrawImage(curImg, New Drawing.Rectangle(Me.m_Split.Width1, Me.ClientRectangle.Height - Me.m_Split.Height2, Me.ClientRectangle.Width - (Me.m_Split.Width1 + Me.m_Split.Width2), Me.m_Split.Height2), New Drawing.Rectangle(Me.m_Split.Width1, curImg.Height - Me.m_Split.Height2, curImg.Width - (Me.m_Split.Width1 + Me.m_Split.Width2), Me.m_Split.Height2), GraphicsUnit.Pixel)
                 gBuffer.DrawImage(curImg, New Drawing.Rectangle(Me.ClientRectangle.Width - Me.m_Split.Width2, Me.ClientRectangle.Height - Me.m_Split.Height2, m_Split.Width2, m_Split.Height2), New Drawing.Rectangle(curImg.Width - m_Split.Width2, curImg.Height - Me.m_Split.Height2, Me.m_Split.Width2, Me.m_Split.Height2), GraphicsUnit.Pixel)
             End If
+            If curImg IsNot Me.m_imgBackImage Then curImg.Dispose()
 
         Else
             gBuffer.Clear(Me.BackColor)
@@ -347,8 +346,7 @@ Imports PriviZo.SDK.Utility
             Dim iconSize As Size = ndIconImage.Size
             Dim iconPoint As New Point(PadLeft, 0)
             Dim imgPoint As Point = GraphicSupport.GetPointAligned(iconSize, iconPoint, New Size(Me.ClientRectangle.Width, Me.ClientRectangle.Height), 4, 4, 4, 4, ndIconImageAlign)
-            ' As above, IIf evaluates GetDisabledImage even when enabled.
-            Dim curImage As Drawing.Image = IIf(Me.Enabled, ndIconImage, GraphicSupport.GetDisabledImage(ndIconImage))
+            Dim curImage As Drawing.Image = If(Me.Enabled, ndIconImage, GraphicSupport.GetDisabledImage(ndIconImage))
             gBuffer.DrawImage(curImage, imgPoint.X, imgPoint.Y, curImage.Width, curImage.Height)
             ' Reserves room so the text does not overlap the icon. Left alignments move the text
             ' start by icon width plus a 6 pixel gap, for example PadLeft 4 with a 16 pixel icon
@@ -365,6 +363,7 @@ Imports PriviZo.SDK.Utility
                 Case ContentAlignment.TopCenter
                     vP = vP + curImage.Height
             End Select
+            If curImage IsNot ndIconImage Then curImage.Dispose()
         End If
 
         'Draw Controls Text
