@@ -209,6 +209,7 @@ Partial Public Class AutoClearSMSForm
             Me.btnClear.Enabled = False
         Else
             ErrorProvider1.SetError(DirectCast(sender, Control), "")
+            ErrorProvider1.SetError(DateTimePickerEnd, "")
             Me.btnClear.Enabled = True
         End If
     End Sub
