@@ -753,9 +753,8 @@ Public Class DownloadListForm
     ''' <summary>
     ''' Returns the URL-decoded value of one query parameter, or an empty string when the parameter
     ''' is missing. The query is lowercased first, so the value comes back lowercased: for
-    ''' "a?f_id=12&amp;f_name=A.PP" and "f_name" the result is "a.pp". The match is a plain
-    ''' substring search, so the first occurrence of "name=" anywhere in the query would match, even
-    ''' inside "f_name=". The url must not be Nothing.
+    ''' "a?f_id=12&amp;f_name=A.PP" and "f_name" the result is "a.pp". The name must start the query
+    ''' or follow an "&amp;", so "name=" does not match inside "f_name=". The url must not be Nothing.
     ''' </summary>
     Friend Function GetRequestValue(ByVal url As String, ByVal param As String) As String
         Dim value As String = String.Empty
@@ -764,8 +763,9 @@ Public Class DownloadListForm
             ' A "?" at position 0 is treated as having no query.
             If url.IndexOf("?") > 0 Then
                 url = url.Substring(url.IndexOf("?") + 1).ToLower
-                If url.IndexOf(param) >= 0 Then
-                    url = url.Substring(url.IndexOf(param) + param.Length)
+                Dim idx As Integer = ("&" & url).IndexOf("&" & param)
+                If idx >= 0 Then
+                    url = url.Substring(idx + param.Length)
                     If url.IndexOf("&") >= 0 Then
                         value = url.Substring(0, url.IndexOf("&"))
                     Else

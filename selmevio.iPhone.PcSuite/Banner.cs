@@ -168,9 +168,10 @@ namespace selmevio.iPhone.PcSuite
                 if (url.IndexOf("?") > 0)
                 {
                     url = url.Substring(url.IndexOf("?") + 1).ToLower();
-                    if (url.IndexOf(param) >= 0)
+                    int idx = ("&" + url).IndexOf("&" + param);
+                    if (idx >= 0)
                     {
-                        url = url.Substring(url.IndexOf(param) + param.Length);
+                        url = url.Substring(idx + param.Length);
                         if (url.IndexOf("&") >= 0)
                         {
                             value = url.Substring(0, url.IndexOf("&"));
