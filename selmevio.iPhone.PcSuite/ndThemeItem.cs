@@ -213,6 +213,7 @@ namespace selmevio.iPhone.PcSuite
         {
             //计算
             int oldWidth = MaxSize.Width, oldHeight = MaxSize.Height;
+            Image source = objImage;
             // Only an image larger than the box is scaled. Its shorter side is fitted to the box,
             // keeping the aspect ratio. For example, 200x100 into 70x70 gives 140x70.
             if (objImage.Height > MaxSize.Width || objImage.Width > MaxSize.Height)
@@ -243,6 +244,10 @@ namespace selmevio.iPhone.PcSuite
             gb.DrawImage(objImage, oDestRectangle, oSrcRectangle, System.Drawing.GraphicsUnit.Pixel);
 
             gb.Dispose();
+            if (objImage != source)
+            {
+                objImage.Dispose();
+            }
             return objBitmap;
         }
 
