@@ -128,7 +128,7 @@ Friend Class TabBar
 	Protected Overrides Sub OnSizeChanged(ByVal e As EventArgs)
 		MyBase.OnSizeChanged(e)
 		If Pages Is Nothing = False Then
-			CaculateTabSize()
+			CalculateTabSize()
 		End If
 	End Sub
 
@@ -151,7 +151,7 @@ Friend Class TabBar
 			' Tab widths depend on this cap, so a change measures every tab again.
 			If m_MaxPageWidth <> value Then
 				m_MaxPageWidth = value
-				CaculateTabSize()
+				CalculateTabSize()
 			End If
 		End Set
 	End Property
@@ -246,7 +246,7 @@ Friend Class TabBar
 
 			End If
 
-			' The step of WidthText + 8 must match the sum in CaculateTabSize, or the overflow
+			' The step of WidthText + 8 must match the sum in CalculateTabSize, or the overflow
 			' check and the drawn layout drift apart.
 			x += page.WidthText + 8
 		Next
@@ -336,7 +336,7 @@ Friend Class TabBar
 		OnCloseClicked()
 	End Sub
 
-	Friend Sub CaculateTabSize()
+	Friend Sub CalculateTabSize()
 		Dim g As Graphics = Me.CreateGraphics()
 		Dim sf As New StringFormat()
 		sf.FormatFlags = sf.FormatFlags Or StringFormatFlags.NoWrap
@@ -383,7 +383,7 @@ Friend Class TabBar
 			m_nOffsetTab += 1
 		End If
 		' Recalculate before repainting so button states match the new offset.
-		CaculateTabSize()
+		CalculateTabSize()
 		Invalidate()
 	End Sub
 
@@ -391,7 +391,7 @@ Friend Class TabBar
 		If m_nOffsetTab > 0 Then
 			m_nOffsetTab -= 1
 		End If
-		CaculateTabSize()
+		CalculateTabSize()
 		Invalidate()
 	End Sub
 

@@ -66,7 +66,7 @@ Public Class TabPanel
             If Not m_MaxPageWidth = Value Then
                 m_MaxPageWidth = Value
                 m_TabBar.MaxPageWidth = m_MaxPageWidth
-                m_TabBar.CaculateTabSize()
+                m_TabBar.CalculateTabSize()
             End If
         End Set
     End Property
@@ -104,7 +104,7 @@ Public Class TabPanel
         AddPage(page)
         ' The first page added becomes selected; later additions leave the selection alone.
         If m_nIndexSelected = -1 Then SelectIndex(0)
-        m_TabBar.CaculateTabSize()
+        m_TabBar.CalculateTabSize()
         m_TabBar.Invalidate()
     End Sub
 
@@ -128,7 +128,7 @@ Public Class TabPanel
         If Pages.Count = 0 Then
             SelectIndex(-1)
         End If
-        m_TabBar.CaculateTabSize()
+        m_TabBar.CalculateTabSize()
         m_TabBar.Invalidate()
     End Sub
 
@@ -225,7 +225,7 @@ Public Class TabPanel
     End Sub
 
     Private Sub TitleChanged(ByVal sender As Object, ByVal e As EventArgs)
-        m_TabBar.CaculateTabSize()
+        m_TabBar.CalculateTabSize()
     End Sub
 
 

@@ -449,7 +449,7 @@ Public Property ndToolTipFont() As Font
         ' These insets shrink the text box so the caption does not run under a place-holding
         ' icon; the top inset starts at 1 pixel even without an icon.
         Dim leftIconSpacce As Integer = 0
-        Dim rightIconSpacce As Integer = 0
+        Dim rightIconSpace As Integer = 0
         Dim topIconSpacce As Integer = 1
         Dim bottomIconSpacce As Integer = 0
 
@@ -477,7 +477,7 @@ Public Property ndToolTipFont() As Font
                     Case Drawing.ContentAlignment.TopCenter
                         topIconSpacce += iconimg.Height
                     Case Drawing.ContentAlignment.BottomRight, Drawing.ContentAlignment.MiddleRight, Drawing.ContentAlignment.TopRight
-                        rightIconSpacce += iconimg.Width + 5
+                        rightIconSpace += iconimg.Width + 5
                 End Select
             End If
             If iconimg IsNot Me.ndIconImage Then iconimg.Dispose()
@@ -487,7 +487,7 @@ Public Property ndToolTipFont() As Font
 
             Dim iconimg As Image = IIf(m_imgMore Is Nothing, My.Resources.icon_more, m_imgMore)
             ' The marker sits 7 pixels from the right edge and is centred vertically;
-            ' rightIconSpacce is not changed for it.
+            ' rightIconSpace is not changed for it.
             g.DrawImage(iconimg, Me.ClientRectangle.Width - iconimg.Width - 7, (Me.ClientRectangle.Height - iconimg.Height) \ 2)
             If m_imgMore Is Nothing Then iconimg.Dispose()
 
@@ -505,14 +505,14 @@ Public Property ndToolTipFont() As Font
             ' height plus 1. Example: client height 40, insets 1 and 0, caption height 18: the
             ' box is 40-1+1+18 = 58 pixels, so a vertically centred hint lands below the
             ' caption.
-            GraphicSupport.WriteText(g, ndToolTip, ndToolTipFont, Me.Enabled, Me.ndTextAlign, ndToolTipColor, leftIconSpacce, topIconSpacce, Me.ClientRectangle.Width - (leftIconSpacce + rightIconSpacce), Me.ClientRectangle.Height - (topIconSpacce + bottomIconSpacce) + 1 + textheight1)
+            GraphicSupport.WriteText(g, ndToolTip, ndToolTipFont, Me.Enabled, Me.ndTextAlign, ndToolTipColor, leftIconSpacce, topIconSpacce, Me.ClientRectangle.Width - (leftIconSpacce + rightIconSpace), Me.ClientRectangle.Height - (topIconSpacce + bottomIconSpacce) + 1 + textheight1)
 
         End If
 
         ' The caption box is shortened by the hint height, less 3. Example: client height 40,
         ' insets 1 and 0, hint height 14: the box is 40-1+3-14 = 28 pixels, which lifts a
         ' centred caption above the hint. With no hint shown, textheight2 is 0.
-        GraphicSupport.WriteText(g, Me.ndText, ndTextFont, Me.Enabled, Me.ndTextAlign, Me.ndTextColor, leftIconSpacce, topIconSpacce, Me.ClientRectangle.Width - (leftIconSpacce + rightIconSpacce), Me.ClientRectangle.Height - (topIconSpacce + bottomIconSpacce) + 3 - textheight2)
+        GraphicSupport.WriteText(g, Me.ndText, ndTextFont, Me.Enabled, Me.ndTextAlign, Me.ndTextColor, leftIconSpacce, topIconSpacce, Me.ClientRectangle.Width - (leftIconSpacce + rightIconSpace), Me.ClientRectangle.Height - (topIconSpacce + bottomIconSpacce) + 3 - textheight2)
 
 
     End Sub

@@ -322,7 +322,7 @@ Public Class AppForm
     End Sub
     Private Sub btn_CheckUpdate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_CheckUpdate.Click
         If Not m_AppStoreForm Is Nothing Then
-            m_AppStoreForm.PostInfomation(True)
+            m_AppStoreForm.PostInformation(True)
         End If
         CType(tvwList.Nodes("store"), RadioButton).Checked = True
     End Sub

@@ -43,7 +43,7 @@ Public Class AppStoreForm
 
     Public Sub LoadWeb()
         If My.Computer.Network.IsAvailable Then
-            PostInfomation(False)
+            PostInformation(False)
         End If
     End Sub
 
@@ -58,7 +58,7 @@ Public Class AppStoreForm
         wbWebSite.Navigate(m_SearchUrl, key2, postDataBytes, httpHeader)
     End Sub
 
-    Friend Sub PostInfomation(Optional ByVal repost As Boolean = False)
+    Friend Sub PostInformation(Optional ByVal repost As Boolean = False)
         Dim szFormat As String
         szFormat = "src={0}&srcver={1}&phone={2}&psys={3}&psysver={4}&uniqueid={5}&resolution={6}&timestamp={7}"
 
@@ -205,7 +205,7 @@ Public Class AppStoreForm
             Catch xmlEx As XmlException
             Catch argEx As ArgumentException
             End Try
-            PostInfomation()
+            PostInformation()
         End If
 
     End Sub

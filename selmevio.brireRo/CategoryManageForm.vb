@@ -378,7 +378,7 @@ Partial Public Class CategoryManageForm
         End Try
     End Sub
 
-    Private Function DeleteSofewareByCategory(ByVal strList As List(Of String)) As Boolean
+    Private Function DeleteSoftwareByCategory(ByVal strList As List(Of String)) As Boolean
         Dim waitingform As New WaitForm
         Try
             Dim strText As String = String.Empty
@@ -494,7 +494,7 @@ Partial Public Class CategoryManageForm
                 ' Tag is read late-bound; it is always a DownloadTask set in AddItemToListview.
                 listID.Add(listItem.Tag.ID)
             Next
-            DeleteSofewareByCategory(listID)
+            DeleteSoftwareByCategory(listID)
         End If
     End Sub
 

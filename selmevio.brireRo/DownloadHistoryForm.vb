@@ -763,7 +763,7 @@ Public Class DownloadHistoryForm
 
                 If blnNeedRestart Then
                     If Not CType(m_AppForm.tvwList.SelectedNode, PriviZo.Windows.Controls.ndTreeNode).Name.ToLower.Equals("store") OrElse m_AppForm.m_AppStoreForm.wbWebSite.Url.ToString.Contains("softupdate") Then
-                        m_AppForm.m_AppStoreForm.PostInfomation(False)
+                        m_AppForm.m_AppStoreForm.PostInformation(False)
                     End If
                 End If
 

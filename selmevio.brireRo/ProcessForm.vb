@@ -223,7 +223,7 @@ Public Class ProcessForm
         End If
     End Function
 
-    Private Sub btnRefresh_Chick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnRefresh.Click
+    Private Sub btnRefresh_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnRefresh.Click
         RefreshWindow()
     End Sub
     Private Sub btnKill_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnKill.Click

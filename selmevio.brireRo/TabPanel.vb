@@ -61,7 +61,7 @@ Public Class TabPanel
             If m_MaxPageWidth <> Value Then
                 m_MaxPageWidth = Value
                 m_TabBar.MaxPageWidth = m_MaxPageWidth
-                m_TabBar.CaculateTabSize()
+                m_TabBar.CalculateTabSize()
             End If
         End Set
     End Property
@@ -98,7 +98,7 @@ Public Class TabPanel
         If m_nIndexSelected = -1 Then
             SelectIndex(0)
         End If
-        m_TabBar.CaculateTabSize()
+        m_TabBar.CalculateTabSize()
         m_TabBar.Invalidate()
     End Sub
     Friend Sub OnTabPageRemovedInternal(ByVal page As TabPanelPage, ByVal index As Integer)
@@ -118,7 +118,7 @@ Public Class TabPanel
         If Pages.Count = 0 Then
             SelectIndex(-1)
         End If
-        m_TabBar.CaculateTabSize()
+        m_TabBar.CalculateTabSize()
         m_TabBar.Invalidate()
     End Sub
     ''' <summary>
@@ -206,7 +206,7 @@ Public Class TabPanel
     End Sub
 
     Private Sub TitleChanged(ByVal sender As Object, ByVal e As EventArgs)
-        m_TabBar.CaculateTabSize()
+        m_TabBar.CalculateTabSize()
     End Sub
     Public Class HostPanel
         Inherits Panel

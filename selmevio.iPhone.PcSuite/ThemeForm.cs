@@ -731,7 +731,7 @@ namespace selmevio.iPhone.PcSuite
             {
                 if (((ndThemeItem)c).IsOnFocus)
                 {
-                    ((ndThemeItem)c).BegionEdit();
+                    ((ndThemeItem)c).BeginEdit();
                     break;
                 }
             }

@@ -199,7 +199,7 @@ namespace selmevio.iPhone.PcSuite
             }
         }
 
-        public void BegionEdit()
+        public void BeginEdit()
         {
             changeState(3);
         }
