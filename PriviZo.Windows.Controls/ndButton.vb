@@ -522,7 +522,7 @@ Public Property ndToolTipFont() As Font
 
 #Region "私有方法"
 
-    Private Sub MainForm_Resize(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub ndButton_Resize(ByVal sender As Object, ByVal e As EventArgs)
         Me.Invalidate()
         If Me.ndAutoSize AndAlso Not m_imgBackImage Is Nothing Then
             Me.Size = m_imgBackImage.Size

@@ -120,7 +120,7 @@ Public Class ndCheckBox
 
     End Sub
 
-    Private Sub MainForm_Resize(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ndCheckBox_Resize(ByVal sender As Object, ByVal e As System.EventArgs)
         Me.Invalidate()
         If Me.AutoSize Then
             If ndCheckedImage IsNot Nothing Then

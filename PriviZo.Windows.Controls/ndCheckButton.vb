@@ -262,32 +262,32 @@ Public Class ndCheckButton
 
     End Sub
 
-    Private Sub MainForm_Resize(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ndCheckButton_Resize(ByVal sender As Object, ByVal e As System.EventArgs)
         Invalidate()
         If ndAutoSize AndAlso m_imgBackImage IsNot Nothing Then Size = m_imgBackImage.Size
     End Sub
-    Private Sub ndRadioButton_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles Me.MouseDown
+    Private Sub ndCheckButton_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles Me.MouseDown
         '鼠标第一按下的时候触发
         If Not m_MouseDown Then
             m_MouseDown = True
             Invalidate()
         End If
     End Sub
-    Private Sub ndRadioButton_MouseEnter(ByVal sender As Object, ByVal e As EventArgs) Handles Me.MouseEnter
+    Private Sub ndCheckButton_MouseEnter(ByVal sender As Object, ByVal e As EventArgs) Handles Me.MouseEnter
         '鼠标第一次进入的时候触发
         If Not m_MouseHover Then
             m_MouseHover = True
             Invalidate()
         End If
     End Sub
-    Private Sub ndRadioButton_MouseLeave(ByVal sender As Object, ByVal e As EventArgs) Handles Me.MouseLeave
+    Private Sub ndCheckButton_MouseLeave(ByVal sender As Object, ByVal e As EventArgs) Handles Me.MouseLeave
         '鼠标第一次离开的时候触发
         If m_MouseHover Then
             m_MouseHover = False
             Invalidate()
         End If
     End Sub
-    Private Sub ndRadioButton_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles Me.MouseUp
+    Private Sub ndCheckButton_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs) Handles Me.MouseUp
         '鼠标第一移开的时候触发
         If m_MouseDown Then
             m_MouseDown = False

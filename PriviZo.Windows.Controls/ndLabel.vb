@@ -141,7 +141,7 @@ Public Class ndLabel
         End If
         GraphicSupport.WriteText(g, Text, Font, Enabled, True, TextAlign, ForeColor, bw, bh, ClientRectangle.Width - (bw + tw) + 2, ClientRectangle.Height - (bh + th) + 4)
     End Sub
-    Private Sub MainForm_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Resize
+    Private Sub ndLabel_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Resize
         Invalidate()
     End Sub
 

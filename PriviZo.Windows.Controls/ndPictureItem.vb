@@ -279,7 +279,7 @@ Public Class ndPictureItem
             g.DrawRectangle(Pens.LightGray, 1, 1, Me.ClientRectangle.Width - 2, Me.ClientRectangle.Height - 2)
         End If
     End Sub
-    Private Sub MainForm_Resize(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ndPictureItem_Resize(ByVal sender As Object, ByVal e As System.EventArgs)
         Me.Invalidate()
     End Sub
 

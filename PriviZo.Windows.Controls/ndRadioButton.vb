@@ -373,7 +373,7 @@ Imports PriviZo.SDK.Utility
     ''' <summary>
     ''' Repaints, and with ndAutoSize forces the size back to the background image after any resize.
     ''' </summary>
-    Private Sub MainForm_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ndRadioButton_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Me.Invalidate()
         If Me.ndAutoSize AndAlso Me.m_imgBackImage IsNot Nothing Then
             Size = Me.m_imgBackImage.Size

@@ -80,7 +80,7 @@
         End If
     End Sub
 
-    Private Sub MainForm_Resize(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ndSearch_Resize(ByVal sender As Object, ByVal e As System.EventArgs)
         ' Keeps the same 23 px right margin as Load and pins the height to 30.
         txtSearch.Width = Me.ClientRectangle.Width - txtSearch.Left - 23
         Me.Height = 30

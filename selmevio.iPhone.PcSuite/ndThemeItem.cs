@@ -297,7 +297,7 @@ namespace selmevio.iPhone.PcSuite
             }
         }
 
-        private void MainForm_Resize(object sender, System.EventArgs e)
+        private void ndThemeItem_Resize(object sender, System.EventArgs e)
         {
             this.Invalidate();
         }
