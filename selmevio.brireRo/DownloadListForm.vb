@@ -512,7 +512,7 @@ Public Class DownloadListForm
     Private Function IsPackage(ByVal destination As String) As Boolean
         ' Tests the extension of the f_name query value; the lowercased query makes ".PP" match
         ' too. Without f_name the extension is empty and the result is False.
-        Dim fileName As String = GetRequestValue(destination, "f_name")
+        Dim fileName As String = AppCommon.GetRequestValue(destination, "f_name")
         If Path.GetExtension(fileName).Equals(".pp") Then
             Return True
         End If
@@ -652,7 +652,7 @@ Public Class DownloadListForm
                     m_AppForm.m_httpDownloader.StartDownload(Me, url, softName, "0", oldName, blnAutoInstall, blnAutoRestart, m_CallbackDownloading, m_CallbackDownloaded)
                     ' The new row is found by matching the f_id query value to task IDs; if
                     ' nothing matches, no row is added.
-                    Dim str_ID As String = GetRequestValue(url, "f_id")
+                    Dim str_ID As String = AppCommon.GetRequestValue(url, "f_id")
 
                     For Each task As DownloadTask In m_AppForm.m_httpDownloader.DownloadingTaskList
                         If task.ID = str_ID Then
@@ -753,8 +753,9 @@ Public Class DownloadListForm
     ''' <summary>
     ''' Returns the URL-decoded value of one query parameter, or an empty string when the parameter
     ''' is missing. The query is lowercased first, so the value comes back lowercased: for
-    ''' "a?f_id=12&amp;f_name=A.PP" and "f_name" the result is "a.pp". The name must start the query
-    ''' or follow an "&amp;", so "name=" does not match inside "f_name=". The url must not be Nothing.
+    ''' "a?f_id=12&amp;f_name=A.PP" and "f_name" the result is "a.pp". The match is a plain
+    ''' substring search, so the first occurrence of "name=" anywhere in the query would match, even
+    ''' inside "f_name=". The url must not be Nothing.
     ''' </summary>
     Friend Function GetRequestValue(ByVal url As String, ByVal param As String) As String
         Dim value As String = String.Empty
@@ -763,9 +764,8 @@ Public Class DownloadListForm
             ' A "?" at position 0 is treated as having no query.
             If url.IndexOf("?") > 0 Then
                 url = url.Substring(url.IndexOf("?") + 1).ToLower
-                Dim idx As Integer = ("&" & url).IndexOf("&" & param)
-                If idx >= 0 Then
-                    url = url.Substring(idx + param.Length)
+                If url.IndexOf(param) >= 0 Then
+                    url = url.Substring(url.IndexOf(param) + param.Length)
                     If url.IndexOf("&") >= 0 Then
                         value = url.Substring(0, url.IndexOf("&"))
                     Else

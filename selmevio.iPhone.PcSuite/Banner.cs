@@ -142,7 +142,7 @@ namespace selmevio.iPhone.PcSuite
             }
 
             string url = e.Url.OriginalString;
-            string f_name = GetRequestValue(url, "f_name");
+            string f_name = selmevio.brireRo.AppCommon.GetRequestValue(url, "f_name");
         }
 
         private void browser_NewWindow(object sender, System.ComponentModel.CancelEventArgs e)
@@ -168,10 +168,9 @@ namespace selmevio.iPhone.PcSuite
                 if (url.IndexOf("?") > 0)
                 {
                     url = url.Substring(url.IndexOf("?") + 1).ToLower();
-                    int idx = ("&" + url).IndexOf("&" + param);
-                    if (idx >= 0)
+                    if (url.IndexOf(param) >= 0)
                     {
-                        url = url.Substring(idx + param.Length);
+                        url = url.Substring(url.IndexOf(param) + param.Length);
                         if (url.IndexOf("&") >= 0)
                         {
                             value = url.Substring(0, url.IndexOf("&"));

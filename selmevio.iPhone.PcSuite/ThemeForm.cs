@@ -741,7 +741,7 @@ namespace selmevio.iPhone.PcSuite
         {
             if (isImageFromNetWork && currentThemeUrl != string.Empty)
             {
-                string themeId = GetRequestValue(currentThemeUrl, "f_id");
+                string themeId = AppCommon.GetRequestValue(currentThemeUrl, "f_id");
                 string themeServer = "http://portal.example/Theme/All/Controller.ashx?Action=download&platform=wm&themeflag=1&f_id=" + themeId;
                 webBrowser.Document.InvokeScript("__Download", new object[] { themeServer });
             }
@@ -956,7 +956,7 @@ namespace selmevio.iPhone.PcSuite
 
         private string loadZipPack(string zipUrl, WaitForm frmWait)
         {
-            string file_name = Path.GetFileName(GetRequestValue(zipUrl, "f_name"));
+            string file_name = Path.GetFileName(AppCommon.GetRequestValue(zipUrl, "f_name"));
             if (file_name.Trim().Trim('.') == string.Empty)
             {
                 file_name = string.Empty;
@@ -1009,10 +1009,9 @@ namespace selmevio.iPhone.PcSuite
                 if (url.IndexOf("?") > 0)
                 {
                     url = url.Substring(url.IndexOf("?") + 1).ToLower();
-                    int idx = ("&" + url).IndexOf("&" + param);
-                    if (idx >= 0)
+                    if (url.IndexOf(param) >= 0)
                     {
-                        url = url.Substring(idx + param.Length);
+                        url = url.Substring(url.IndexOf(param) + param.Length);
                         if (url.IndexOf("&") >= 0)
                         {
                             result = url.Substring(0, url.IndexOf("&"));
