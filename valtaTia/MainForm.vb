@@ -142,7 +142,7 @@ Public Class MainForm
                         Try
                             lblSingleProgress.Text = Language.GetString("Message.BackupV1") & IO.Path.GetFileName(subdir)
                             Application.DoEvents()
-                            My.Computer.FileSystem.CopyDirectory(subdir, Ver1xBackupPath & "\" & IO.Path.GetFileName(subdir))
+                            My.Computer.FileSystem.CopyDirectory(subdir, Ver1xBackupPath & "\" & IO.Path.GetFileName(subdir), True)
                         Catch ex As Exception
                             Debug.Print(ex.Message)
                         End Try
