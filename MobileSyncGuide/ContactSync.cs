@@ -60,9 +60,8 @@ namespace MobileSyncGuide
         #region SyncInterface 成员
 
         /// <summary>
-        /// Writes one .vcf file per device contact into tmpFolder\Contact. It returns false on
-        /// every path, including a full run, so callers cannot tell success from interruption by
-        /// the result.
+        /// Writes one .vcf file per device contact into tmpFolder\Contact. It returns true after a
+        /// full run and false when interrupted or when no phone is connected.
         /// </summary>
         public bool Export()
         {
@@ -187,6 +186,7 @@ namespace MobileSyncGuide
                     // stay responsive on the UI thread.
                     Application.DoEvents();
                 }
+                return true;
             }
             return false;
         }
@@ -471,12 +471,12 @@ namespace MobileSyncGuide
         /// </summary>
         private DeliveryAddress GetAddress(DeliveryAddressCollection addresses, DeliveryAddressType_enum type)
         {
-            // Among addresses that share any flag with type, the first Preferred one wins.
-            // Otherwise the last match is used, and null means none.
+            // Among addresses that share any flag with type (or, for NotSpecified, have no flag),
+            // the first Preferred one wins. Otherwise the last match is used, and null means none.
             DeliveryAddress find = null;
             foreach (DeliveryAddress address in addresses)
             {
-                if ((address.AddressType & type) != 0)
+                if ((address.AddressType & type) != 0 || address.AddressType == type)
                 {
                     if ((address.AddressType & DeliveryAddressType_enum.Preferred) != 0)
                     {

@@ -48,8 +48,10 @@ namespace UnitTests
         [Fact]
         public void ContactsGoToVCardFilesAndBackToThePhone()
         {
+            string store = Path.Combine(phone, "contacts.txt");
+            File.WriteAllText(store, File.ReadAllText(store).Replace("HomeAddressCountry=China", "HomeAddressCountry=China\nOtherAddressStreet=1 Other St"));
             ContactSync sync = new ContactSync(Device.Instance, tmp);
-            sync.Export();
+            Assert.True(sync.Export());
             string[] files = Directory.GetFiles(Path.Combine(tmp, "Contact"), "*.vcf");
             Assert.Equal(Contact.GetContact().Count, files.Length);
             Assert.Contains("VERSION:2.1", File.ReadAllText(Path.Combine(tmp, "Contact", "Wang, Li.vcf")));
@@ -72,6 +74,7 @@ namespace UnitTests
             Assert.Equal("Beijing", li.HomeAddressCity);
             Assert.Equal("100080", li.HomeAddressCode);
             Assert.Equal("China", li.HomeAddressCountry);
+            Assert.Equal("1 Other St", li.OtherAddressStreet);
             ContactItem wei = contacts.Find(c => c.FileAs == "Zhang, Wei");
             Assert.Equal("Fabrikam", wei.CompanyName);
             Assert.Equal("Engineer", wei.JobTitle);
@@ -114,6 +117,7 @@ namespace UnitTests
             card.PhoneNumbers.Add(PhoneNumberType_enum.NotSpecified, "96106");
             card.Addresses.Add(DeliveryAddressType_enum.Home, string.Empty, string.Empty, "12 Garden Road", "北京", "BJ", "100080", "China");
             card.Addresses.Add(DeliveryAddressType_enum.NotSpecified, string.Empty, string.Empty, "1 Other St", "Shanghai", string.Empty, "200000", "China");
+            card.Addresses.Add(DeliveryAddressType_enum.Work, string.Empty, string.Empty, "5 Work Ave", "Shanghai", string.Empty, "200001", "China");
             card.EmailAddresses.Add(EmailAddressType_enum.Preferred, "li@example.com");
             card.EmailAddresses.Add(EmailAddressType_enum.Internet, "wang@example.com");
             using (Bitmap photo = new Bitmap(120, 80))
@@ -154,6 +158,9 @@ namespace UnitTests
             Assert.Equal(EmailAddressType_enum.Preferred, back.EmailAddresses[0].EmailType);
             Assert.Equal("wang@example.com", back.EmailAddresses[1].Email);
             Assert.Equal(new Size(120, 80), back.Photo.Size);
+
+            ContactItem parsed = vCard21Tool.ParseToContactPerson(file);
+            Assert.Equal(new[] { "12 Garden Road", "5 Work Ave" }, new[] { parsed.HomeAddressStreet, parsed.BusinessAddressStreet });
         }
 
         [Fact]
