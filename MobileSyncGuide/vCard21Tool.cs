@@ -146,8 +146,6 @@ namespace MobileSyncGuide
                                     
                                 }
                             }
-                            // The WORK address writes into the home fields, so a card with both
-                            // types keeps whichever ADR line comes later.
                             temp = GetAddress(ref node, new string[] { "WORK" });
                             if (!string.IsNullOrEmpty(temp))
                             {
@@ -155,15 +153,15 @@ namespace MobileSyncGuide
                                 {
                                     string[] addr = temp.Split(";".ToCharArray(), StringSplitOptions.None);
                                     if (addr.Length > 2)
-                                        cp.HomeAddressStreet = addr[2];
+                                        cp.BusinessAddressStreet = addr[2];
                                     if (addr.Length > 3)
-                                        cp.HomeAddressCity = addr[3];
+                                        cp.BusinessAddressCity = addr[3];
                                     if (addr.Length > 4)
-                                        cp.HomeAddressState = addr[4];
+                                        cp.BusinessAddressState = addr[4];
                                     if (addr.Length > 5)
-                                        cp.HomeAddressCode = addr[5];
+                                        cp.BusinessAddressCode = addr[5];
                                     if (addr.Length > 6)
-                                        cp.HomeAddressCountry = addr[6];
+                                        cp.BusinessAddressCountry = addr[6];
                                 }
                             }
                             break;
