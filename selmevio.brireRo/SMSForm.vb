@@ -1651,7 +1651,8 @@ Public Class SMSForm
     ''' <summary>
     ''' Export and import stay disabled for the whole restore. The order matters: the file is parsed
     ''' into smsFolderList, pushed to the phone, and then the current view is refreshed. Any
-    ''' exception skips the remaining steps, and the buttons are re-enabled either way.
+    ''' exception skips the remaining steps, closes the progress panel and is shown, and the
+    ''' buttons are re-enabled either way.
     ''' </summary>
     Private Sub btnRestore_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRestore.Click
         Me.btnBackup.Enabled = False
@@ -1675,6 +1676,8 @@ Public Class SMSForm
         Catch ex As Exception
             Me.btnBackup.Enabled = True
             Me.btnRestore.Enabled = True
+            Me.NdLayoutContainer.InfoPanelVisible = False
+            System.Windows.Forms.MessageBox.Show(ex.Message, Resource.GetInstance.GetString("Common.Message.Info"), MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
         Me.btnBackup.Enabled = True
@@ -1684,9 +1687,9 @@ Public Class SMSForm
     ''' <summary>
     ''' Rebuilds smsFolderList from an exported file in two passes. The first pass creates one
     ''' folder per distinct FolderID, and the second files each row's message into its folder. The
-    ''' schema is declared again here and must match the exported columns by name. A missing file
-    ''' gives an empty list. Any read or parse error ends loading silently and keeps whatever was
-    ''' built so far.
+    ''' schema is declared again here and must match the exported columns by name and type. A
+    ''' missing file gives an empty list. Any read or parse error ends loading silently and keeps
+    ''' whatever was built so far.
     ''' </summary>
     Private Sub LoadSms(ByVal filePath As String)
         If smsFolderList.Count > 0 Then
@@ -1696,7 +1699,7 @@ Public Class SMSForm
         Using dtSms As New DataTable()
             dtSms.TableName = "SMSRecord"
             dtSms.Columns.Add("FolderName", Type.GetType("System.String"))
-            dtSms.Columns.Add("FolderID", Type.GetType("System.Int32"))
+            dtSms.Columns.Add("FolderID", Type.GetType("System.String"))
             dtSms.Columns.Add("Level", Type.GetType("System.Int32"))
             dtSms.Columns.Add("ReadFlag", Type.GetType("System.Int32"))
             dtSms.Columns.Add("Time", Type.GetType("System.DateTime"))
@@ -1806,8 +1809,8 @@ Public Class SMSForm
         Me.NdProgressBar.Maximum = total
         Me.NdProgressBar.Value = process
 
-        Dim msgCnt As Integer = 0
         For Each kv As KeyValuePair(Of Integer, SMSFolderItem) In smsFolderList
+            Dim msgCnt As Integer = 0
             Dim bytesArrays As New ByteWriter()
             SMS.Create_Folder(kv.Value.Mask, kv.Value.Path, bytesArrays)
 

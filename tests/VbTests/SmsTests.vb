@@ -195,6 +195,8 @@ Public Class SmsTests
         Assert.Equal(Bodies(New SMS().SMSFolderList.SelectMany(Function(f) f.SMSList.Concat(f.SubFolderList.SelectMany(Function(s) s.SMSList)))), before)
         Assert.Single(Messages("Inbox\Work"))
         Assert.Equal(3, list.Items.Count)
+        ' The progress counts each folder's messages once: it ends at the total.
+        Assert.Equal(8L, CType(Part(form, "NdProgressBar"), PriviZo.Windows.Controls.ndProgressBar).Value)
     End Sub
 
     <Fact>
