@@ -316,9 +316,10 @@ namespace selmevio.iPhone.PcSuite
 
                 if (pathArray != null)
                 {
+                    // Each piece keeps the separator after it, and a drive such as "C:" its colon.
                     foreach (string item in pathArray)
                     {
-                        temp += item
+                        temp += (temp.Length == 0 && item.Length == 2 && item[1] == ':' ? item : item
                             .Replace(":", "_")
                             .Replace("*", "_")
                             .Replace("?", "_")
@@ -328,10 +329,10 @@ namespace selmevio.iPhone.PcSuite
                             .Replace("|", "_")
                             .Replace("\t", "_")
                             .Replace("\n", "_")
-                            .Replace("\r", "_");
+                            .Replace("\r", "_")) + "\\";
                     }
                 }
-                return temp + GetLegalWinName(fileName);
+                return temp.Remove(temp.Length - 1) + GetLegalWinName(fileName);
             }
 
             /// <summary>
@@ -381,7 +382,7 @@ namespace selmevio.iPhone.PcSuite
             {
                 if (urlUrlEncodeg)
                 {
-                    url = HttpUtility.UrlEncode(url);
+                    url = Uri.EscapeUriString(url);
                 }
                 try
                 {
@@ -541,13 +542,19 @@ namespace selmevio.iPhone.PcSuite
                     {
                         work = () =>
                         {
-                            if (callback != null)
+                            try
                             {
-                                callback.Invoke(task.Invoke(param));
+                                if (callback != null)
+                                {
+                                    callback.Invoke(task.Invoke(param));
+                                }
+                                else
+                                {
+                                    task.Invoke(param);
+                                }
                             }
-                            else
+                            catch
                             {
-                                task.Invoke(param);
                             }
                         };
                     }

@@ -180,10 +180,18 @@ namespace UnitTests
             WebRequest.DefaultWebProxy = new WebProxy("127.0.0.1", web.Port);
             for (int i = 0; i < 3; i++)
                 RunStateReport.BinReader.Open("connect", "pandapcsuite", "1.0", "ppc", "ppc", "1.0", "imei");
-            bool done = Pump(() => reports == 3, 10);
+            // An address asked to be encoded stays an address.
+            RunStateReport.Common.HttpGet("http://stat.example/stat.php?from=pc suite", true);
+            bool done = Pump(() => reports == 4, 10);
             WebRequest.DefaultWebProxy = saved;
             web.Stop();
             Assert.True(done);
+        }
+
+        [Fact]
+        public void LegalWindowsPathsKeepTheirFoldersAndDrive()
+        {
+            Assert.Equal(@"C:\Users\li\a_b\c_d.txt", RunStateReport.Common.GetLegalWinPath(@"C:\Users\li\a:b\c?d.txt"));
         }
 
         [Fact]
