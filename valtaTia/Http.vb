@@ -25,15 +25,15 @@ Public Class Http
     End Function
 
     Public Function DownLoadFile(ByVal URL As String, ByVal ShowMessage As Boolean, ByVal AppTappInstaller As Boolean) As String
-        Return DownLoadFile(URL, "", ShowMessage, False, Nothing)
+        Return DownLoadFile(URL, "", ShowMessage, AppTappInstaller, Nothing)
     End Function
 
     Public Function DownLoadFile(ByVal URL As String, ByVal ShowMessage As Boolean, ByVal AppTappInstaller As Boolean, ByVal ndWaitForm As Object) As String
-        Return DownLoadFile(URL, "", ShowMessage, False, ndWaitForm)
+        Return DownLoadFile(URL, "", ShowMessage, AppTappInstaller, ndWaitForm)
     End Function
 
     Public Function DownLoadFile(ByVal URL As String, ByVal file As String, ByVal ShowMessage As Boolean, ByVal AppTappInstaller As Boolean) As String
-        Return DownLoadFile(URL, file, ShowMessage, False, Nothing)
+        Return DownLoadFile(URL, file, ShowMessage, AppTappInstaller, Nothing)
     End Function
 
     Public Function DownLoadFile(ByVal URL As String, ByVal file As String, ByVal ShowMessage As Boolean, ByVal AppTappInstaller As Boolean, ByVal ndWaitForm As Object) As String

@@ -296,6 +296,16 @@ Public Class UpdaterTests
         Assert.True(http.DownLoadFile("http://127.0.0.1:" & CType(chunked.LocalEndpoint, Net.IPEndPoint).Port & "/History.txt.zip", package, New ProgressBar, False))
         Assert.Equal("0123456789", IO.File.ReadAllText(package))
 
+        ' Asked for as the installer, with or without a target file, it says so in its user agent.
+        Dim agents As New List(Of String)
+        server.Handle("/Agent.txt", Function(request)
+                                        agents.Add(request.Headers("User-Agent"))
+                                        Return New WebResponseInfo With {.Body = Text.Encoding.ASCII.GetBytes("ok")}
+                                    End Function)
+        IO.File.Delete(http.DownLoadFile("http://127.0.0.1:" & server.Port & "/Agent.txt", False, True))
+        http.DownLoadFile("http://127.0.0.1:" & server.Port & "/Agent.txt", package, False, True)
+        Assert.Equal({"AppTapp Installer/3.0 (iPhone)", "AppTapp Installer/3.0 (iPhone)"}, agents)
+
         early.Stop()
         chunked.Stop()
         IO.File.Delete(info.Result)
