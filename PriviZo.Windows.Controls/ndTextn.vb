@@ -170,7 +170,7 @@ Public Class ndTextn
             If IsNumeric(Value) Then
                 m_TextBind = CDbl(Value)
             Else
-                m_TextBind = CDbl(Value)
+                m_TextBind = 0
             End If
             ' m_DecCount goes to LyNumeric with its 100 offset still on. Setting Text raises
             ' TextChanged, which recomputes m_TextBind from the formatted text.

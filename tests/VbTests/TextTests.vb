@@ -65,6 +65,9 @@ Public Class TextTests
             box.Text = "1.231"
             Leave(box)
             Assert.Equal("1.24", box.Text)
+            ' A bound value that is no number reads as 0.
+            box.ndTextBind = DBNull.Value
+            Assert.Equal(0.0, box.ndTextBind)
         End Using
     End Sub
 
