@@ -88,7 +88,14 @@ Public Class ndTreeView
 
         Me.SuspendLayout()
         ' Every rebuild starts from empty. Nodes are re-added and group labels are created
-        ' anew, so labels from the previous pass are dropped.
+        ' anew, so labels from the previous pass are disposed with their bold fonts.
+        For i As Integer = Me.Controls.Count - 1 To 0 Step -1
+            If TypeOf Me.Controls(i) Is ndLabel Then
+                Dim font As Font = Me.Controls(i).Font
+                Me.Controls(i).Dispose()
+                font.Dispose()
+            End If
+        Next
         Me.Controls.Clear()
 
         If Me.children IsNot Nothing Then

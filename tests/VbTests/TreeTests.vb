@@ -37,7 +37,10 @@ Public Class TreeTests
             Assert.False(second.Checked)
             Assert.Equal(New String() {"first", "second"}, chosen.ToArray())
             Assert.Equal(2, tree.Controls.OfType(Of ndTreeNode)().Count())
-            Assert.Single(tree.Controls.OfType(Of ndLabel)())
+            Dim label As ndLabel = Assert.Single(tree.Controls.OfType(Of ndLabel)())
+            ' A rebuild disposes the group's old label.
+            tree.RefreshUI()
+            Assert.True(label.IsDisposed)
         End Using
     End Sub
 End Class
