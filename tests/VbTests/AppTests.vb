@@ -228,13 +228,15 @@ Public Class AppTests
         AddRecords(phone, "apps.txt", {"id=3" & vbLf & "AppName=Contoso Notes" & vbLf & "Name=Notes" & vbLf & "Version=1.0" & vbLf & "InstallDir=\Program Files\Notes" & vbLf & "Uninstall=Contoso Notes"})
         Dim form As AppForm = OpenApps(folder)
         ShowPage(form, "appList")
+        ' Half a second after the switch, the page's search box reloads the list and selects its first row.
+        Pump(700)
         Dim list As ListView = Installed(form)
         Dim page As Form = CType(Part(form, "m_AppListForm"), Form)
         Using asked As New Answerer(Function(f)
                                         f.DialogResult = DialogResult.No
                                         Return True
                                     End Function)
-            list.Items(1).Selected = True
+            SelectRows(list, "Weather")
             Click(CType(Part(page, "btn_UnInstall"), Control))
             Assert.Equal(1, asked.Seen.Count)
         End Using
